@@ -1,0 +1,239 @@
+Public Class Eksport_CSV
+
+
+    Public Shared Function CSV_Tabele_towar(WALIDACJEZAPIN As String, kolumnywysyłane As List(Of Integer))
+        CSV_Tabele_towar = False
+
+
+        Dim connectionString_tw As String = 찦.찰()
+        Dim Sq As String
+
+
+        ' With no columns chosen, the export succeeds without creating or emptying the file.
+        If kolumnywysyłane.Count = 0 Then
+
+
+            CSV_Tabele_towar = True
+            Exit Function
+        End If
+        Sq = a.l.찰()
+        Sq = Sq & String.Join(a.l.쯵(), kolumnywysyłane)
+        Sq = Sq & a.l.챙()
+
+        ' The file is opened before the query runs. A failed query or read throws rather than
+        ' returning False and can leave the file empty or partial.
+        Using sw As New IO.StreamWriter(WALIDACJEZAPIN)
+
+
+            Using connection As New SqlClient.SqlConnection(connectionString_tw)
+                connection.Open()
+                Dim bazatp As DataTable = Nothing
+                Using adapter As New SqlClient.SqlDataAdapter(Sq, connection)
+                    bazatp = New DataTable
+                    adapter.Fill(bazatp)
+                End Using
+
+
+                'naglowki
+                Dim wysyłanko As New List(Of String)
+
+                ' The 42 headers must stay in the same order as the 42 values added per row below,
+                ' or the columns shift under the wrong headers.
+                wysyłanko.Add(a.l.챝())
+                wysyłanko.Add(a.l.채())
+                wysyłanko.Add(a.l.찖())
+                wysyłanko.Add(a.l.쯿())
+                wysyłanko.Add(a.l.찶())
+                wysyłanko.Add(a.l.쯾())
+                wysyłanko.Add(a.l.찼())
+                wysyłanko.Add(a.l.찬())
+                wysyłanko.Add(a.l.찦())
+                wysyłanko.Add(a.l.쯢())
+                wysyłanko.Add(a.l.챓())
+                wysyłanko.Add(a.l.챂())
+                wysyłanko.Add(a.l.창())
+                wysyłanko.Add(a.l.찧())
+                wysyłanko.Add(a.l.쯥())
+                wysyłanko.Add(a.l.쯣())
+                wysyłanko.Add(a.l.찌())
+                wysyłanko.Add(a.l.찐())
+                wysyłanko.Add(a.l.챒())
+                wysyłanko.Add(a.l.찫())
+                wysyłanko.Add(a.l.찉())
+                wysyłanko.Add(a.l.찆())
+                wysyłanko.Add(a.l.찱())
+                wysyłanko.Add(a.l.쯶())
+                wysyłanko.Add(a.l.찛())
+                wysyłanko.Add(a.l.쯸())
+                wysyłanko.Add(a.l.차())
+                wysyłanko.Add(a.l.챆())
+                wysyłanko.Add(a.l.찂())
+                wysyłanko.Add(a.l.찪())
+                wysyłanko.Add(a.l.찯())
+                wysyłanko.Add(a.l.챑())
+                wysyłanko.Add(a.l.쯩())
+                wysyłanko.Add(a.l.쯪())
+                wysyłanko.Add(a.l.찎())
+                wysyłanko.Add(a.l.쯨())
+                wysyłanko.Add(a.l.찲())
+                wysyłanko.Add(a.l.챕())
+                wysyłanko.Add(a.l.찷())
+                wysyłanko.Add(a.l.챍())
+                wysyłanko.Add(a.l.찁())
+                wysyłanko.Add(a.l.찓())
+                sw.WriteLine(String.Join(a.l.쯵(), wysyłanko.ToArray))
+
+
+                For Each poz As DataRow In bazatp.Rows
+                    wysyłanko = New List(Of String)
+
+                    wysyłanko.Add(poz.Item(a.l.찈()))
+                    wysyłanko.Add(찌.쯵(poz.Item(a.l.챖()), a.l.찾()))
+
+
+                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.찅()) & a.l.챘())
+                    wysyłanko.Add(poz.Item(a.l.찘()))
+                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.찣()) & a.l.챘())
+                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.쯧()) & a.l.챘())
+                    wysyłanko.Add(poz.Item(a.l.참).ToString.Replace(a.l.챜(), a.l.찾()))
+                    wysyłanko.Add(poz.Item(a.l.챚).ToString.Replace(a.l.챜(), a.l.찾()))
+                    wysyłanko.Add(poz.Item(a.l.찚()))
+                    wysyłanko.Add(poz.Item(a.l.찍()))
+                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.챏()) & a.l.챉() & poz.Item(a.l.찙()) & a.l.찏() & poz.Item(a.l.찤()) & a.l.챉() & poz.Item(a.l.쯲()) & a.l.챘())
+                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.쯭()) & a.l.챘())
+                    wysyłanko.Add(poz.Item(a.l.쯱).ToString.Replace(a.l.챜(), a.l.찾()))
+                    wysyłanko.Add(poz.Item(a.l.찺).ToString.Replace(a.l.챜(), a.l.찾()))
+                    wysyłanko.Add(poz.Item(a.l.찋()))
+                    wysyłanko.Add(poz.Item(a.l.챗()))
+                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.챈()) & a.l.챉() & poz.Item(a.l.쯷()) & a.l.찏() & poz.Item(a.l.쯯()) & a.l.챉() & poz.Item(a.l.찮()) & a.l.챘())
+                    wysyłanko.Add(poz.Item(a.l.쯰).ToString)
+                    ' IIf evaluates both branches, so the joined text is built even when 쯰 is
+                    ' DBNull. ToString keeps the null fields in that text from failing.
+                    wysyłanko.Add(IIf(IsDBNull(poz.Item(a.l.쯰)), a.l.찾(), a.l.챘() & poz.Item(a.l.쯦).ToString & a.l.챉() & poz.Item(a.l.챇).ToString & a.l.찏() & poz.Item(a.l.챃).ToString & a.l.챉() & poz.Item(a.l.챋).ToString & a.l.챘()))
+                    ' Fields are joined with a.l.쯵(), the same separator used at 81. Replacing it
+                    ' inside the text keeps one field from splitting into extra columns.
+                    wysyłanko.Add(poz.Item(a.l.찥).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    wysyłanko.Add(poz.Item(a.l.쯤).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    wysyłanko.Add(poz.Item(a.l.챎).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    wysyłanko.Add(poz.Item(a.l.찴()))
+                    wysyłanko.Add(poz.Item(a.l.쯺).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    wysyłanko.Add(poz.Item(a.l.찳).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    wysyłanko.Add(a.l.챘() & IIf(IsDBNull(poz.Item(a.l.챡())), a.l.찾(), poz.Item(a.l.챡())) & a.l.챘())
+                    wysyłanko.Add(poz.Item(a.l.찊).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    wysyłanko.Add(poz.Item(a.l.찻).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    wysyłanko.Add(poz.Item(a.l.찃).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    wysyłanko.Add(poz.Item(a.l.찿).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    wysyłanko.Add(poz.Item(a.l.챛).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    wysyłanko.Add(poz.Item(a.l.찑).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    wysyłanko.Add(poz.Item(a.l.쯫).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    wysyłanko.Add(IIf(IsDBNull(poz.Item(a.l.책())), a.l.찾(), poz.Item(a.l.책())))
+                    wysyłanko.Add(IIf(IsDBNull(poz.Item(a.l.쯹())), a.l.찾(), poz.Item(a.l.쯹())))
+                    wysyłanko.Add(poz.Item(a.l.찒()))
+                    wysyłanko.Add(IIf(IsDBNull(poz.Item(a.l.쯳())), a.l.찾(), poz.Item(a.l.쯳())))
+                    wysyłanko.Add(poz.Item(a.l.챟()))
+                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.찄()) & a.l.챘())
+                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.챐()) & a.l.챘())
+                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.찝()) & a.l.챘())
+                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.찠()) & a.l.챘())
+
+                    sw.WriteLine(String.Join(a.l.쯵(), wysyłanko.ToArray))
+
+                Next
+
+
+            End Using
+        End Using
+        ' True is set only after every row is written and both Using blocks have closed the file
+        ' and connection.
+        CSV_Tabele_towar = True
+    End Function
+
+
+
+End Class
+
+Module SortowanieTabel
+    Public Function Sort(table As DataTable, comparison As Comparison(Of DataRow)) As DataView
+        ' ... Copy the DataTable.
+        Dim tableCopy As DataTable = table.Clone()
+        ' ... Copy the DataRows.
+        Dim rowList As List(Of DataRow) = New List(Of DataRow)()
+        For Each r As DataRow In table.Rows
+            rowList.Add(r)
+        Next
+        ' ... Sort the copied rows.
+        rowList.Sort(comparison)
+        For Each l As DataRow In rowList
+            ' ItemArray adds value copies, so changes made through the returned view never reach
+            ' the source table.
+            tableCopy.Rows.Add(l.ItemArray)
+        Next
+        ' ... Return the sorted view.
+        Return tableCopy.DefaultView
+    End Function
+End Module
+
+
+    Public Class Eksport_XML
+    Private Shared Docs As InsERT.SuDokumentyKolekcja
+
+    Public Shared Function xml_t(PLIKDOCELOWY As String, rozrywacz As Object) As Object
+        xml_t = False
+        Dim xDef = a.l.찾()
+
+        ' The a.l.찹() property is read late-bound on whatever object is passed. Zero means nothing
+        ' was chosen, so the call counts as success and no file is written.
+        If CallByName(rozrywacz, a.l.찹(), CallType.Get) = 0 Then
+            xml_t = True
+            Exit Function
+        End If
+
+
+        If rozrywacz.GetType() Is GetType(String) Then xDef = rozrywacz
+        If rozrywacz.GetType() Is GetType(Integer) Then xDef = rozrywacz.ToString
+        ' The type checks are exact matches, so subclasses, arrays or other list types leave xDef
+        ' at its default.
+        If rozrywacz.GetType() Is GetType(List(Of String)) Then xDef = String.Join(a.l.쯵(), CType(rozrywacz, List(Of String)))
+        If rozrywacz.GetType() Is GetType(List(Of Integer)) Then
+            Dim collector As New List(Of String)
+
+            For Each s As Integer In rozrywacz
+                collector.Add(s.ToString)
+            Next
+            xDef = String.Join(a.l.쯵(), collector)
+
+        End If
+
+        ' Blank ids return False without touching the target file.
+        If xDef.Trim.Length = 0 Then
+            Exit Function
+        End If
+
+
+        Try
+            Docs = CallByName(CallByName(쯥.챐, a.l.착(), CallType.Get), a.l.챔(), CallType.Get, a.l.찔() & xDef & a.l.챁() & xDef & a.l.찟(), a.l.찾())
+
+
+            Docs.ZapiszDoPliku(PLIKDOCELOWY, False, a.l.찾())
+        Catch ex As Exception
+            쯥.찰(a.l.찗() & ex.Message)
+            Return False
+        End Try
+        ' Dropping the shared reference before the forced collection lets the document collection
+        ' be reclaimed now rather than later.
+        Docs = Nothing
+        GC.Collect()
+        xml_t = True
+
+    End Function
+End Class
+
+
+Module Teksty
+    'Wystąpienie samego ciągu.
+    Public Function Contains(value As String, ParamArray values As String()) As Boolean
+        ' Returns True if any fragment occurs, with a case-sensitive ordinal match. With no
+        ' fragments it returns False.
+        Return values.Any(Function(s) value.Contains(s))
+    End Function
+End Module

@@ -1,0 +1,389 @@
+Imports System.ComponentModel
+Imports System.IO
+
+Namespace VeltaZa_Config
+Partial Public Class MainForm
+	Inherits System.Windows.Forms.Form
+
+    Public 쬹쭴 As ProgressForm
+
+    Public 쬹쮘 As String
+	Public 쬹쭂 As String
+	Public 쬹쮧 As String
+
+	Private Sub dgvLog_SelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
+		' The label shows selected rows, then the separator, then all rows.
+		Me.lblLogCount.Text = String.Concat(Me.dgvLog.SelectedRows.Count, StringTable.Entries.CountSeparator(), Me.dgvLog.Rows.Count)
+	End Sub
+
+	Private Sub dgvLog_DataBindingComplete(ByVal sender As Object, ByVal e As DataGridViewBindingCompleteEventArgs)
+		Me.lblLogCount.Text = String.Concat(Me.dgvLog.SelectedRows.Count, StringTable.Entries.CountSeparator(), Me.dgvLog.Rows.Count)
+		' This assumes the log table has at least eight columns in this order.
+		Me.dgvLog.Columns(0).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgvLog.Columns(1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgvLog.Columns(2).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgvLog.Columns(3).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
+		Me.dgvLog.Columns(4).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
+		Me.dgvLog.Columns(5).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
+		Me.dgvLog.Columns(6).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+		Me.dgvLog.Columns(7).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Dim lastRow As Integer = Me.dgvLog.Rows.Count - 1
+		Dim i As Integer = 0
+		While i <= lastRow
+			' The cell text is lowercased before the check, so the marker must be lowercase to
+			' match. Any other status gets the green style.
+			If Me.dgvLog.Rows(i).Cells(2).Value.ToString().ToLower().Contains(StringTable.Entries.ErrorMarker()) Then
+				Me.dgvLog.Rows(i).Cells(2).Style.BackColor = Color.FromArgb(255, 186, 186)
+				Me.dgvLog.Rows(i).Cells(2).Style.ForeColor = Color.FromArgb(216, 0, 12)
+			Else
+				Me.dgvLog.Rows(i).Cells(2).Style.BackColor = Color.FromArgb(223, 242, 191)
+				Me.dgvLog.Rows(i).Cells(2).Style.ForeColor = Color.FromArgb(79, 138, 16)
+			End If
+			i += 1
+		End While
+	End Sub
+
+	Private Sub btnLogFilter_Click(ByVal sender As Object, ByVal e As EventArgs)
+		Dim dataTable As DataTable = Common.MailLog.Search(Me.dtpFrom.Value, Me.dtpTo.Value, CType(Me.cbxStatus, ComboBox).Text, Me.txtSearch.Text)
+		' When the search returns no rows, the grid keeps the previous result and only the count
+		' label is updated.
+		If dataTable.Rows.Count > 0 Then
+			Me.dgvLog.DataSource = dataTable
+			Me.dgvLog.Columns(1).FillWeight = 50F
+			Me.dgvLog.Columns(3).FillWeight = 250F
+			Me.dgvLog.Columns(4).FillWeight = 250F
+			' The newest entries come first, sorted on column 0 descending.
+			Me.dgvLog.Sort(Me.dgvLog.Columns(0), ListSortDirection.Descending)
+		End If
+		Me.lblLogCount.Text = String.Concat(Me.dgvLog.SelectedRows.Count, StringTable.Entries.CountSeparator(), Me.dgvLog.RowCount)
+	End Sub
+
+	Private Sub LogOptions_Changed(ByVal sender As Object, ByVal e As EventArgs)
+	End Sub
+
+	Private Sub btnLogExport_Click(ByVal sender As Object, ByVal e As EventArgs)
+		Dim saveFileDialog As SaveFileDialog = New SaveFileDialog()
+		saveFileDialog.Filter = StringTable.Entries.ExportFilter()
+		saveFileDialog.Title = StringTable.Entries.ExportTitle()
+		saveFileDialog.FileName = Common.Translations(Common.TranslationKeys(StringTable.Entries.LogFileNameKey())) & StringTable.Entries.ExportExtension()
+		If saveFileDialog.ShowDialog() = DialogResult.OK And saveFileDialog.FileName <> StringTable.Entries.EmptyText() Then
+			Common.ExportGrid(Me.dgvLog, saveFileDialog.FileName, -1)
+			saveFileDialog.Dispose()
+			MsgBox(StringTable.Entries.ExportDoneMessage(), MsgBoxStyle.OkOnly + MsgBoxStyle.Information, Nothing)
+		End If
+	End Sub
+
+	Private Sub btnLogClear_Click(ByVal sender As Object, ByVal e As EventArgs)
+		' The log is cleared on any answer other than No.
+		If MessageBox.Show(StringTable.Entries.ClearLogQuestion(), StringTable.Entries.ClearLogTitle(), MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.No Then
+			Common.MailLog.Clear()
+			Me.dgvLog.DataSource = Nothing
+			Me.lblLogCount.Text = StringTable.Entries.EmptyCountText()
+		End If
+	End Sub
+
+	Private Sub btnAccounts_Click(ByVal sender As Object, ByVal e As EventArgs)
+        My.Forms.AccountsForm.ShowDialog()
+	End Sub
+
+	Private Sub btnTemplates_Click(ByVal sender As Object, ByVal e As EventArgs)
+        My.Forms.TemplatesForm.ShowDialog()
+	End Sub
+
+	Private Sub bgwSendAll_DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs)
+		Dim totalSteps As Integer = 1
+		Dim doneSteps As Integer = 0
+		Dim itemName As String = StringTable.Entries.EmptyText()
+		Dim itemTotal As Integer
+		Dim parsedValue As Integer = 0
+		Dim senderProcess As Process = New Process()
+		Dim startInfo As ProcessStartInfo = New ProcessStartInfo()
+		startInfo.FileName = (New Uri(Common.CodeBase)).LocalPath & StringTable.Entries.SenderExeName()
+		startInfo.Arguments = StringTable.Entries.ConfigArgument() & Common.Profile.ConfigPath & StringTable.Entries.Quote()
+		startInfo.UseShellExecute = False
+		startInfo.RedirectStandardOutput = True
+		startInfo.CreateNoWindow = True
+		senderProcess.StartInfo = startInfo
+		senderProcess.Start()
+		Dim reader As StreamReader = senderProcess.StandardOutput
+		Try
+			Dim line As String
+			Dim expectTotal As Boolean = False
+			' The sender's first output line must be an integer item count, or this Parse throws.
+			' Four extra steps are added to it, so with a count of 6 the total bar reaches round(3
+			' / 10 * 100) = 30 after the third item.
+			totalSteps = Integer.Parse(reader.ReadLine()) + 4
+			line = reader.ReadLine()
+			While line IsNot Nothing
+				If Me.bgwSendAll.CancellationPending Then
+					' Order matters here. This process must ignore Ctrl+C before the event is
+					' raised, because group 0 reaches every process on the attached console,
+					' including this one. Ctrl+C handling is switched back on only after the
+					' cleanup in Finally has run.
+					ConsoleCtrlEx(Nothing, True)
+					AttachConsole(senderProcess.Id)
+					Try
+						GenerateConsoleCtrlEvent(ConsoleCtrlEvent.CtrlC, 0)
+						' The wait holds until the sender has exited. The Finally block below
+						' still disposes the reader after Exit Sub.
+						senderProcess.WaitForExit()
+					Finally
+						쮠()
+					End Try
+					ConsoleCtrlEx(Nothing, False)
+					Exit Sub
+				End If
+				' A non-numeric line starts a new item. The next numeric line is that item's
+				' total, and later numeric lines are its progress. Setting line to "0" makes the
+				' report for a name line, or for the total line, show 0% for the current item.
+				If Not Integer.TryParse(line, parsedValue) Then
+					itemName = Common.ReadStatusName(line)
+					doneSteps += 1
+					expectTotal = True
+					line = 0
+					itemTotal = 1
+				ElseIf expectTotal Then
+					expectTotal = False
+					itemTotal = Integer.Parse(line)
+					line = 0
+				End If
+				' A total of zero is raised to one so the division below cannot divide by zero.
+				If itemTotal = 0 Then
+					itemTotal = 1
+				End If
+                Me.bgwSendAll.ReportProgress(CInt(Math.Round(doneSteps / totalSteps * 100.0)), New KeyValuePair(Of Integer, String)(CInt(Math.Round(Integer.Parse(line) / itemTotal * 100.0)), itemName))
+				line = reader.ReadLine()
+			End While
+		Finally
+			If reader IsNot Nothing Then
+				DirectCast(reader, IDisposable).Dispose()
+			End If
+		End Try
+	End Sub
+
+	Private Sub bgwSendAll_ProgressChanged(ByVal sender As Object, ByVal e As ProgressChangedEventArgs)
+		Me.쬹쭴.pbTotal.Value = e.ProgressPercentage
+		' The member names from the string table must name the integer and string members of the
+		' KeyValuePair built in DoWork. CallByName resolves them at run time, so a mismatch fails
+		' only when the call runs.
+		Me.쬹쭴.pbCurrent.Value = CInt(CallByName(e.UserState, StringTable.Entries.KeyMemberName(), CallType.Get))
+		Me.쬹쭴.lblCurrent.Text = CStr(CallByName(e.UserState, StringTable.Entries.ValueMemberName(), CallType.Get))
+	End Sub
+
+	Private Sub bgwSendAll_RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
+		' This blocks the UI thread for half a second before the progress form is disposed.
+		Threading.Thread.Sleep(500)
+		Me.쬹쭴.Dispose()
+		Me.TopMost = False
+		Me.Enabled = True
+		' Only the last 1000 lines of the log file are loaded into the text box.
+		Me.txtLog.Text = CStr(Common.ReadLastLines(Common.Profile.LogPath, 1000))
+		Me.btnLogFilter_Click(sender, e)
+		Me.RefreshTasks(sender, e)
+	End Sub
+
+	Private Sub bgwSendSelected_DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs)
+		Dim ids As List(Of String) = New List(Of String)()
+		For Each id As Integer In Common.GetSelectedIds(CType(Me.dgvTasks, DataGridView), 0)
+			ids.Add(id.ToString())
+		Next
+		Dim arguments As String = String.Join(StringTable.Entries.IdSeparator(), ids)
+		' The selected ids go through a temporary file, and only its quoted path is passed on the
+		' command line.
+		Dim tempFile As String = Path.GetTempPath() & Path.GetRandomFileName()
+		File.WriteAllText(tempFile, arguments)
+		arguments = StringTable.Entries.Quote() & tempFile & StringTable.Entries.Quote()
+		If arguments.Length > 0 Then
+			Dim totalSteps As Integer = 1
+			Dim doneSteps As Integer = 0
+			Dim itemName As String = StringTable.Entries.EmptyText()
+			Dim itemTotal As Integer
+			Dim parsedValue As Integer = 0
+			Dim senderProcess As Process = New Process()
+			Dim startInfo As ProcessStartInfo = New ProcessStartInfo()
+			' Each of these arguments is appended only when the field is set. RunWorkerCompleted
+			' clears both fields, so they apply to one run only.
+			If Me.쬹쭂 IsNot Nothing Then
+				arguments = arguments & StringTable.Entries.FromArgument() & Me.쬹쭂
+			End If
+			If Me.쬹쮧 IsNot Nothing Then
+				arguments = arguments & StringTable.Entries.ToArgument() & Me.쬹쮧
+			End If
+			startInfo.FileName = (New Uri(Common.CodeBase)).LocalPath & StringTable.Entries.SenderExeName()
+			startInfo.Arguments = StringTable.Entries.ConfigArgument() & Common.Profile.ConfigPath & StringTable.Entries.IdsArgument() & arguments
+			startInfo.UseShellExecute = False
+			startInfo.RedirectStandardOutput = True
+			startInfo.CreateNoWindow = True
+			senderProcess.StartInfo = startInfo
+			senderProcess.Start()
+			Dim reader As StreamReader = senderProcess.StandardOutput
+			Try
+				Dim line As String
+				Dim expectTotal As Boolean = False
+				' Same stdout protocol as bgwSendAll_DoWork. A change to one loop has to be made
+				' in both.
+				totalSteps = Integer.Parse(reader.ReadLine()) + 4
+				line = reader.ReadLine()
+				While line IsNot Nothing
+					If Me.bgwSendSelected.CancellationPending Then
+						ConsoleCtrlEx(Nothing, True)
+						AttachConsole(senderProcess.Id)
+						Try
+							GenerateConsoleCtrlEvent(ConsoleCtrlEvent.CtrlC, 0)
+							senderProcess.WaitForExit()
+						Finally
+							쮠()
+						End Try
+						ConsoleCtrlEx(Nothing, False)
+						Exit Sub
+					End If
+					If Not Integer.TryParse(line, parsedValue) Then
+						itemName = Common.ReadStatusName(line)
+						doneSteps += 1
+						expectTotal = True
+						line = 0
+						itemTotal = 1
+					ElseIf expectTotal Then
+						expectTotal = False
+						itemTotal = Integer.Parse(line)
+						line = 0
+					End If
+					If itemTotal = 0 Then
+						itemTotal = 1
+					End If
+                    Me.bgwSendSelected.ReportProgress(CInt(Math.Round(doneSteps / totalSteps * 100.0)), New KeyValuePair(Of Integer, String)(CInt(Math.Round(Integer.Parse(line) / itemTotal * 100.0)), itemName))
+					line = reader.ReadLine()
+				End While
+			Finally
+				If reader IsNot Nothing Then
+					DirectCast(reader, IDisposable).Dispose()
+				End If
+			End Try
+		End If
+	End Sub
+
+	Private Sub bgwSendSelected_ProgressChanged(ByVal sender As Object, ByVal e As ProgressChangedEventArgs)
+		Me.쬹쭴.pbTotal.Value = e.ProgressPercentage
+		Me.쬹쭴.pbCurrent.Value = CInt(CallByName(e.UserState, StringTable.Entries.KeyMemberName(), CallType.Get))
+		Me.쬹쭴.lblCurrent.Text = CStr(CallByName(e.UserState, StringTable.Entries.ValueMemberName(), CallType.Get))
+	End Sub
+
+	Private Sub bgwSendSelected_RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
+		Threading.Thread.Sleep(500)
+		Me.쬹쭴.Dispose()
+		Me.TopMost = False
+		Me.Enabled = True
+		Me.txtLog.Text = CStr(Common.ReadLastLines(Common.Profile.LogPath, 1000))
+		Me.btnLogFilter_Click(sender, e)
+		Me.RefreshTasks(sender, e)
+        쬹쭂 = Nothing
+        쬹쮧 = Nothing
+    End Sub
+
+	Private Sub HideProgress(ByVal sender As Object, ByVal e As EventArgs)
+		Me.쬹쭴.Dispose()
+		Me.TopMost = False
+		Me.Enabled = True
+	End Sub
+
+	Private Sub btnOptions_Click(ByVal sender As Object, ByVal e As EventArgs)
+        My.Forms.OptionsForm.ShowDialog()
+	End Sub
+
+	Private Sub SetMode_Click(ByVal sender As Object, ByVal e As EventArgs)
+		Me.쬹쮘 = StringTable.Entries.ModeValue()
+	End Sub
+
+	Private Sub lnkWebsite_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs)
+		Process.Start(StringTable.Entries.WebsiteUrl())
+	End Sub
+
+	Private Sub btnHelp_Click(ByVal sender As Object, ByVal e As EventArgs)
+		Process.Start(StringTable.Entries.HelpUrl())
+	End Sub
+
+	Private Sub dgvTasks_DataBindingComplete(ByVal sender As Object, ByVal e As DataGridViewBindingCompleteEventArgs)
+		Me.dgvTasks.Columns(2).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgvTasks.Columns(3).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgvTasks.Columns(17).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgvTasks.Columns(18).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgvTasks.Columns(19).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgvTasks.Columns(11).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+		Dim lastRow As Integer = Me.dgvTasks.Rows.Count - 1
+		Dim i As Integer = 0
+		Dim j As Integer
+		While i <= lastRow
+			' Only columns 17 to 19 are colored, and values other than the yes and no texts keep
+			' the default style.
+			j = 17
+			While j <= 19
+				If Me.dgvTasks.Rows(i).Cells(j).Value = StringTable.Entries.YesText() Then
+					Me.dgvTasks.Rows(i).Cells(j).Style.BackColor = Color.FromArgb(223, 242, 191)
+					Me.dgvTasks.Rows(i).Cells(j).Style.ForeColor = Color.FromArgb(79, 138, 16)
+				End If
+				If Me.dgvTasks.Rows(i).Cells(j).Value = StringTable.Entries.NoText() Then
+					Me.dgvTasks.Rows(i).Cells(j).Style.BackColor = Color.FromArgb(194, 194, 194)
+					Me.dgvTasks.Rows(i).Cells(j).Style.ForeColor = Color.FromArgb(100, 100, 100)
+				End If
+				j += 1
+			End While
+			i += 1
+		End While
+	End Sub
+
+	''' <summary>
+	''' Every date change runs the search again.
+	''' </summary>
+	Private Sub dtpLog_ValueChanged(ByVal sender As Object, ByVal e As EventArgs)
+		Me.btnLogFilter_Click(sender, e)
+	End Sub
+
+	Private Sub txtLog_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+		' Moving the caret to the end keeps the newest log lines in view.
+		Me.txtLog.SelectionStart = Me.txtLog.Text.Length
+		Me.txtLog.ScrollToCaret()
+		Me.txtLog.Refresh()
+	End Sub
+
+	Private Sub dgvTasks_CellContentClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+		If e.RowIndex <> -1 Then
+			' A row with an empty column 5 only commits the edit, with no confirmation.
+			If Me.dgvTasks.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() = StringTable.Entries.EmptyText() Then
+				Me.dgvTasks.EndEdit()
+			Else
+				Dim cellText As String = Me.dgvTasks.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue.ToString()
+				' Only the check box in column 10 switches a task. EditedFormattedValue holds the
+				' new, uncommitted state.
+				If e.ColumnIndex <> 10 Then
+					Return
+				End If
+				' True means the user is switching the task on. If they decline, the cell is set
+				' back to its previous state.
+				If CBool(cellText) Then
+					If MessageBox.Show(StringTable.Entries.ActivateQuestion() & Me.dgvTasks.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() & StringTable.Entries.QuestionEnd(), StringTable.Entries.ConfirmTitle(), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+						' Tasks are identified by the value in column 1.
+						Common.Tasks.Activate(CInt(Me.dgvTasks.Rows(e.RowIndex).Cells(1).EditedFormattedValue.ToString()))
+					Else
+						Me.dgvTasks.EndEdit()
+						Me.dgvTasks.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = False
+					End If
+				ElseIf MessageBox.Show(StringTable.Entries.DeactivateQuestion() & Me.dgvTasks.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() & StringTable.Entries.QuestionEnd(), StringTable.Entries.ConfirmTitle(), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+					Common.Tasks.Deactivate(CInt(Me.dgvTasks.Rows(e.RowIndex).Cells(1).EditedFormattedValue.ToString()))
+				Else
+					Me.dgvTasks.EndEdit()
+					Me.dgvTasks.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = True
+				End If
+			End If
+		End If
+	End Sub
+
+    Private Declare Function GenerateConsoleCtrlEvent Lib "kernel32.dll" (ByVal dwCtrlEvent As ConsoleCtrlEvent, ByVal dwProcessGroupId As Integer) As Boolean
+    Private Declare Function AttachConsole Lib "kernel32.dll" (ByVal dwProcessId As Integer) As Boolean
+    ''' <summary>
+    ''' Passing Nothing with True makes this process ignore Ctrl+C, and passing False restores
+    ''' normal handling.
+    ''' </summary>
+    Private Declare Function ConsoleCtrlEx Lib "kernel32.dll" Alias "SetConsoleCtrlHandler" (ByVal HandlerRoutine As ConsoleCtrlDelegate, ByVal Add As Boolean) As Boolean
+
+End Class
+End Namespace
