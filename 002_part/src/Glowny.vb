@@ -6,34 +6,38 @@ Imports InsERT
 
 Module Glowny
 
-    Public Config As New 챒(Of String, String)
+    Public Config As New KolejkaSlownikow(Of String, String)
     Public Variables As Dictionary(Of String, String)
-    Public Encoder As New 쯢
+    Public Encoder As New Crypto
     Public Session As New 찐
     Public License As New 쯾
     Public DemoMode As Boolean = False
-    Public Documents As New 챓
+    Public Documents As New SelectDocument
     Public ComputerName As String = Environment.MachineName
     Public ExtraArgument As String = a.l.찾()
     Public EmailOverride As String = a.l.찾()
     Public ListProvided As Boolean = False
-    Public GtApp As GT = CType(Activator.CreateInstance(Marshal.GetTypeFromCLSID(New Guid(a.l.챝챚()))), GT)
+    Public GtApp As Object = Nothing
     Public oGT As Reflection.Assembly
     Public GTObj As Object
     Public Addins As Dodatki
+    ' Set only where the ERP is reached through Navireo; Connect then logs in with it.
+    Public NavireoParameter As String = Nothing
+    ' FTP uploads of one run share this connection group.
+    Public ConnectionGroup As String = Nothing
 
     ''' <summary>
     ''' The process exits with code 0 here, the same as a normal end.
     ''' </summary>
     Public Sub OnUnhandledException(ByVal sender As Object, ByVal e As UnhandledExceptionEventArgs)
         Dim ex As Exception = CType(e.ExceptionObject, Exception)
-        찌.찰(ex.Message, ex.StackTrace)
+        GtHelper.NotifyKlerk(ex.Message, ex.StackTrace)
         Environment.Exit(0)
     End Sub
 
     Public Sub OnCancelKeyPress(ByVal sender As Object, ByVal e As ConsoleCancelEventArgs)
         Log(a.l.챝찚())
-        찌.쯵()
+        GtHelper.Disconnect()
         Session.찰()
         Log(a.l.챝찍())
         Environment.Exit(0)
@@ -68,27 +72,27 @@ Module Glowny
         Else
             If args.Length >= 2
                 If args(0) = a.l.챝쯲 AndAlso args(1).Length > 0
-                    Console.WriteLine(Encoder.쯵(args(1)))
-                    ' Returning here skips the 찌.쯵() call at the end of Main.
+                    Console.WriteLine(Encoder.Encrypt(args(1)))
+                    ' Returning here skips the GtHelper.Disconnect() call at the end of Main.
                     Return
                 Else
                     Try
                         ' The run goes on only when Session.찰 accepts the second argument. Any
-                        ' other first argument does nothing but reach 찌.쯵().
+                        ' other first argument does nothing but reach GtHelper.Disconnect().
                         If args(0) = a.l.챝쯭 AndAlso CBool(Session.찰(args(1).ToString()))
                             Session.챙()
                             Log(a.l.챝쯱 & Session.찔)
-                            Variables = 찌.찖()
-                            Dim wersja As String = 찌.챙()
+                            Variables = GtHelper.GetCompanyData()
+                            Dim wersja As String = GtHelper.LoadXmlSettings()
                             ' Only the part before the first dot is compared, so "10.5" gives 10
                             ' and logs a warning but continues. A non-numeric part throws, and the
                             ' catch below handles it.
                             If wersja <> a.l.찾 AndAlso CInt(wersja.Split("."c)(0)) < 11 Then
                                 Log(a.l.챝찺)
                             End If
-                            If 찌.찰() = False
+                            If GtHelper.Connect() = False
                                 Log(a.l.챝찋)
-                                찌.쯵()
+                                GtHelper.Disconnect()
                                 Exit Sub
                             End If
                             If args.Length >= 3
@@ -96,25 +100,25 @@ Module Glowny
                                 ' does not contain the a.l.쯵() text. Otherwise the argument itself
                                 ' is the list.
                                 If args(2).Contains(a.l.쯵()) = False AndAlso File.Exists(args(2).ToString()) = True
-                                    tabela = Documents.찰(File.ReadAllText(args(2).ToString()))
+                                    tabela = Documents.SearchDocuments(File.ReadAllText(args(2).ToString()))
                                 Else
-                                    tabela = Documents.찰(args(2).ToString())
+                                    tabela = Documents.SearchDocuments(args(2).ToString())
                                 End If
                                 ListProvided = True
                             Else
-                                tabela = Documents.찰()
+                                tabela = Documents.GetDocuments()
                             End If
 
                             ' Related documents are merged in only when the selection is
                             ' non-empty, so the order above applies only to the merged table.
-                            If CBool(Config.쯵(a.l.챝챗)) AndAlso tabela.Rows.Count > 0
-                                Dim powiazane As DataTable = Documents.쯵(tabela)
+                            If CBool(Config.Item(a.l.챝챗)) AndAlso tabela.Rows.Count > 0
+                                Dim powiazane As DataTable = Documents.GetRelatedDocuments(tabela)
                                 tabela.Merge(powiazane)
                                 ' Rows are ordered by the position of their a.l.챖 value in this
                                 ' array. For example, 62 (index 4) sorts after 2 (index 3). Values
                                 ' not in the array get -1 and sort before every listed value.
                                 Dim kolejnosc As Integer() = {6, 14, 67, 2, 62, 21, 4, 16, 11}
-                                tabela = 찖.찰(tabela, Function(x As DataRow, y As DataRow) Array.IndexOf(kolejnosc, x(a.l.챖)).CompareTo(Array.IndexOf(kolejnosc, y(a.l.챖)))).ToTable()
+                                tabela = SortowanieTabel.Sort(tabela, Function(x As DataRow, y As DataRow) Array.IndexOf(kolejnosc, x(a.l.챖)).CompareTo(Array.IndexOf(kolejnosc, y(a.l.챖)))).ToTable()
                             End If
                             ' Only exactly four arguments set ExtraArgument. With five, only
                             ' EmailOverride is taken from the arguments.
@@ -125,16 +129,16 @@ Module Glowny
                                 EmailOverride = args(4)
                             End If
                             Dim wlaczone As Integer = 0
-                            If CBool(Config.쯵(a.l.챙챕))
+                            If CBool(Config.Item(a.l.챙챕))
                                 wlaczone += 1
                             End If
-                            If CBool(Config.쯵(a.l.챙챍))
+                            If CBool(Config.Item(a.l.챙챍))
                                 wlaczone += 1
                             End If
-                            If CBool(Config.쯵(a.l.챙찓))
+                            If CBool(Config.Item(a.l.챙찓))
                                 wlaczone += 1
                             End If
-                            If CBool(Config.쯵(a.l.챝쯷))
+                            If CBool(Config.Item(a.l.챝쯷))
                                 wlaczone += 1
                             End If
                             ' Console output is bare numbers, a total followed by a running
@@ -142,63 +146,63 @@ Module Glowny
                             Console.WriteLine(wlaczone)
                             ' Demo mode and this setting skip saving, copying and the web call,
                             ' but not the e-mail stage.
-                            If CBool(Config.쯵(a.l.챝찱)) Or DemoMode
+                            If CBool(Config.Item(a.l.챝찱)) Or DemoMode
                                 Log(a.l.챝쯯)
                             End If
                             ' When no action is enabled, the preparation through Session.쯵 and
-                            ' Documents.찰(tabela) is skipped as well.
-                            If Not CBool(Config.쯵(a.l.챙챕)) And Not CBool(Config.쯵(a.l.챙챍)) And Not CBool(Config.쯵(a.l.챙찓)) And Not CBool(Config.쯵(a.l.챝쯷))
+                            ' Documents.GenerateFiles(tabela) is skipped as well.
+                            If Not CBool(Config.Item(a.l.챙챕)) And Not CBool(Config.Item(a.l.챙챍)) And Not CBool(Config.Item(a.l.챙찓)) And Not CBool(Config.Item(a.l.챝쯷))
                                 Log(a.l.챝찮)
                             Else
                                 Log(a.l.챝쯰)
                                 Session.쯵()
                                 Log(a.l.챝쯦 & tabela.Rows.Count & a.l.챝챇)
                                 Console.WriteLine(a.l.챝챃)
-                                찬.찰()
-                                Documents.찰(tabela)
+                                PGrant.ExecuteMaintenance()
+                                Documents.GenerateFiles(tabela)
                             End If
 
-                            If CBool(Config.쯵(a.l.챙챕))
-                                Log(a.l.챝챋 & Config.쯵(a.l.챝찥))
+                            If CBool(Config.Item(a.l.챙챕))
+                                Log(a.l.챝챋 & Config.Item(a.l.챝찥))
                                 챂.찰(a.l.챝찞)
                                 Console.WriteLine(a.l.챝쯤)
-                                If Config.쯵(a.l.챝찥) = a.l.챝챎
+                                If Config.Item(a.l.챝찥) = a.l.챝챎
                                     SendIndividually(tabela)
                                 End If
 
-                                If Config.쯵(a.l.챝찥) = a.l.챝찴
+                                If Config.Item(a.l.챝찥) = a.l.챝찴
                                     SendGrouped(tabela)
                                 End If
 
                                 챂.찰()
                             End If
-                            If CBool(Config.쯵(a.l.챙챍)) And Not DemoMode And Not CBool(Config.쯵(a.l.챝찱))
-                                Log(a.l.챝쯺 & Config.쯵(a.l.챝찳) & a.l.찟)
+                            If CBool(Config.Item(a.l.챙챍)) And Not DemoMode And Not CBool(Config.Item(a.l.챝찱))
+                                Log(a.l.챝쯺 & Config.Item(a.l.챝찳) & a.l.찟)
                                 챂.찰(a.l.챝챡)
                                 Console.WriteLine(a.l.챝찊())
-                                Console.WriteLine(Documents.쯺.Count)
+                                Console.WriteLine(Documents.UnsentFilePaths.Count)
                                 Dim licznik As Integer = 1
                                 Dim zaznaczone As New List(Of Integer)
                                 ' A failure on one document is logged and the loop goes on. Only
                                 ' documents that were saved are added to zaznaczone, so the
                                 ' exported list covers just those.
-                                For Each pozycja As KeyValuePair(Of String, String) In Documents.쯺
-                                    Dim wiersz As DataRow = Documents.찰(tabela, CInt(pozycja.Key))
+                                For Each pozycja As KeyValuePair(Of String, String) In Documents.UnsentFilePaths
+                                    Dim wiersz As DataRow = Documents.FindRow(tabela, CInt(pozycja.Key))
 
                                     Dim sciezka_plikow As String = a.l.찾
-                                    If Config.쯵(a.l.챝찻).Trim().Length > 0
-                                        sciezka_plikow = 찌.찰(Config.쯵(a.l.챝찻).Trim(), wiersz, True)
+                                    If Config.Item(a.l.챝찻).Trim().Length > 0
+                                        sciezka_plikow = GtHelper.FillTemplate(Config.Item(a.l.챝찻).Trim(), wiersz, True)
                                     End If
                                     Try
-                                        찌.챝(pozycja.Value, sciezka_plikow)
-                                        Documents.찰(CInt(pozycja.Key), a.l.챝찃)
-                                        쯣.찰(wiersz, {a.l.쯵찦, a.l.찾}, (a.l.챝찃), Config.쯵(a.l.챝찳))
-                                        챂.찳.Add(찫.찰(a.l.챝찿, wiersz, Nothing))
+                                        GtHelper.UploadFtp(pozycja.Value, sciezka_plikow)
+                                        Documents.ClearLock(CInt(pozycja.Key), a.l.챝찃)
+                                        Helpers.JobHelper.LogJob(wiersz, {a.l.쯵찦, a.l.찾}, (a.l.챝찃), Config.Item(a.l.챝찳))
+                                        챂.찳.Add(Szablon.Wypelnij(a.l.챝찿, wiersz, Nothing))
                                         zaznaczone.Add(wiersz(a.l.찈))
                                     Catch ex As Exception
                                         Log(a.l.챝챛 & pozycja.Value & a.l.쯵찻 & ex.Message)
-                                        쯣.찰(wiersz, {a.l.쯵챂, a.l.찾}, (a.l.챝찃), (a.l.찾))
-                                        챂.찳.Add(찫.찰(a.l.챝찑, wiersz, Nothing))
+                                        Helpers.JobHelper.LogJob(wiersz, {a.l.쯵챂, a.l.찾}, (a.l.챝찃), (a.l.찾))
+                                        챂.찳.Add(Szablon.Wypelnij(a.l.챝찑, wiersz, Nothing))
 
                                     End Try
                                     Console.WriteLine(licznik)
@@ -206,8 +210,8 @@ Module Glowny
                                     licznik += 1
                                 Next
                                 챂.찰()
-                                If CBool(Config.쯵(a.l.챝쯫))
-                                    Dim metoda As String = Config.쯵(a.l.챝책)
+                                If CBool(Config.Item(a.l.챝쯫))
+                                    Dim metoda As String = Config.Item(a.l.챝책)
                                     Dim sciezka_listy As String = (Session.찟 & a.l.챙찐 & Session.찔 & a.l.챝쯹 & DateTime.Now.ToString(a.l.챝찒) & a.l.찞 & metoda.ToLower())
                                     Log(a.l.챝쯳 & metoda)
                                     Select Case metoda
@@ -215,28 +219,28 @@ Module Glowny
                                             ' The exported file is passed on only when the
                                             ' exporter reports success. Any method name not
                                             ' matched above falls to 채.찰.
-                                            If 쯿.찰(sciezka_listy, zaznaczone) Then
-                                                찌.챝(sciezka_listy, a.l.찾)
+                                            If Eksport_XML.xml_t(sciezka_listy, zaznaczone) Then
+                                                GtHelper.UploadFtp(sciezka_listy, a.l.찾)
                                             End If
                                         Case (a.l.챝찄)
-                                            If 찉.찰(sciezka_listy, zaznaczone) Then
-                                                찌.챝(sciezka_listy, a.l.찾)
+                                            If OrderXmlExporter.ExportOrders(sciezka_listy, zaznaczone) Then
+                                                GtHelper.UploadFtp(sciezka_listy, a.l.찾)
                                             End If
                                         Case Else
-                                            If 채.찰(sciezka_listy, zaznaczone) Then
-                                                찌.챝(sciezka_listy, a.l.찾)
+                                            If Eksport_CSV.CSV_Tabele_towar(sciezka_listy, zaznaczone) Then
+                                                GtHelper.UploadFtp(sciezka_listy, a.l.찾)
                                             End If
                                     End Select
                                 End If
                             End If
-                            If CBool(Config.쯵(a.l.챙찓)) And Not DemoMode And Not CBool(Config.쯵(a.l.챝찱))
+                            If CBool(Config.Item(a.l.챙찓)) And Not DemoMode And Not CBool(Config.Item(a.l.챝찱))
 
-                                Log(a.l.챝챐 & Config.쯵(a.l.챝찝))
+                                Log(a.l.챝챐 & Config.Item(a.l.챝찝))
                                 챂.찰(a.l.챝찠)
                                 Console.WriteLine(a.l.챝찹)
-                                Console.WriteLine(Documents.찴.Count)
+                                Console.WriteLine(Documents.UnsentFileNames.Count)
                                 Dim licznik As Integer = 1
-                                Dim sciezka As String = Config.쯵(a.l.챝찝)
+                                Dim sciezka As String = Config.Item(a.l.챝찝)
                                 Dim match As Match = Regex.Match(sciezka, a.l.챝착, RegexOptions.IgnoreCase)
 
                                 Try
@@ -245,16 +249,16 @@ Module Glowny
                                         ' fail, the rewritten path is still used for the copies
                                         ' below.
                                         sciezka = a.l.챝챔 & match.Groups(a.l.챝찔).Value
-                                        찼.쯵(sciezka, True)
-                                        찼.찰(sciezka, match.Groups(a.l.챝챁).Value, match.Groups(a.l.챝찟).Value)
+                                        NetworkShare.DisconnectRemote(sciezka, True)
+                                        NetworkShare.ConnectToRemote(sciezka, match.Groups(a.l.챝챁).Value, match.Groups(a.l.챝찟).Value)
                                     End If
 
                                 Catch ex As Exception
                                     Log(a.l.챝찗 & ex.Message)
                                 End Try
-                                For Each pozycja As KeyValuePair(Of String, String) In Documents.찴
-                                    Dim wiersz As DataRow = Documents.찰(tabela, CInt(pozycja.Key))
-                                    Dim katalog As String = 찌.찰(sciezka, wiersz, True)
+                                For Each pozycja As KeyValuePair(Of String, String) In Documents.UnsentFileNames
+                                    Dim wiersz As DataRow = Documents.FindRow(tabela, CInt(pozycja.Key))
+                                    Dim katalog As String = GtHelper.FillTemplate(sciezka, wiersz, True)
                                     Try
 
                                         If Not Directory.Exists(katalog) Then
@@ -263,13 +267,13 @@ Module Glowny
                                         ' The copy overwrites an existing file of the same name in
                                         ' the target folder.
                                         FileIO.FileSystem.CopyFile(Session.찟 & a.l.챙찐 & Session.찔 & a.l.챙찐 & pozycja.Value, katalog & a.l.챙찐 & pozycja.Value, True)
-                                        Documents.찰(CInt(pozycja.Key), a.l.챝챀)
-                                        쯣.찰(wiersz, {a.l.쯵찦, a.l.찾}, (a.l.챝찢), (katalog & a.l.챙찐 & pozycja.Value))
-                                        챂.찳.Add(찫.찰(a.l.챝찿, wiersz, Nothing))
+                                        Documents.ClearLock(CInt(pozycja.Key), a.l.챝챀)
+                                        Helpers.JobHelper.LogJob(wiersz, {a.l.쯵찦, a.l.찾}, (a.l.챝찢), (katalog & a.l.챙찐 & pozycja.Value))
+                                        챂.찳.Add(Szablon.Wypelnij(a.l.챝찿, wiersz, Nothing))
                                     Catch ex As Exception
                                         Log(a.l.챝쯮 & pozycja.Value & a.l.쯵찻 & ex.Message)
-                                        쯣.찰(wiersz, {a.l.쯵챂, a.l.찾}, (a.l.챝찢), (a.l.찾))
-                                        챂.찳.Add(찫.찰(a.l.챝찀, wiersz, Nothing))
+                                        Helpers.JobHelper.LogJob(wiersz, {a.l.쯵챂, a.l.찾}, (a.l.챝찢), (a.l.찾))
+                                        챂.찳.Add(Szablon.Wypelnij(a.l.챝찀, wiersz, Nothing))
                                     End Try
                                     Console.WriteLine(licznik)
 
@@ -278,23 +282,23 @@ Module Glowny
                                 ' The same path used before the loop is passed to 찼.쯵 again once
                                 ' copying ends.
                                 If match.Length > 0 Then
-                                    찼.쯵(sciezka, True)
+                                    NetworkShare.DisconnectRemote(sciezka, True)
                                 End If
                                 챂.찰()
 
                             End If
 
 
-                            If CBool(Config.쯵(a.l.챝쯷)) And Not DemoMode And Not CBool(Config.쯵(a.l.챝찱))
-                                Log(a.l.챝찜 & Config.쯵(a.l.챝챊))
+                            If CBool(Config.Item(a.l.챝쯷)) And Not DemoMode And Not CBool(Config.Item(a.l.챝찱))
+                                Log(a.l.챝찜 & Config.Item(a.l.챝챊))
 
                                 Console.WriteLine(a.l.챝쯴)
                                 ' An address without one of these two prefixes is opened through
                                 ' the shell instead of being requested.
-                                If Config.쯵(a.l.챝챊).StartsWith(a.l.챝쯽) Or Config.쯵(a.l.챝챊).StartsWith(a.l.챝챠)
+                                If Config.Item(a.l.챝챊).StartsWith(a.l.챝쯽) Or Config.Item(a.l.챝챊).StartsWith(a.l.챝챠)
                                     Dim sciezka_jso As String = a.l.찾
-                                    If CBool(Config.쯵(a.l.챝챞))
-                                        Dim metoda As String = Config.쯵(a.l.챝찡)
+                                    If CBool(Config.Item(a.l.챝챞))
+                                        Dim metoda As String = Config.Item(a.l.챝찡)
                                         sciezka_jso = (Session.찟 & a.l.챙찐 & Session.찔 & a.l.챝챌 & DateTime.Now.ToString(a.l.챝찒) & a.l.찞 & metoda.ToLower())
 
                                         Log(a.l.챝쯬 & metoda)
@@ -306,14 +310,14 @@ Module Glowny
                                         Next
                                         Select Case metoda
                                             Case (a.l.챝챟)
-                                                쯿.찰(sciezka_jso, identyfikatory)
+                                                Eksport_XML.xml_t(sciezka_jso, identyfikatory)
                                             Case (a.l.챝찄)
-                                                찉.찰(sciezka_jso, identyfikatory)
+                                                OrderXmlExporter.ExportOrders(sciezka_jso, identyfikatory)
                                             Case Else
-                                                채.찰(sciezka_jso, identyfikatory)
+                                                Eksport_CSV.CSV_Tabele_towar(sciezka_jso, identyfikatory)
                                         End Select
                                     End If
-                                    Dim zadanie As WebRequest = WebRequest.Create(Config.쯵(a.l.챝챊()))
+                                    Dim zadanie As WebRequest = WebRequest.Create(Config.Item(a.l.챝챊()))
 
                                     ' A body is sent only when the export file exists. Otherwise
                                     ' the request goes out with WebRequest's default method and no
@@ -337,7 +341,7 @@ Module Glowny
                                     Log(a.l.챝쯼 & odpowiedz.StatusDescription)
                                     odpowiedz.Close()
                                 Else
-                                    Diagnostics.Process.Start(Config.쯵(a.l.챝챊))
+                                    Diagnostics.Process.Start(Config.Item(a.l.챝챊))
                                 End If
 
                             End If
@@ -366,7 +370,7 @@ Module Glowny
                 End If
 
             End If
-            찌.쯵()
+            GtHelper.Disconnect()
         End If
     End Sub
 
@@ -395,27 +399,27 @@ Module Glowny
                     adresat = IIf(IsDBNull(wiersz(a.l.챝찶)), a.l.찾, wiersz(a.l.챝찶).ToString())
                 End If
                 If IsDBNull(wiersz(a.l.챝쯥))
-                    If Not (CBool(Config.쯵(a.l.챙찙)) AndAlso Not (wiersz(a.l.채챝) = True))
-                        temat = 찫.찰(Config.쯵(a.l.채채 & CallByName(찌.쯵(CStr(wiersz(a.l.챖)), a.l.찾), a.l.채찖, CallType.Get)), wiersz, Variables)
-                        tresc = 찫.쯵(CallByName(찌.쯵(CStr(wiersz(a.l.챖)), a.l.찾), a.l.채찖, CallType.Get) & a.l.채쯿, wiersz, Variables)
+                    If Not (CBool(Config.Item(a.l.챙찙)) AndAlso Not (wiersz(a.l.채챝) = True))
+                        temat = Szablon.Wypelnij(Config.Item(a.l.채채 & CallByName(GtHelper.TranslateCode(CStr(wiersz(a.l.챖)), a.l.찾), a.l.채찖, CallType.Get)), wiersz, Variables)
+                        tresc = Szablon.WypelnijZPliku(CallByName(GtHelper.TranslateCode(CStr(wiersz(a.l.챖)), a.l.찾), a.l.채찖, CallType.Get) & a.l.채쯿, wiersz, Variables)
                         ' A row without an attachment is logged and skipped without being marked
                         ' processed, so it can still be bundled later as a partner.
-                        If Documents.챎.ContainsKey(wiersz(a.l.찈)) = False
+                        If Documents.FilePaths.ContainsKey(wiersz(a.l.찈)) = False
                             Log(a.l.채찶 & wiersz(a.l.찅) & a.l.채쯾)
                         Else
 
-                            zalaczniki.Add(Documents.챎(wiersz(a.l.찈)))
+                            zalaczniki.Add(Documents.FilePaths(wiersz(a.l.찈)))
                             sciezki.Add(wiersz(a.l.찅))
                             idlaczad.Add(wiersz(a.l.찈))
-                            If CBool(Config.쯵(a.l.챝챗))
+                            If CBool(Config.Item(a.l.챝챗))
                                 For Each inny As DataRow In tabela.Rows()
                                     If Not przetworzone.Contains(inny(a.l.찈))
                                         ' Bundling follows links one level in both directions:
                                         ' this row's 챝쯢 pointing at the other row, or the other
                                         ' row's 챝쯢 pointing at this row. Only partners that have
                                         ' an attachment are taken.
-                                        If Not IsDBNull(wiersz(a.l.챝쯢)) AndAlso inny(a.l.찈) = wiersz(a.l.챝쯢) AndAlso Documents.챎.ContainsKey(inny(a.l.찈))
-                                            zalaczniki.Add(Documents.챎(inny(a.l.찈)))
+                                        If Not IsDBNull(wiersz(a.l.챝쯢)) AndAlso inny(a.l.찈) = wiersz(a.l.챝쯢) AndAlso Documents.FilePaths.ContainsKey(inny(a.l.찈))
+                                            zalaczniki.Add(Documents.FilePaths(inny(a.l.찈)))
                                             przetworzone.Add(inny(a.l.찈))
                                             idlaczad.Add(inny(a.l.찈))
                                             sciezki.Add(inny(a.l.찅))
@@ -424,8 +428,8 @@ Module Glowny
                                             ' of mails.
                                             licznik += 1
                                         End If
-                                        If Not IsDBNull(inny(a.l.챝쯢)) AndAlso inny(a.l.챝쯢) = wiersz(a.l.찈) AndAlso Documents.챎.ContainsKey(inny(a.l.찈))
-                                            zalaczniki.Add(Documents.챎(inny(a.l.찈)))
+                                        If Not IsDBNull(inny(a.l.챝쯢)) AndAlso inny(a.l.챝쯢) = wiersz(a.l.찈) AndAlso Documents.FilePaths.ContainsKey(inny(a.l.찈))
+                                            zalaczniki.Add(Documents.FilePaths(inny(a.l.찈)))
                                             przetworzone.Add(inny(a.l.찈))
 
                                             idlaczad.Add(inny(a.l.찈))
@@ -437,25 +441,25 @@ Module Glowny
 
                             End If
 
-                            If CBool(Config.쯵(a.l.채찼))
-                                Dim rodzaj As String = Config.쯵(a.l.채찬)
+                            If CBool(Config.Item(a.l.채찼))
+                                Dim rodzaj As String = Config.Item(a.l.채찬)
 
-                                Dim sciezka_jso As String = Session.찟 & a.l.챙찐 & Session.찔 & a.l.챙찐 & 찌.찰(a.l.채찦 & rodzaj.ToLower, wiersz, False)
+                                Dim sciezka_jso As String = Session.찟 & a.l.챙찐 & Session.찔 & a.l.챙찐 & GtHelper.FillTemplate(a.l.채찦 & rodzaj.ToLower, wiersz, False)
 
 
                                 Select Case rodzaj
                                     Case (a.l.챝챟)
-                                        If 쯿.찰(sciezka_jso, idlaczad) Then zalaczniki.Add(sciezka_jso)
+                                        If Eksport_XML.xml_t(sciezka_jso, idlaczad) Then zalaczniki.Add(sciezka_jso)
                                     Case (a.l.챝찄)
-                                        If 찉.찰(sciezka_jso, idlaczad) Then zalaczniki.Add(sciezka_jso)
+                                        If OrderXmlExporter.ExportOrders(sciezka_jso, idlaczad) Then zalaczniki.Add(sciezka_jso)
                                     Case Else
-                                        If 채.찰(sciezka_jso, idlaczad) Then zalaczniki.Add(sciezka_jso)
+                                        If Eksport_CSV.CSV_Tabele_towar(sciezka_jso, idlaczad) Then zalaczniki.Add(sciezka_jso)
                                 End Select
 
                             End If
                             ' Every file in Session.챔 is attached to every mail. The folder is not
                             ' emptied here.
-                            If CBool(Config.쯵(a.l.채쯢)) AndAlso Directory.Exists(Session.챔) Then
+                            If CBool(Config.Item(a.l.채쯢)) AndAlso Directory.Exists(Session.챔) Then
                                 For Each plik As String In Directory.GetFiles(Session.챔)
                                     If File.Exists(plik) Then
                                         zalaczniki.Add(plik)
@@ -473,19 +477,19 @@ Module Glowny
                                 If wynik(0) = a.l.쯵찦
                                     status = (a.l.채챂)
                                     For Each id As Integer In idlaczad
-                                        Documents.찰(id, a.l.채창)
+                                        Documents.ClearLock(id, a.l.채창)
                                     Next
                                 Else
                                     status = a.l.채찧
                                 End If
-                                챂.찳.Add(찫.찰(a.l.채쯥 & wynik(0).ToLower() & a.l.채쯣 & status & a.l.채찌, wiersz, tablicazmieniona))
+                                챂.찳.Add(Szablon.Wypelnij(a.l.채쯥 & wynik(0).ToLower() & a.l.채쯣 & status & a.l.채찌, wiersz, tablicazmieniona))
                                 ' The path column is overwritten with all bundled paths before the
                                 ' record is written.
                                 wiersz(a.l.찅) = (String.Join(a.l.쯵, sciezki))
 
-                                쯣.찰(wiersz, wynik, (a.l.챝찶), adresat.ToString())
+                                Helpers.JobHelper.LogJob(wiersz, wynik, (a.l.챝찶), adresat.ToString())
                             Else
-                                챂.찳.Add(찫.찰(a.l.채찐, wiersz, tablicazmieniona))
+                                챂.찳.Add(Szablon.Wypelnij(a.l.채찐, wiersz, tablicazmieniona))
                                 Log(a.l.채챒 & nazwa.ToString())
                             End If
                             ' The row is marked processed even when it had no recipient, so it is
@@ -499,15 +503,15 @@ Module Glowny
                                 ' after the increment. With a limit of 5, the method returns right
                                 ' after the fifth attempt. A limit of 0 never matches. A limit
                                 ' that does not parse silently skips both the limit and the pause.
-                                If CBool(Config.쯵(a.l.채찫)) AndAlso wyslane = CDbl(Config.쯵(a.l.채찉))
+                                If CBool(Config.Item(a.l.채찫)) AndAlso wyslane = CDbl(Config.Item(a.l.채찉))
                                     Log(a.l.채찆)
                                     Return
                                 End If
-                                If CBool(Config.쯵(a.l.채찱))
+                                If CBool(Config.Item(a.l.채찱))
                                     ' The setting is in seconds, for example 3 gives 3000 ms. A
                                     ' value above 2147483 overflows CInt times 1000, and the pause
                                     ' is then skipped by the empty catch.
-                                    Threading.Thread.Sleep(CInt(Config.쯵(a.l.채쯶)) * 1000)
+                                    Threading.Thread.Sleep(CInt(Config.Item(a.l.채쯶)) * 1000)
                                 End If
                             Catch ex As Exception
                             End Try
@@ -557,40 +561,40 @@ Module Glowny
             End If
             For Each wiersz As DataRow In tabela.Rows
                 If IsDBNull(wiersz(a.l.챝쯥))
-                    If Not (CBool(Config.쯵(a.l.챙찙)) AndAlso Not (wiersz(a.l.채챝) = True))
+                    If Not (CBool(Config.Item(a.l.챙찙)) AndAlso Not (wiersz(a.l.채챝) = True))
                         ' The attachment check comes before the group test at 485. A row without
                         ' an attachment is therefore logged once for every group, not once
                         ' overall.
-                        If Documents.챎.ContainsKey(wiersz(a.l.찈)) = False
+                        If Documents.FilePaths.ContainsKey(wiersz(a.l.찈)) = False
                             Log(a.l.채쯸 & wiersz(a.l.찅) & a.l.채차)
                         Else
                             If wiersz(a.l.채찛) = grupa.Key
-                                podsumowania.Add(찫.찰(a.l.채챆, wiersz, Nothing))
+                                podsumowania.Add(Szablon.Wypelnij(a.l.채챆, wiersz, Nothing))
                                 sciezki.Add(wiersz(a.l.찅))
 
                                 data.Add(wiersz(a.l.챎) & a.l.찏 & wiersz(a.l.찴))
                                 idzbioru.Add(wiersz(a.l.챖))
-                                zalaczniki.Add(Documents.챎(wiersz(a.l.찈)))
+                                zalaczniki.Add(Documents.FilePaths(wiersz(a.l.찈)))
                                 idlaczad.Add(wiersz(a.l.찈))
                             End If
                         End If
                     End If
                 End If
             Next
-            If CBool(Config.쯵(a.l.채찼))
-                Dim rodzaj As String = Config.쯵(a.l.채찬)
-                Dim sciezka_jso As String = (Session.찟 & a.l.챙찐 & Session.찔 & a.l.챙찐 & DateTime.Now.ToString(a.l.채찂) & 찌.쯵(CStr(nazwa & a.l.찞 & rodzaj.ToLower)))
+            If CBool(Config.Item(a.l.채찼))
+                Dim rodzaj As String = Config.Item(a.l.채찬)
+                Dim sciezka_jso As String = (Session.찟 & a.l.챙찐 & Session.찔 & a.l.챙찐 & DateTime.Now.ToString(a.l.채찂) & GtHelper.CleanText(CStr(nazwa & a.l.찞 & rodzaj.ToLower)))
                 Select Case rodzaj
                     Case (a.l.챝챟)
-                        If 쯿.찰(sciezka_jso, idlaczad) Then zalaczniki.Add(sciezka_jso)
+                        If Eksport_XML.xml_t(sciezka_jso, idlaczad) Then zalaczniki.Add(sciezka_jso)
                     Case (a.l.챝찄)
-                        If 찉.찰(sciezka_jso, idlaczad) Then zalaczniki.Add(sciezka_jso)
+                        If OrderXmlExporter.ExportOrders(sciezka_jso, idlaczad) Then zalaczniki.Add(sciezka_jso)
                     Case Else
-                        If 채.찰(sciezka_jso, idlaczad) Then zalaczniki.Add(sciezka_jso)
+                        If Eksport_CSV.CSV_Tabele_towar(sciezka_jso, idlaczad) Then zalaczniki.Add(sciezka_jso)
                 End Select
 
             End If
-            If CBool(Config.쯵(a.l.채쯢)) And Directory.Exists(Session.챔) Then
+            If CBool(Config.Item(a.l.채쯢)) And Directory.Exists(Session.챔) Then
                 For Each plik As String In Directory.GetFiles(Session.챔)
                     If File.Exists(plik) Then
                         zalaczniki.Add(plik)
@@ -602,8 +606,8 @@ Module Glowny
             ' Union compares whole key/value pairs, not keys. If Variables holds a key already in
             ' tablica with a different value, ToDictionary throws ArgumentException. That
             ' exception is not caught here and ends the run through the catch in Main.
-            temat = 찫.찰(Config.쯵(a.l.채쯩), grupa.Value, tablica.Union(Variables).ToDictionary(Function(p) p.Key, Function(p) p.Value))
-            tresc = 찫.쯵(a.l.채쯪, grupa.Value, tablica.Union(Variables).ToDictionary(Function(p) p.Key, Function(p) p.Value))
+            temat = Szablon.Wypelnij(Config.Item(a.l.채쯩), grupa.Value, tablica.Union(Variables).ToDictionary(Function(p) p.Key, Function(p) p.Value))
+            tresc = Szablon.WypelnijZPliku(a.l.채쯪, grupa.Value, tablica.Union(Variables).ToDictionary(Function(p) p.Key, Function(p) p.Value))
 
             ' A group where no row qualified sends nothing and does not count toward the limit.
             If sciezki.Count <> 0 Then
@@ -616,7 +620,7 @@ Module Glowny
                     If wynik(0) = a.l.쯵찦
                         status = (a.l.채챂)
                         For Each id As Integer In idlaczad
-                            Documents.찰(id, a.l.채창)
+                            Documents.ClearLock(id, a.l.채창)
                         Next
 
                     Else
@@ -625,9 +629,9 @@ Module Glowny
                     Dim pozycja As Integer = 0
                     For Each sc As String In sciezki
                         If pozycja = 0
-                            챂.찳.Add(찫.찰(a.l.채찎 & 찌.쯵(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채챕 & sciezki.Count & a.l.채찷 & sciezki.Count & a.l.채챍 & wynik(0).ToLower() & a.l.채쯣 & status & a.l.채찌, grupa.Value, tablica))
+                            챂.찳.Add(Szablon.Wypelnij(a.l.채찎 & GtHelper.TranslateCode(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채챕 & sciezki.Count & a.l.채찷 & sciezki.Count & a.l.채챍 & wynik(0).ToLower() & a.l.채쯣 & status & a.l.채찌, grupa.Value, tablica))
                         Else
-                            챂.찳.Add(찫.찰(a.l.채찎 & 찌.쯵(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채찌, grupa.Value, tablica))
+                            챂.찳.Add(Szablon.Wypelnij(a.l.채찎 & GtHelper.TranslateCode(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채찌, grupa.Value, tablica))
                         End If
                         ' The group's representative row is overwritten in place with each
                         ' document's values before it is recorded. After the loop it holds the
@@ -641,7 +645,7 @@ Module Glowny
                         grupa.Value(a.l.챎) = czesci(0)
                         grupa.Value(a.l.찴) = czesci(1)
 
-                        쯣.찰(grupa.Value, wynik, (a.l.챝찶), adresat.ToString())
+                        Helpers.JobHelper.LogJob(grupa.Value, wynik, (a.l.챝찶), adresat.ToString())
                         pozycja += 1
                     Next
                 Else
@@ -651,9 +655,9 @@ Module Glowny
                     Dim pozycja As Integer = 0
                     For Each sc As String In sciezki
                         If pozycja = 0
-                            챂.찳.Add(찫.찰(a.l.채찎 & 찌.쯵(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채챕 & sciezki.Count & a.l.채찷 & sciezki.Count & a.l.채찁, grupa.Value, tablica))
+                            챂.찳.Add(Szablon.Wypelnij(a.l.채찎 & GtHelper.TranslateCode(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채챕 & sciezki.Count & a.l.채찷 & sciezki.Count & a.l.채찁, grupa.Value, tablica))
                         Else
-                            챂.찳.Add(찫.찰(a.l.채찎 & 찌.쯵(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채찌, grupa.Value, tablica))
+                            챂.찳.Add(Szablon.Wypelnij(a.l.채찎 & GtHelper.TranslateCode(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채찌, grupa.Value, tablica))
                         End If
                         pozycja += 1
                     Next
@@ -664,18 +668,23 @@ Module Glowny
                 Try
                     ' Unlike SendIndividually, the send limit is ignored when a document list was
                     ' passed on the command line.
-                    If Not ListProvided AndAlso CBool(Config.쯵(a.l.채찫)) AndAlso wyslane = CDbl(Config.쯵(a.l.채찉))
+                    If Not ListProvided AndAlso CBool(Config.Item(a.l.채찫)) AndAlso wyslane = CDbl(Config.Item(a.l.채찉))
                         Log(a.l.채찆)
                         Return
                     End If
-                    If CBool(Config.쯵(a.l.채찱))
-                        Threading.Thread.Sleep(CInt(Config.쯵(a.l.채쯶)) * 1000)
+                    If CBool(Config.Item(a.l.채찱))
+                        Threading.Thread.Sleep(CInt(Config.Item(a.l.채쯶)) * 1000)
                     End If
                 Catch ex As Exception
                 End Try
             End If
 
         Next
+    End Sub
+
+    ' A console program has no message box: the message goes to the log.
+    Public Sub ShowMessage(ByVal tekst As String)
+        Log(tekst)
     End Sub
 
     Public Sub Log(ByVal tekst As String)

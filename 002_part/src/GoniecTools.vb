@@ -5,7 +5,7 @@ Public Class Eksport_CSV
         CSV_Tabele_towar = False
 
 
-        Dim connectionString_tw As String = 찦.찰()
+        Dim connectionString_tw As String = DBConnect.GetConnectString()
         Dim Sq As String
 
 
@@ -88,7 +88,7 @@ Public Class Eksport_CSV
                     wysyłanko = New List(Of String)
 
                     wysyłanko.Add(poz.Item(a.l.찈()))
-                    wysyłanko.Add(찌.쯵(poz.Item(a.l.챖()), a.l.찾()))
+                    wysyłanko.Add(GtHelper.TranslateCode(poz.Item(a.l.챖()), a.l.찾()))
 
 
                     wysyłanko.Add(a.l.챘() & poz.Item(a.l.찅()) & a.l.챘())
@@ -211,12 +211,12 @@ End Module
 
 
         Try
-            Docs = CallByName(CallByName(쯥.챐, a.l.착(), CallType.Get), a.l.챔(), CallType.Get, a.l.찔() & xDef & a.l.챁() & xDef & a.l.찟(), a.l.찾())
+            Docs = CallByName(CallByName(GtApp, a.l.착(), CallType.Get), a.l.챔(), CallType.Get, a.l.찔() & xDef & a.l.챁() & xDef & a.l.찟(), a.l.찾())
 
 
             Docs.ZapiszDoPliku(PLIKDOCELOWY, False, a.l.찾())
         Catch ex As Exception
-            쯥.찰(a.l.찗() & ex.Message)
+            Log(a.l.찗() & ex.Message)
             Return False
         End Try
         ' Dropping the shared reference before the forced collection lets the document collection

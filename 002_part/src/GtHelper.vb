@@ -14,35 +14,35 @@ Module GtHelper
         Try
             ' Created before the branch because the else branch encrypts both passwords through
             ' it, and Disconnect releases it with the others.
-            InsertDodatki = CreateObject(a.l.채쯭(), a.l.찾())
-            If AppState.NavireoParameter IsNot Nothing Then
+            Addins = CreateObject(a.l.채쯭(), a.l.찾())
+            If NavireoParameter IsNot Nothing Then
 
                 GtApp = New Navireo()
-                CallByName(GtApp, a.l.채찺(), CallType.Method, AppState.NavireoParameter)
+                CallByName(GtApp, a.l.채찺(), CallType.Method, NavireoParameter)
             Else
-                GtObject = CreateObject(a.l.채찋(), a.l.찾())
+                GTObj = CreateObject(a.l.채찋(), a.l.찾())
 
 
-                If GtObject Is Nothing Then
+                If GTObj Is Nothing Then
                     ShowMessage(a.l.채챗())
                     Return False
                 End If
 
-                GtObject.Produkt = ProduktEnum.gtaProduktSubiekt
-                GtObject.Serwer = Ini.Read(a.l.쯵챟())
-                GtObject.Baza = Ini.Read(a.l.쯵찠())
+                GTObj.Produkt = ProduktEnum.gtaProduktSubiekt
+                GTObj.Serwer = Config.Item(a.l.쯵챟())
+                GTObj.Baza = Config.Item(a.l.쯵찠())
                 ' IIf evaluates both branches, and CBool throws on a stored value that is not a
                 ' Boolean; the outer Catch then reports it and Connect returns False.
-                GtObject.Autentykacja = IIf(CBool(Ini.Read(a.l.쯵찄())), AutentykacjaEnum.gtaAutentykacjaMieszana, AutentykacjaEnum.gtaAutentykacjaWindows)
-                GtObject.Uzytkownik = Ini.Read(a.l.쯵챐())
-                GtObject.UzytkownikHaslo = InsertDodatki.Szyfruj(Ini.Read(a.l.쯵찝()))
-                GtObject.Operator = Ini.Read(a.l.채챈())
-                GtObject.OperatorHaslo = InsertDodatki.Szyfruj(Ini.Read(a.l.채쯷()))
+                GTObj.Autentykacja = IIf(CBool(Config.Item(a.l.쯵찄())), AutentykacjaEnum.gtaAutentykacjaMieszana, AutentykacjaEnum.gtaAutentykacjaWindows)
+                GTObj.Uzytkownik = Config.Item(a.l.쯵챐())
+                GTObj.UzytkownikHaslo = Addins.Szyfruj(Config.Item(a.l.쯵찝()))
+                GTObj.Operator = Config.Item(a.l.채챈())
+                GTObj.OperatorHaslo = Addins.Szyfruj(Config.Item(a.l.채쯷()))
 
 
                 ' The returned application object replaces the one Navireo would give, so every
                 ' later step must work on either through late binding only.
-                GtApp = CType(GtObject, _GT).Uruchom(0, 6)
+                GtApp = CType(GTObj, _GT).Uruchom(0, 6)
             End If
 
             If GtApp Is Nothing Then
@@ -71,8 +71,8 @@ Module GtHelper
             CallByName(GtApp, a.l.채챇(), CallType.Method)
 
             GtApp = Nothing
-            GtObject = Nothing
-            InsertDodatki = Nothing
+            GTObj = Nothing
+            Addins = Nothing
             GC.Collect()
         Catch ex As Exception
 
@@ -84,7 +84,7 @@ Module GtHelper
     Public Function LoadXmlSettings()
         Dim xml As String
         Dim sql As String = a.l.채챃()
-        Dim conStr As String = Db.ConnectionString()
+        Dim conStr As String = DBConnect.GetConnectString()
         Try
             Using con As New SqlConnection(conStr)
                 Using cmd As New SqlCommand(sql, con)
@@ -133,7 +133,7 @@ Module GtHelper
 
         Try
             Dim http As HttpWebRequest = DirectCast(WebRequest.Create(a.l.채찴()), HttpWebRequest)
-            Dim postData As String = a.l.채쯺() & AppVersion() & a.l.채찳() & HttpUtility.UrlEncode(Registration.Key) & a.l.채챡() & HttpUtility.UrlEncode(LoginKlerk & a.l.채챑() & filename) & a.l.채찊() & HttpUtility.UrlEncode(Environment.OSVersion.VersionString & a.l.챉() & If(Environment.Is64BitOperatingSystem, a.l.채찃(), a.l.채찻()))
+            Dim postData As String = a.l.채쯺() & AppVersion() & a.l.채찳() & HttpUtility.UrlEncode(License.창) & a.l.채챡() & HttpUtility.UrlEncode(LoginKlerk & a.l.채챑() & filename) & a.l.채찊() & HttpUtility.UrlEncode(Environment.OSVersion.VersionString & a.l.챉() & If(Environment.Is64BitOperatingSystem, a.l.채찃(), a.l.채찻()))
             ' ContentLength must be the UTF-8 byte count, not the string length, or non-ASCII data
             ' would be cut or stall the request.
             Dim postBytes As Byte() = Encoding.UTF8.GetBytes(postData)
@@ -166,7 +166,7 @@ Module GtHelper
 
     Public Function GetIdNameList()
         Dim sql As String = a.l.채챛()
-        Dim conStr As String = Db.ConnectionString()
+        Dim conStr As String = DBConnect.GetConnectString()
         Dim con As SqlConnection
         Dim dr As SqlDataReader
         Dim list As New Dictionary(Of Integer, String)
@@ -191,7 +191,7 @@ Module GtHelper
     End Function
 
     Public Function GetCompanyData()
-        Dim conStr As String = Db.ConnectionString()
+        Dim conStr As String = DBConnect.GetConnectString()
         Dim sql As String = a.l.찾()
         Dim data As New Dictionary(Of String, String)
         ' All six keys are seeded so callers find every key even when the query fails.
@@ -481,18 +481,18 @@ Module GtHelper
         End If
         ' Only the file name is kept, so local directories never reach the server path. This line
         ' is outside the Try, so a malformed address throws to the caller.
-        Dim request As FtpWebRequest = DirectCast(WebRequest.Create(a.l.찖쯭() & Ini.Read(a.l.챝찳()) & folder & Path.GetFileName(fileName.ToString())), FtpWebRequest)
+        Dim request As FtpWebRequest = DirectCast(WebRequest.Create(a.l.찖쯭() & Config.Item(a.l.챝찳()) & folder & Path.GetFileName(fileName.ToString())), FtpWebRequest)
         Try
             request.Method = a.l.찖쯱()
-            request.Credentials = New NetworkCredential(Ini.Read(a.l.찖찺()).ToString(), Ini.Read(a.l.찖찋()).ToString())
+            request.Credentials = New NetworkCredential(Config.Item(a.l.찖찺()).ToString(), Config.Item(a.l.찖찋()).ToString())
             ' Keep-alive with a shared connection group and a limit of 4 lets successive uploads
             ' reuse open connections.
             request.KeepAlive = True
-            request.ConnectionGroupName = AppState.ConnectionGroup
+            request.ConnectionGroupName = ConnectionGroup
             request.ServicePoint.ConnectionLimit = 4
             request.UsePassive = True
             request.UseBinary = True
-            If CBool(Ini.Read(a.l.찖챗())) Then
+            If CBool(Config.Item(a.l.찖챗())) Then
                 request.EnableSsl = True
             End If
             ' The whole file is read into memory so ContentLength can be set before sending.

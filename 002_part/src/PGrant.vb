@@ -46,7 +46,7 @@ Public Class PGrant
             Return PIDList
 
         Catch ex As Data.SqlClient.SqlException
-            쯥.찰(a.l.쯵찙 + ex.ToString())
+            Log(a.l.쯵찙 + ex.ToString())
             con.Close()
             Return PIDList
         End Try
@@ -54,7 +54,7 @@ Public Class PGrant
 
     Public Shared Function GetPID(ByRef row As DataRow)
         Dim PIDList As New List(Of Integer)
-        Dim strQuery = a.l.쯵찏 & 찌.쯵(row(a.l.챖), row(a.l.쯵찤)) & a.l.쯵쯲
+        Dim strQuery = a.l.쯵찏 & GtHelper.TranslateCode(row(a.l.챖), row(a.l.쯵찤)) & a.l.쯵쯲
 
         Dim strConnectString As String = DBConnect.GetConnectString()
         Dim dt As New DataTable
@@ -89,7 +89,7 @@ Public Class PGrant
                             If Not (Not (dataReader(a.l.쯵챃) = a.l.찾()) AndAlso Not (dataReader(a.l.쯵챃) = row(a.l.찴))) Then
                                 If Not (dataReader(a.l.쯵챋) = True AndAlso Not (row(a.l.찒) = True)) Then
                                     If Not IsDBNull(dataReader(a.l.쯵찥)) AndAlso dataReader(a.l.쯵찥).ToString <> a.l.쯵찞 Then
-                                        Dim KRow As DataRow = 챓.찰(row(a.l.찈))
+                                        Dim KRow As DataRow = SelectDocument.GetSourceRow(row(a.l.찈))
                                         If dataReader(a.l.쯵찥) = a.l.쯵쯤 And (IsDBNull(KRow(a.l.찻)) OrElse KRow(a.l.찻) = 0) Then
                                             Continue While
                                         End If
@@ -110,7 +110,7 @@ Public Class PGrant
                                         End If
                                     End If
 
-                                    쯥.찰(a.l.쯵찊 & row(a.l.찅) & a.l.쯵찻 & GetPGrantName(dataReader(a.l.쯵찃)))
+                                    Log(a.l.쯵찊 & row(a.l.찅) & a.l.쯵찻 & GetPGrantName(dataReader(a.l.쯵찃)))
 
                                     Return dataReader(a.l.쯵찃)
                                 End If
@@ -120,9 +120,9 @@ Public Class PGrant
                 End Using
             End Using
         Catch ex As Data.SqlClient.SqlException
-            쯥.찰(a.l.쯵찿 + ex.ToString())
+            Log(a.l.쯵찿 + ex.ToString())
         Catch ex As Exception
-            쯥.찰(ex.Message + ex.StackTrace)
+            Log(ex.Message + ex.StackTrace)
         End Try
 
         Return False
@@ -150,7 +150,7 @@ Public Class PGrant
             Return maxId
 
         Catch ex As Data.SqlClient.SqlException
-            쯥.찰(a.l.쯵찙 + ex.ToString())
+            Log(a.l.쯵찙 + ex.ToString())
         End Try
 
         Return maxId
@@ -196,7 +196,7 @@ Public Class PGrant
             con.Dispose()
 
         Catch ex As Exception
-            쯥.찰(a.l.쯵쯳 + ex.Message)
+            Log(a.l.쯵쯳 + ex.Message)
         End Try
 
         Return True
@@ -206,11 +206,11 @@ End Class
 Public Class DBConnect
 
     Public Shared Function GetConnectString() As String
-        Dim sServer As String = 쯥.찊.쯵(a.l.쯵챟)
-        Dim sSecurity As String = 쯥.찊.쯵(a.l.쯵찄)
-        Dim sUserID As String = 쯥.찊.쯵(a.l.쯵챐)
-        Dim sPassword As String = 쯥.찊.쯵(a.l.쯵찝)
-        Dim sDatabase As String = 쯥.찊.쯵(a.l.쯵찠)
+        Dim sServer As String = Config.Item(a.l.쯵챟)
+        Dim sSecurity As String = Config.Item(a.l.쯵찄)
+        Dim sUserID As String = Config.Item(a.l.쯵챐)
+        Dim sPassword As String = Config.Item(a.l.쯵찝)
+        Dim sDatabase As String = Config.Item(a.l.쯵찠)
 
         Dim strConnect As String
         If sSecurity Then

@@ -10,7 +10,7 @@ Public Class SelectDocument
 
     'Czyszczenie z blokady
     Public Function ClearLock(ByVal documentId As Integer, Optional ByVal tabela As String = "sent") As Object
-        Dim constring As String = 찦.찰
+        Dim constring As String = DBConnect.GetConnectString()
         Dim zapytanie As String = a.l.찾()
         Dim connection As New SqlClient.SqlConnection(constring)
         Dim cmd As SqlClient.SqlCommand
@@ -23,14 +23,14 @@ Public Class SelectDocument
             cmd.ExecuteNonQuery()
             connection.Dispose()
         Catch ex As SqlClient.SqlException
-            쯥.찰(a.l.쯵찙() & ex.ToString)
+            Log(a.l.쯵찙() & ex.ToString)
             connection.Dispose()
         End Try
         Return True
     End Function
 
     Public Shared Function GetSourceRow(ByVal id As Integer) As Object
-        Dim constring As String = 찦.찰
+        Dim constring As String = DBConnect.GetConnectString()
         Dim connection As SqlClient.SqlConnection
         Dim tablica_zrodlo As New DataTable
         Dim zapytanie_zrodlo As String = a.l.쯵쯽() & CStr(id)
@@ -46,7 +46,7 @@ Public Class SelectDocument
 
     Public Shared Function BuildItemsQuery(ByVal documentId As Integer, Optional ByVal simple As Boolean = False) As Object
         Dim zapytanie_sql As String = a.l.찾()
-        Dim constring As String = 찦.찰
+        Dim constring As String = DBConnect.GetConnectString()
         Dim zapytanie As String = a.l.찾()
         Dim dataset As New DataTable
 
@@ -62,8 +62,8 @@ Public Class SelectDocument
                 End Using
             End Using
         Catch ex As SqlClient.SqlException
-            쯥.찰(a.l.쯵챞() & zapytanie)
-            쯥.찰(a.l.쯵찙() & ex.ToString)
+            Log(a.l.쯵챞() & zapytanie)
+            Log(a.l.쯵찙() & ex.ToString)
         End Try
         If dataset.Rows.Count = 0 Then
             Return a.l.찾()
@@ -110,7 +110,7 @@ Public Class SelectDocument
 
     ' SELECT DOKUMENT
     Public Shared Function SelectDocumentRow(ByVal documentId As Integer) As Object
-        Dim constring As String = 찦.찰
+        Dim constring As String = DBConnect.GetConnectString()
         Dim zapytanie As String = a.l.찾()
         Dim wynik As New DataTable
         zapytanie = String.Format(
@@ -123,8 +123,8 @@ Public Class SelectDocument
                 End Using
             End Using
         Catch ex As SqlClient.SqlException
-            쯥.찰(a.l.쯵챞() & zapytanie)
-            쯥.찰(a.l.쯵찙() & ex.ToString)
+            Log(a.l.쯵챞() & zapytanie)
+            Log(a.l.쯵찙() & ex.ToString)
         End Try
         If wynik.Rows.Count > 0 Then
             Return wynik.Rows(0)
@@ -134,17 +134,18 @@ Public Class SelectDocument
     End Function
 
     Public Function GenerateFiles(ByVal dokumenty As DataTable) As Object
-        Dim katalog As String = CStr(쯥.찃.찟)
+        Dim katalog As String = CStr(Session.찟)
         Dim nazwa_pliku As String
         Dim podpis_gotowy As Boolean = False
         Dim privateKey As Org.BouncyCastle.Crypto.Parameters.RsaPrivateCrtKeyParameters = Nothing
         Dim certChain As ICollection(Of Org.BouncyCastle.X509.X509Certificate) = New List(Of Org.BouncyCastle.X509.X509Certificate)()
         Dim licznik As Integer
         Try
-            If (CBool(쯥.찊.쯵(a.l.챙챓())) And Not 쯥.챛) Then
+            If (CBool(Config.Item(a.l.챙챓())) And Not DemoMode) Then
                 Dim magazyn As Org.BouncyCastle.Pkcs.Pkcs12Store
-                Using plik_certyfikatu As New System.IO.FileStream(쯥.찊.쯵(a.l.챙챂()), System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                    magazyn = New Org.BouncyCastle.Pkcs.Pkcs12Store(plik_certyfikatu, CType(쯥.찊.쯵(a.l.챙창()), Char()))
+                Using plik_certyfikatu As New System.IO.FileStream(Config.Item(a.l.챙챂()), System.IO.FileMode.Open, System.IO.FileAccess.Read)
+                    magazyn = New Org.BouncyCastle.Pkcs.Pkcs12StoreBuilder().Build()
+                    magazyn.Load(plik_certyfikatu, CType(Config.Item(a.l.챙창()), Char()))
                 End Using
                 Dim keyAlias As String = a.l.찾()
 
@@ -169,7 +170,7 @@ Public Class SelectDocument
 
         Catch ex As Exception
 
-            쯥.찰(a.l.챙찧() & ex.Message & a.l.챙쯥())
+            Log(a.l.챙찧() & ex.Message & a.l.챙쯥())
             podpis_gotowy = False
         End Try
 
@@ -179,42 +180,42 @@ Public Class SelectDocument
         For Each row As DataRow In dokumenty.Rows
             Try
 
-                nazwa_pliku = CStr(찌.찰(쯥.찊.쯵(a.l.챙쯣()), row, False))
+                nazwa_pliku = CStr(GtHelper.FillTemplate(Config.Item(a.l.챙쯣()), row, False))
 
                 PrintToFile(row, nazwa_pliku, katalog, False)
 
-                If CBool(쯥.찊.쯵(a.l.챙챓())) And podpis_gotowy And 쯥.찊.쯵(a.l.챙찌()).Replace(a.l.찏(), a.l.찾()).Split(","c).Contains(CStr(찌.쯵(CStr(row.Item(a.l.챖())), a.l.찾()))) Then
+                If CBool(Config.Item(a.l.챙챓())) And podpis_gotowy And Config.Item(a.l.챙찌()).Replace(a.l.찏(), a.l.찾()).Split(","c).Contains(CStr(GtHelper.TranslateCode(CStr(row.Item(a.l.챖())), a.l.찾()))) Then
                     Dim path As String = katalog &
                         a.l.챙찐() &
-                        쯥.찃.찔 &
+                        Session.찔 &
                         a.l.챙찐() &
                         nazwa_pliku
 
                     Dim reader As New iTextSharp.text.pdf.PdfReader(path)
                     Dim os As New System.IO.FileStream(katalog &
                         a.l.챙찐() &
-                        쯥.찃.찔 &
+                        Session.찔 &
                         a.l.챙챒() &
                         nazwa_pliku, System.IO.FileMode.Create)
 
                     Dim stamper As iTextSharp.text.pdf.PdfStamper = iTextSharp.text.pdf.PdfStamper.CreateSignature(reader, os, "\"c, Nothing, False)
                     Dim appearance As iTextSharp.text.pdf.PdfSignatureAppearance = stamper.SignatureAppearance
-                    appearance.Reason = 쯥.찊.쯵(a.l.챙찫())
-                    appearance.Location = 쯥.찊.쯵(a.l.챙찉())
+                    appearance.Reason = Config.Item(a.l.챙찫())
+                    appearance.Location = Config.Item(a.l.챙찉())
                     appearance.SignDate = Date.Now
 
-                    appearance.SetCrypto(privateKey, certChain.ToArray(), Nothing, iTextSharp.text.pdf.PdfSignatureAppearance.WINCER_SIGNED)
+                    appearance.SetCrypto(privateKey, certChain.ToArray(), Nothing, iTextSharp.text.pdf.PdfSignatureAppearance.WincerSigned)
 
                     appearance.CertificationLevel = iTextSharp.text.pdf.PdfSignatureAppearance.CERTIFIED_NO_CHANGES_ALLOWED
 
                     stamper.Close()
 
-                    Microsoft.VisualBasic.FileIO.FileSystem.MoveFile(katalog & a.l.챙찐() & 쯥.찃.찔 & a.l.챙챒() & nazwa_pliku, katalog & a.l.챙찐() & 쯥.찃.찔 & a.l.챙찐() & nazwa_pliku, True)
+                    Microsoft.VisualBasic.FileIO.FileSystem.MoveFile(katalog & a.l.챙찐() & Session.찔 & a.l.챙챒() & nazwa_pliku, katalog & a.l.챙찐() & Session.찔 & a.l.챙찐() & nazwa_pliku, True)
                 End If
 
-                FilePaths.Add(CStr(row.Item(a.l.찈())), katalog & a.l.챙찐() & 쯥.찃.찔 & a.l.챙찐() & nazwa_pliku)
+                FilePaths.Add(CStr(row.Item(a.l.찈())), katalog & a.l.챙찐() & Session.찔 & a.l.챙찐() & nazwa_pliku)
                 If IsDBNull(row.Item(a.l.챙찆())) Then
-                    UnsentFilePaths.Add(CStr(row.Item(a.l.찈())), katalog & a.l.챙찐() & 쯥.찃.찔 & a.l.챙찐() & nazwa_pliku)
+                    UnsentFilePaths.Add(CStr(row.Item(a.l.찈())), katalog & a.l.챙찐() & Session.찔 & a.l.챙찐() & nazwa_pliku)
                 End If
                 If IsDBNull(row.Item(a.l.챙찱())) Then
                     UnsentFileNames.Add(CStr(row.Item(a.l.찈())), nazwa_pliku)
@@ -223,8 +224,8 @@ Public Class SelectDocument
                 Console.WriteLine(licznik)
                 licznik += 1
             Catch ex As Exception
-                쯥.찰(a.l.챙쯶() & row.Item(a.l.찅()) & a.l.챙찛() & ex.Message)
-                쯥.찰(ex.StackTrace)
+                Log(a.l.챙쯶() & row.Item(a.l.찅()) & a.l.챙찛() & ex.Message)
+                Log(ex.StackTrace)
             End Try
 
         Next
@@ -234,32 +235,32 @@ Public Class SelectDocument
 
     Private Function PrintToFile(ByVal row As DataRow, ByVal nazwa_pliku As String, ByVal katalog As String, Optional ByVal ponowienie As Boolean = False) As Object
         Try
-            CallByName(쯥.챐, a.l.챙쯸(), CallType.Set, Integer.Parse(CStr(row.Item(a.l.쯵쯱()))))
+            CallByName(GtApp, a.l.챙쯸(), CallType.Set, Integer.Parse(CStr(row.Item(a.l.쯵쯱()))))
 
-            Dim dokument As InsERT.SuDokument = CType(DirectCast(쯥.챐, InsERT.Subiekt).SuDokumentyManager.Wczytaj(Convert.ToInt32(row.Item(a.l.찈()))), InsERT.SuDokument)
+            Dim dokument As InsERT.SuDokument = CType(DirectCast(GtApp, InsERT.Subiekt).SuDokumentyManager.Wczytaj(Convert.ToInt32(row.Item(a.l.찈()))), InsERT.SuDokument)
 
             Dim wzorzec_dokumentu As String = CStr(False)
-            If 쯥.쯹.Length > 0 Then
-                wzorzec_dokumentu = 쯥.쯹
+            If ExtraArgument.Length > 0 Then
+                wzorzec_dokumentu = ExtraArgument
             Else
-                wzorzec_dokumentu = CStr(찬.찰(row))
+                wzorzec_dokumentu = CStr(PGrant.GetPID(row))
             End If
 
             If Not CBool(wzorzec_dokumentu) Then
-                dokument.DrukujDoPliku(katalog & a.l.챙찐() & 쯥.찃.찔 & a.l.챙찐() & nazwa_pliku, InsERT.TypPlikuEnum.gtaTypPlikuPDF)
+                dokument.DrukujDoPliku(katalog & a.l.챙찐() & Session.찔 & a.l.챙찐() & nazwa_pliku, InsERT.TypPlikuEnum.gtaTypPlikuPDF)
             Else
-                dokument.DrukujDoPlikuWgWzorca(CInt(wzorzec_dokumentu), katalog & a.l.챙찐() & 쯥.찃.찔 & a.l.챙찐() & nazwa_pliku, InsERT.TypPlikuEnum.gtaTypPlikuPDF)
+                dokument.DrukujDoPlikuWgWzorca(CInt(wzorzec_dokumentu), katalog & a.l.챙찐() & Session.찔 & a.l.챙찐() & nazwa_pliku, InsERT.TypPlikuEnum.gtaTypPlikuPDF)
             End If
 
             dokument.Zamknij()
             GC.Collect()
 
         Catch ex As Exception
-            쯥.찰(a.l.챙차() & row.Item(a.l.찅()) & a.l.쯵찻() & ex.HResult & a.l.챙챆() & ex.Message)
+            Log(a.l.챙차() & row.Item(a.l.찅()) & a.l.쯵찻() & ex.HResult & a.l.챙챆() & ex.Message)
             If (ponowienie = False) Then
-                쯥.찰(a.l.챙찂())
-                찌.쯵()
-                If (CBool(찌.찰())) Then
+                Log(a.l.챙찂())
+                GtHelper.Disconnect()
+                If (CBool(GtHelper.Connect())) Then
                     PrintToFile(row, nazwa_pliku, katalog, True)
                     Return True
                 End If
@@ -278,7 +279,7 @@ Public Class SelectDocument
     End Function
 
     Public Function GetDocuments() As Object
-        Dim constring As String = 찦.찰
+        Dim constring As String = DBConnect.GetConnectString()
         Dim query As String = a.l.찾()
         Dim dataset As New DataTable
 
@@ -305,33 +306,33 @@ Public Class SelectDocument
         Dim warunek_lista3 As String = a.l.찾()
         Dim warunek_9 As String = a.l.찾()
 
-        If 쯥.찊.쯵(a.l.챙찪()) <> a.l.찾() Then
-            warunek_daty = a.l.챙찯() & Date.Parse(쯥.찊.쯵(a.l.챙찪())).ToString(a.l.챙챑()) & a.l.챙쯩()
+        If Config.Item(a.l.챙찪()) <> a.l.찾() Then
+            warunek_daty = a.l.챙찯() & Date.Parse(Config.Item(a.l.챙찪())).ToString(a.l.챙챑()) & a.l.챙쯩()
         End If
 
-        If CBool(쯥.찊.쯵(a.l.챙쯪())) Then
-            If IsNumeric(쯥.찊.쯵(a.l.챙찎())) Then
+        If CBool(Config.Item(a.l.챙쯪())) Then
+            If IsNumeric(Config.Item(a.l.챙찎())) Then
                 Dim min_data As Date = Date.Parse(Date.Today.ToString(a.l.챙챑()))
-                If CDbl(쯥.찊.쯵(a.l.챙찎())) > 0 Then
-                    min_data = Date.Today.AddDays(-CDbl(쯥.찊.쯵(a.l.챙찎())))
+                If CDbl(Config.Item(a.l.챙찎())) > 0 Then
+                    min_data = Date.Today.AddDays(-CDbl(Config.Item(a.l.챙찎())))
                 End If
-                Dim data_od As Date = Date.Parse(쯥.찊.쯵(a.l.챙찪()))
+                Dim data_od As Date = Date.Parse(Config.Item(a.l.챙찪()))
                 If min_data > data_od Then
                     warunek_daty = a.l.챙찯() & min_data.ToString(a.l.챙챑()) & a.l.챙쯩()
                 End If
             End If
         End If
-        If CBool(쯥.찊.쯵(a.l.챙쯨())) Then
+        If CBool(Config.Item(a.l.챙쯨())) Then
             warunek_flagi = a.l.챙찲()
         End If
 
-        If CBool(쯥.찊.쯵(a.l.챙챕())) Then
+        If CBool(Config.Item(a.l.챙챕())) Then
             array_types.Add(a.l.챙찷())
         End If
-        If CBool(쯥.찊.쯵(a.l.챙챍())) Then
+        If CBool(Config.Item(a.l.챙챍())) Then
             array_types.Add(a.l.챙찁())
         End If
-        If CBool(쯥.찊.쯵(a.l.챙찓())) Then
+        If CBool(Config.Item(a.l.챙찓())) Then
             array_types.Add(a.l.챙찈())
         End If
         If array_types.Count = 1 Then
@@ -341,111 +342,111 @@ Public Class SelectDocument
             warunek_typow = a.l.챙찾() & String.Join(a.l.챙챘(), array_types) & a.l.챙찅()
         End If
 
-        If (쯥.찊.쯵(a.l.챙찘()).Trim).Length > 0 Then
-            If 쯥.찊.쯵(a.l.챙찘()) <> a.l.쯵찞() Then
-                warunek_1 = a.l.챙찣() & 쯥.찊.쯵(a.l.챙찘()) & a.l.찟()
+        If (Config.Item(a.l.챙찘()).Trim).Length > 0 Then
+            If Config.Item(a.l.챙찘()) <> a.l.쯵찞() Then
+                warunek_1 = a.l.챙찣() & Config.Item(a.l.챙찘()) & a.l.찟()
             End If
         End If
 
-        If 쯥.찊.쯵(a.l.챙쯧()).Length > 0 Then
-            If 쯥.찊.쯵(a.l.챙쯧()) <> a.l.챙참() Then
-                warunek_2 = a.l.챙챜() & 쯥.찊.쯵(a.l.챙쯧()) & a.l.찟()
+        If Config.Item(a.l.챙쯧()).Length > 0 Then
+            If Config.Item(a.l.챙쯧()) <> a.l.챙참() Then
+                warunek_2 = a.l.챙챜() & Config.Item(a.l.챙쯧()) & a.l.찟()
             End If
         End If
-        If 쯥.찊.쯵(a.l.챙챚()).Length > 0 Then
-            If 쯥.찊.쯵(a.l.챙챚()) <> a.l.챙참() Then
-                warunek_3 = a.l.챙찚() & 쯥.찊.쯵(a.l.챙챚()) & a.l.챙찍()
+        If Config.Item(a.l.챙챚()).Length > 0 Then
+            If Config.Item(a.l.챙챚()) <> a.l.챙참() Then
+                warunek_3 = a.l.챙찚() & Config.Item(a.l.챙챚()) & a.l.챙찍()
             End If
         End If
-        If 쯥.찊.쯵(a.l.챙챏()).Length > 0 Then
-            If 쯥.찊.쯵(a.l.챙챏()) <> a.l.챙참() Then
-                warunek_4 = a.l.챙찚() & 쯥.찊.쯵(a.l.챙챏()) & a.l.챙챉()
+        If Config.Item(a.l.챙챏()).Length > 0 Then
+            If Config.Item(a.l.챙챏()) <> a.l.챙참() Then
+                warunek_4 = a.l.챙찚() & Config.Item(a.l.챙챏()) & a.l.챙챉()
             End If
         End If
-        If CBool(쯥.찊.쯵(a.l.챙찙())) Then
+        If CBool(Config.Item(a.l.챙찙())) Then
             warunek_5 = a.l.챙찏()
         End If
 
-        If 쯥.찊.쯵(a.l.챙찤()).Trim.Length = 0 Then
-            쯥.찰(a.l.챙쯲())
+        If Config.Item(a.l.챙찤()).Trim.Length = 0 Then
+            Log(a.l.챙쯲())
 
-            Return False
+            Return dataset
         Else
-            If CDbl(쯥.찊.쯵(a.l.챙쯭())) = 0 Then
+            If CDbl(Config.Item(a.l.챙쯭())) = 0 Then
                 poziom_kolumna = a.l.챙쯱()
-            ElseIf CDbl(쯥.찊.쯵(a.l.챙쯭())) = 1 Then
+            ElseIf CDbl(Config.Item(a.l.챙쯭())) = 1 Then
                 poziom_kolumna = a.l.챙찺()
-            ElseIf CDbl(쯥.찊.쯵(a.l.챙쯭())) = 2 Then
+            ElseIf CDbl(Config.Item(a.l.챙쯭())) = 2 Then
                 poziom_kolumna = a.l.챙찋()
-            ElseIf CDbl(쯥.찊.쯵(a.l.챙쯭())) = 3 Then
+            ElseIf CDbl(Config.Item(a.l.챙쯭())) = 3 Then
                 poziom_kolumna = a.l.챙챗()
-            ElseIf CDbl(쯥.찊.쯵(a.l.챙쯭())) = 4 Then
+            ElseIf CDbl(Config.Item(a.l.챙쯭())) = 4 Then
                 poziom_kolumna = a.l.챙챈()
-            ElseIf CDbl(쯥.찊.쯵(a.l.챙쯭())) = 5 Then
+            ElseIf CDbl(Config.Item(a.l.챙쯭())) = 5 Then
                 poziom_kolumna = a.l.챙쯷()
-            ElseIf CDbl(쯥.찊.쯵(a.l.챙쯭())) = 6 Then
+            ElseIf CDbl(Config.Item(a.l.챙쯭())) = 6 Then
                 poziom_kolumna = a.l.챙쯯()
             End If
-            If 쯥.찊.쯵(a.l.챙찮()) <> Nothing Then
-                If 쯥.찊.쯵(a.l.챙찮()).ToString.Length > 0 Then
-                    warunek_8 = a.l.챙쯰() & 쯥.찊.쯵(a.l.챙찮()) & a.l.찟()
+            If Config.Item(a.l.챙찮()) <> Nothing Then
+                If Config.Item(a.l.챙찮()).ToString.Length > 0 Then
+                    warunek_8 = a.l.챙쯰() & Config.Item(a.l.챙찮()) & a.l.찟()
                 End If
             End If
 
-            If 쯥.찊.쯵(a.l.챙쯦()) <> Nothing Then
-                If 쯥.찊.쯵(a.l.챙쯦()).ToString.Length > 0 Then
+            If Config.Item(a.l.챙쯦()) <> Nothing Then
+                If Config.Item(a.l.챙쯦()).ToString.Length > 0 Then
                     Dim glebya_wyr_lista As New List(Of String)
-                    glebya_wyr_lista = 쯥.찊.쯵(a.l.챙쯦()).ToString.Split(","c).ToList
+                    glebya_wyr_lista = Config.Item(a.l.챙쯦()).ToString.Split(","c).ToList
                     warunek_lista3 = a.l.챙챇() & String.Join(a.l.챙챃(), glebya_wyr_lista) & a.l.챙챋()
                 End If
             End If
-            If CDbl(쯥.찊.쯵(a.l.챙찥())) > 0 Then
-                If CDbl(쯥.찊.쯵(a.l.챙찥())) = 1 Then
+            If CDbl(Config.Item(a.l.챙찥())) > 0 Then
+                If CDbl(Config.Item(a.l.챙찥())) = 1 Then
                     warunek_9 = a.l.챙찞()
                 End If
-                If CDbl(쯥.찊.쯵(a.l.챙찥())) = 2 Then
+                If CDbl(Config.Item(a.l.챙찥())) = 2 Then
                     warunek_9 = a.l.챙쯤()
                 End If
             End If
 
-            If 쯥.찊.쯵(a.l.챙챎()).Length > 0 Then
-                warunek_6 = a.l.챙챖() & 쯥.찊.쯵(a.l.챙챎())
+            If Config.Item(a.l.챙챎()).Length > 0 Then
+                warunek_6 = a.l.챙챖() & Config.Item(a.l.챙챎())
             End If
 
-            Dim id_docs_arr As String() = 쯥.찊.쯵(a.l.챙찤()).Split(","c)
+            Dim id_docs_arr As String() = Config.Item(a.l.챙찤()).Split(","c)
             Dim numbers_as_string_lista As New List(Of String)
             For Each d As String In id_docs_arr
-                Dim numer As Object = 찌.쯵(d, a.l.찾())
+                Dim numer As Object = GtHelper.TranslateCode(d, a.l.찾())
                 If (CallByName(numer, a.l.챙찴(), CallType.Get) > 0) Then
                     numbers_as_string_lista.Add(CStr(numer))
                 End If
             Next
             lista_id = String.Join(a.l.쯵(), numbers_as_string_lista.ToArray)
 
-            If CBool(쯥.찊.쯵(a.l.챙쯺())) Then
+            If CBool(Config.Item(a.l.챙쯺())) Then
                 wariant = a.l.챙찳()
             Else
                 wariant = a.l.챙챡()
             End If
-            If 쯥.찊.쯵(a.l.챙찊()) <> Nothing Then
-                If 쯥.찊.쯵(a.l.챙찊()).ToString.Length > 0 Then
+            If Config.Item(a.l.챙찊()) <> Nothing Then
+                If Config.Item(a.l.챙찊()).ToString.Length > 0 Then
                     Dim lista As New List(Of String)
-                    lista = 쯥.찊.쯵(a.l.챙찊()).ToString.Split(","c).ToList
+                    lista = Config.Item(a.l.챙찊()).ToString.Split(","c).ToList
                     warunek_lista1 = a.l.챙찻() & String.Join(a.l.챙챃(), lista) & a.l.챙챋()
                 End If
             End If
-            If 쯥.찊.쯵(a.l.챙찃()) <> Nothing Then
-                If 쯥.찊.쯵(a.l.챙찃()).ToString.Length > 0 Then
+            If Config.Item(a.l.챙찃()) <> Nothing Then
+                If Config.Item(a.l.챙찃()).ToString.Length > 0 Then
                     Dim lista As New List(Of String)
-                    lista = 쯥.찊.쯵(a.l.챙찃()).ToString.Split(","c).ToList
+                    lista = Config.Item(a.l.챙찃()).ToString.Split(","c).ToList
                     warunek_lista2 = a.l.챙찿() & String.Join(a.l.챙챃(), lista) & a.l.챙챋()
                 End If
             End If
 
-            If 쯥.찊.쯵(a.l.챙챛()) <> Nothing Then
-                If 쯥.찊.쯵(a.l.챙챛()).ToString.Length > 0 Then
+            If Config.Item(a.l.챙챛()) <> Nothing Then
+                If Config.Item(a.l.챙챛()).ToString.Length > 0 Then
                     Dim filtry_array As New List(Of String)
-                    filtry_array = 쯥.찊.쯵(a.l.챙챛()).ToString.Split(","c).ToList
+                    filtry_array = Config.Item(a.l.챙챛()).ToString.Split(","c).ToList
                     Dim lista_warunkow As New List(Of String)
                     If (filtry_array.Contains(a.l.쯵찞())) Then lista_warunkow.Add(a.l.챙찑())
                     If (filtry_array.Contains(a.l.챙쯫())) Then lista_warunkow.Add(a.l.챙책())
@@ -463,34 +464,34 @@ Public Class SelectDocument
                 End If
             End If
 
-            If 쯥.찊.쯵(a.l.챙쯴()) <> Nothing Then
-                If 쯥.찊.쯵(a.l.챙쯴()).ToString.Length > 0 Then
+            If Config.Item(a.l.챙쯴()) <> Nothing Then
+                If Config.Item(a.l.챙쯴()).ToString.Length > 0 Then
                     Dim wyrazenie_LIST As New List(Of String)
-                    If 쯥.찊.쯵(a.l.챙쯴()).Contains(a.l.쯵쯤()) Then
+                    If Config.Item(a.l.챙쯴()).Contains(a.l.쯵쯤()) Then
                         wyrazenie_LIST.Add(a.l.챙쯽())
                     End If
-                    If 쯥.찊.쯵(a.l.챙쯴()).Contains(a.l.쯵챎()) Then
+                    If Config.Item(a.l.챙쯴()).Contains(a.l.쯵챎()) Then
                         wyrazenie_LIST.Add(a.l.챙챠())
                     End If
-                    If 쯥.찊.쯵(a.l.챙쯴()).Contains(a.l.쯵찴()) Then
+                    If Config.Item(a.l.챙쯴()).Contains(a.l.쯵찴()) Then
                         wyrazenie_LIST.Add(a.l.챙챞())
                     End If
-                    If 쯥.찊.쯵(a.l.챙쯴()).Contains(a.l.쯵쯺()) Then
+                    If Config.Item(a.l.챙쯴()).Contains(a.l.쯵쯺()) Then
                         wyrazenie_LIST.Add(a.l.챙찡())
                     End If
-                    If 쯥.찊.쯵(a.l.챙쯴()).Contains(a.l.쯵찳()) Then
+                    If Config.Item(a.l.챙쯴()).Contains(a.l.쯵찳()) Then
                         wyrazenie_LIST.Add(a.l.챙챌())
                     End If
-                    If 쯥.찊.쯵(a.l.챙쯴()).Contains(a.l.쯵챡()) Then
+                    If Config.Item(a.l.챙쯴()).Contains(a.l.쯵챡()) Then
                         wyrazenie_LIST.Add(a.l.챙쯬())
                     End If
                     warunek_wyrazenie = a.l.챙챊() & String.Join(a.l.챙쯼(), wyrazenie_LIST) & a.l.찟()
 
                 End If
             End If
-            If 쯥.찊.쯵(a.l.챙쯻()) <> Nothing Then
-                If 쯥.찊.쯵(a.l.챙쯻()).Length > 0 Then
-                    warunek_7 = a.l.챙찭() & 쯥.찊.쯵(a.l.챙쯻()) & a.l.찟()
+            If Config.Item(a.l.챙쯻()) <> Nothing Then
+                If Config.Item(a.l.챙쯻()).Length > 0 Then
+                    warunek_7 = a.l.챙찭() & Config.Item(a.l.챙쯻()) & a.l.찟()
                 End If
             End If
             query = a.l.챙찇() & poziom_kolumna & a.l.챙찵() & wariant & a.l.챙찕() & wariant & a.l.챝찰() & dodatek & a.l.챝쯵() & lista_id & a.l.챝챙() & warunek_lista1 & warunek_lista2 &
@@ -504,22 +505,22 @@ Public Class SelectDocument
                     End Using
                 End Using
 
-                If (쯥.찊.쯵(a.l.챝채()) = a.l.챝찖()) Then
-                    If 쯥.찊.쯵(a.l.챝쯿()).Split(","c).Count() > 0 Then
+                If (Config.Item(a.l.챝채()) = a.l.챝찖()) Then
+                    If Config.Item(a.l.챝쯿()).Split(","c).Count() > 0 Then
                         For Each row As DataRow In dataset.Rows
                             If IsDBNull(row.Item(a.l.챝찶())) OrElse row.Item(a.l.챝찶()) = a.l.찾() Then
-                                row.Item(a.l.챝찶()) = GetValueFromColumns(CInt(row.Item(a.l.쯵챗())), 쯥.찊.쯵(a.l.챝쯿()).Split(","c))
+                                row.Item(a.l.챝찶()) = GetValueFromColumns(CInt(row.Item(a.l.쯵챗())), Config.Item(a.l.챝쯿()).Split(","c))
                             End If
                         Next
                     End If
                 End If
                 Return dataset
             Catch ex As SqlClient.SqlException
-                쯥.찰(a.l.쯵챞() & query)
-                쯥.찰(a.l.쯵찙() & ex.ToString)
+                Log(a.l.쯵챞() & query)
+                Log(a.l.쯵찙() & ex.ToString)
 
             Catch ex As Exception
-                쯥.찰(a.l.챝쯾() & ex.ToString)
+                Log(a.l.챝쯾() & ex.ToString)
             End Try
         End If
 
@@ -528,29 +529,29 @@ Public Class SelectDocument
     End Function
 
     Public Function SearchDocuments(ByVal warunek As String) As Object
-        Dim constring As String = 찦.찰
+        Dim constring As String = DBConnect.GetConnectString()
         Dim zapytanie As String = a.l.찾()
         Dim wynik As New DataTable
         Dim wariant As String = a.l.찾()
         Dim poziom_kolumna As String = a.l.찾()
-        If CBool(쯥.찊.쯵(a.l.챙쯺())) Then
+        If CBool(Config.Item(a.l.챙쯺())) Then
             wariant = a.l.챙찳()
         Else
             wariant = a.l.챙챡()
         End If
-        If CDbl(쯥.찊.쯵(a.l.챙쯭())) = 0 Then
+        If CDbl(Config.Item(a.l.챙쯭())) = 0 Then
             poziom_kolumna = a.l.챙쯱()
-        ElseIf CDbl(쯥.찊.쯵(a.l.챙쯭())) = 1 Then
+        ElseIf CDbl(Config.Item(a.l.챙쯭())) = 1 Then
             poziom_kolumna = a.l.챙찺()
-        ElseIf CDbl(쯥.찊.쯵(a.l.챙쯭())) = 2 Then
+        ElseIf CDbl(Config.Item(a.l.챙쯭())) = 2 Then
             poziom_kolumna = a.l.챙찋()
-        ElseIf CDbl(쯥.찊.쯵(a.l.챙쯭())) = 3 Then
+        ElseIf CDbl(Config.Item(a.l.챙쯭())) = 3 Then
             poziom_kolumna = a.l.챙챗()
-        ElseIf CDbl(쯥.찊.쯵(a.l.챙쯭())) = 4 Then
+        ElseIf CDbl(Config.Item(a.l.챙쯭())) = 4 Then
             poziom_kolumna = a.l.챙챈()
-        ElseIf CDbl(쯥.찊.쯵(a.l.챙쯭())) = 5 Then
+        ElseIf CDbl(Config.Item(a.l.챙쯭())) = 5 Then
             poziom_kolumna = a.l.챙쯷()
-        ElseIf CDbl(쯥.찊.쯵(a.l.챙쯭())) = 6 Then
+        ElseIf CDbl(Config.Item(a.l.챙쯭())) = 6 Then
             poziom_kolumna = a.l.챙쯯()
         End If
 
@@ -564,11 +565,11 @@ Public Class SelectDocument
                 End Using
             End Using
 
-            If (쯥.찊.쯵(a.l.챝채()) = a.l.챝찖()) Then
-                If 쯥.찊.쯵(a.l.챝쯿()).Split(","c).Count() > 0 Then
+            If (Config.Item(a.l.챝채()) = a.l.챝찖()) Then
+                If Config.Item(a.l.챝쯿()).Split(","c).Count() > 0 Then
                     For Each row As DataRow In wynik.Rows
                         If IsDBNull(row.Item(a.l.챝찶())) OrElse row.Item(a.l.챝찶()) = a.l.찾() Then
-                            row.Item(a.l.챝찶()) = GetValueFromColumns(CInt(row.Item(a.l.쯵챗())), 쯥.찊.쯵(a.l.챝쯿()).Split(","c))
+                            row.Item(a.l.챝찶()) = GetValueFromColumns(CInt(row.Item(a.l.쯵챗())), Config.Item(a.l.챝쯿()).Split(","c))
                         End If
                     Next
                 End If
@@ -576,8 +577,8 @@ Public Class SelectDocument
 
             Return wynik
         Catch ex As SqlClient.SqlException
-            쯥.찰(a.l.쯵챞() & zapytanie)
-            쯥.찰(a.l.쯵찙() & ex.ToString)
+            Log(a.l.쯵챞() & zapytanie)
+            Log(a.l.쯵찙() & ex.ToString)
 
         End Try
 
@@ -600,7 +601,7 @@ Public Class SelectDocument
 
         Next
 
-        Dim constring As String = 찦.찰
+        Dim constring As String = DBConnect.GetConnectString()
         Dim zapytanie As String = a.l.찾()
         Dim wynik As New DataTable
         Dim id_fk As String = a.l.찾()
@@ -647,8 +648,8 @@ Public Class SelectDocument
             Return wynik
 
         Catch ex As SqlClient.SqlException
-            쯥.찰(a.l.쯵챞() & zapytanie)
-            쯥.찰(a.l.쯵찙() & ex.ToString)
+            Log(a.l.쯵챞() & zapytanie)
+            Log(a.l.쯵찙() & ex.ToString)
 
         End Try
 
@@ -666,7 +667,7 @@ Public Class SelectDocument
 
                 End If
             Catch ex As Exception
-                쯥.찰(a.l.챝쯣() & ex.Message)
+                Log(a.l.챝쯣() & ex.Message)
             End Try
 
         Next
@@ -675,7 +676,7 @@ Public Class SelectDocument
     End Function
 
     Public Function GetColumnValue(ByVal documentId As Integer, ByVal poziom As Integer) As Object
-        Dim constring As String = 찦.찰
+        Dim constring As String = DBConnect.GetConnectString()
         Dim query As String = a.l.찾()
         Dim kolumna As String = a.l.찾()
         If (poziom = 0) Then

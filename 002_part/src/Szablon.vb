@@ -7,10 +7,10 @@ Public Class Szablon
         tresc = tresc.Replace(a.l.쯿찐(), Now.ToString(a.l.쯿챒()))
 
 
-        tresc = tresc.Replace(a.l.채쯼(), 찌.쯵(wiersz(a.l.챖()), a.l.찾()))
-        tresc = tresc.Replace(a.l.채쯻(), 찌.쯵(wiersz(a.l.챖()), wiersz(a.l.쯵찤())))
-        tresc = tresc.Replace(a.l.쯿찫(), 찌.챙(wiersz(a.l.챖()), a.l.찾()))
-        tresc = tresc.Replace(a.l.쯿찉(), 찌.챙(wiersz(a.l.챖()), wiersz(a.l.쯵찤())))
+        tresc = tresc.Replace(a.l.채쯼(), GtHelper.TranslateCode(wiersz(a.l.챖()), a.l.찾()))
+        tresc = tresc.Replace(a.l.채쯻(), GtHelper.TranslateCode(wiersz(a.l.챖()), wiersz(a.l.쯵찤())))
+        tresc = tresc.Replace(a.l.쯿찫(), GtHelper.TranslateName(wiersz(a.l.챖()), a.l.찾()))
+        tresc = tresc.Replace(a.l.쯿찉(), GtHelper.TranslateName(wiersz(a.l.챖()), wiersz(a.l.쯵찤())))
 
         ' Only this date has a DBNull guard; the other conversions rely on On Error Resume Next.
         If IsDBNull(wiersz(a.l.쯹())) = False Then
@@ -108,8 +108,8 @@ Public Class Szablon
         tresc = tresc.Replace(a.l.쯿쯹, a.l.쯿찒())
         tresc = tresc.Replace(a.l.쯿쯳, a.l.쯿챟())
 
-        tresc = tresc.Replace(a.l.쯿찒(), 챓.찰(wiersz(a.l.찈()), False))
-        tresc = tresc.Replace(a.l.쯿챟(), 챓.찰(wiersz(a.l.찈()), True))
+        tresc = tresc.Replace(a.l.쯿찒(), SelectDocument.BuildItemsQuery(wiersz(a.l.찈()), False))
+        tresc = tresc.Replace(a.l.쯿챟(), SelectDocument.BuildItemsQuery(wiersz(a.l.찈()), True))
 
 
         ' Extra pairs run last, so their keys can also match text that came from row values.
@@ -131,10 +131,10 @@ Public Class Szablon
 
     Public Shared Function WypelnijZPliku(plik As String, wiersz As System.Data.DataRow, Optional slownik As System.Collections.Generic.Dictionary(Of String, String) = Nothing) As Object
         Dim wynik As String = String.Empty
-        ' A missing file is reported through 쯥.찰 and an empty string is returned.
-        If System.IO.File.Exists(New Uri(쯥.찃.찠 & a.l.쯿찄() & plik).LocalPath) = True Then
-            wynik = Szablon.Wypelnij(챙.쯵찆.FileSystem.OpenTextFileReader(New Uri(쯥.찃.찠 & a.l.쯿찄() & plik).LocalPath).ReadToEnd(), wiersz, slownik)
-        Else : 쯥.찰(a.l.쯿챐() & plik)
+        ' A missing file is reported through Log and an empty string is returned.
+        If System.IO.File.Exists(New Uri(Session.찠 & a.l.쯿찄() & plik).LocalPath) = True Then
+            wynik = Szablon.Wypelnij(My.Computer.FileSystem.OpenTextFileReader(New Uri(Session.찠 & a.l.쯿찄() & plik).LocalPath).ReadToEnd(), wiersz, slownik)
+        Else : Log(a.l.쯿챐() & plik)
         End If
         Return wynik
     End Function

@@ -7,7 +7,7 @@ Public Class OrderXmlExporter
         ' list throws here.
         If orderIds.Count = 0 Then Return True
 
-        Dim connectionString As String = 찦.찰()
+        Dim connectionString As String = DBConnect.GetConnectString()
         ' The integer IDs are joined into the query text, so the database receives one statement
         ' for all chosen orders.
         Dim query As String = a.l.쯿찝 & String.Join(a.l.쯵, orderIds) & a.l.챙
@@ -33,7 +33,7 @@ Public Class OrderXmlExporter
                     ' method is called. A DBNull there throws InvalidCastException and stops the
                     ' export partway.
                     writer.WriteElementString(a.l.챝, order(a.l.찈))
-                    writer.WriteElementString(a.l.쯿착, 찌.쯵(order(a.l.챖), a.l.찾))
+                    writer.WriteElementString(a.l.쯿착, GtHelper.TranslateCode(order(a.l.챖), a.l.찾))
                     writer.WriteElementString(a.l.쯿챔, order(a.l.찅))
                     ' DBNull is replaced with a.l.찾 first because WriteElementString needs text.
                     writer.WriteElementString(a.l.쯿찔, CStr(IIf(IsDBNull(order(a.l.쯿챁)), a.l.찾, order(a.l.쯿챁))))
@@ -108,7 +108,7 @@ Public Class OrderXmlExporter
                     Dim printQuery As String
                     ' This uses the same conversion as the element written for a.l.챖, so the print
                     ' query chosen always matches the value exported above.
-                    If {a.l.찖찶, a.l.찶찌, a.l.찶찐, a.l.찶챒, a.l.채찜}.Contains(CStr(찌.쯵(order(a.l.챖), a.l.찾))) Then
+                    If {a.l.찖찶, a.l.찶찌, a.l.찶찐, a.l.찶챒, a.l.채찜}.Contains(CStr(GtHelper.TranslateCode(order(a.l.챖), a.l.찾))) Then
                         printQuery = a.l.찶찫 & order(a.l.찈) & a.l.찶찉
                     Else
                         printQuery = a.l.찶찆 & order(a.l.찈) & a.l.찶찉

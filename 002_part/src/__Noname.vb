@@ -64,7 +64,7 @@ Public Class 쯾
         챒 = a.l.찾()
         찫 = a.l.찾()
         찉 = a.l.챀()
-        찆 = Global.찰.찌.챝()
+        찆 = Global.찰.GtHelper.AppVersion()
         찱 = a.l.찾()
         쯶 = a.l.찾()
 
@@ -101,8 +101,8 @@ Public Class 쯾
 
         values.Clear()
 
-        If IO.File.Exists(Global.찰.쯥.찃.찢 & a.l.쯴()) Then
-            Global.찰.쯥.찰(a.l.쯽())
+        If IO.File.Exists(Global.찰.Glowny.Session.찢 & a.l.쯴()) Then
+            Global.찰.Glowny.Log(a.l.쯽())
 
             values.Add(a.l.챠(), a.l.찾())
             values.Add(a.l.챞(), a.l.찾())
@@ -112,7 +112,7 @@ Public Class 쯾
             Dim xmlDoc As New XmlDocument
             Dim data As New DataSet
 
-            CallByName(xmlDoc, a.l.쯬(), CallType.Method, Global.찰.쯥.찃.찢 & a.l.쯴())
+            CallByName(xmlDoc, a.l.쯬(), CallType.Method, Global.찰.Glowny.Session.찢 & a.l.쯴())
             data.ReadXml(New XmlTextReader(New IO.StringReader(xmlDoc.DocumentElement.OuterXml)))
 
             values.Item(a.l.챠()) = data.Tables(0).Rows(0).Item(a.l.챠()).ToString
@@ -124,10 +124,10 @@ Public Class 쯾
 
             If profile.찶() = True Then
                 profile.채()
-                IO.File.Delete(Global.찰.쯥.찃.찢 & a.l.쯴())
-                Global.찰.쯥.찰(a.l.쯼())
+                IO.File.Delete(Global.찰.Glowny.Session.찢 & a.l.쯴())
+                Global.찰.Glowny.Log(a.l.쯼())
             Else
-                Global.찰.쯥.찰(a.l.쯻() & profile.쯨)
+                Global.찰.Glowny.Log(a.l.쯻() & profile.쯨)
             End If
         End If
     End Function
@@ -171,14 +171,14 @@ Public Class 쯾
 
         찲 = Encrypt(sw.ToString(), a.l.쯵쯵())
 
-        IO.File.WriteAllText(Global.찰.쯥.찃.찢 & a.l.쯵챙(), 찲)
+        IO.File.WriteAllText(Global.찰.Glowny.Session.찢 & a.l.쯵챙(), 찲)
 
         Return True
     End Function
 
     Public Function 찖() As Object
         Try
-            찲 = IO.File.ReadAllText(Global.찰.쯥.찃.찢 & a.l.쯵챙())
+            찲 = IO.File.ReadAllText(Global.찰.Glowny.Session.찢 & a.l.쯵챙())
 
             If 찲.Length > 0 Then
                 Dim decrypted As String = Decrypt(찲, a.l.쯵쯵())
@@ -309,7 +309,7 @@ Public Class 쯾
                 찧 = a.l.찾()
                 챆 = w
 
-                IO.File.Delete(Global.찰.쯥.찃.찢 & a.l.쯵챙())
+                IO.File.Delete(Global.찰.Glowny.Session.찢 & a.l.쯵챙())
 
                 Return True
             ElseIf parts(1) = a.l.쯵챂() Then
@@ -401,7 +401,7 @@ Public Class 쯾
                     챆 = v
 
                     쯨 = parts(1)
-                    IO.File.Delete(Global.찰.쯥.찃.찢 & a.l.쯵챙())
+                    IO.File.Delete(Global.찰.Glowny.Session.찢 & a.l.쯵챙())
                     Exit Select
                 Case Else
                     챆 = w
@@ -415,7 +415,7 @@ Public Class 쯾
 
             If 쯨.Length > 1 Then MsgBox(쯨, MsgBoxStyle.Exclamation)
 
-            If 챑 Then Global.찰.쯥.찰(a.l.쯵챒())
+            If 챑 Then Global.찰.Glowny.Log(a.l.쯵챒())
 
             Return True
         End If
@@ -490,7 +490,7 @@ Public Class 쯾
                 Return responseText
             End If
         Catch ex As Exception
-            Global.찰.쯥.찰(a.l.쯵쯸() & ex.Message)
+            Global.찰.Glowny.Log(a.l.쯵쯸() & ex.Message)
         End Try
 
         Return Nothing

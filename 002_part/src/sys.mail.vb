@@ -19,67 +19,67 @@ Public Class 챂
         Dim travalidat As New 찧
         ' Uses the configured sender address if it is valid, otherwise the name that is also
         ' passed to Authenticate.
-        If travalidat.찰(쯥.찊.쯵(쯥.챝찫)) Then
-            arElse = 쯥.찊.쯵(쯥.챝찫)
+        If travalidat.찰(Config.Item(쯥.챝찫)) Then
+            arElse = Config.Item(쯥.챝찫)
         Else
-            arElse = 쯥.찊.쯵(쯥.챝찉)
+            arElse = Config.Item(쯥.챝찉)
         End If
 
         Dim message As New MimeMessage
         Try
-            message.From.Add(New MailboxAddress(쯥.찊.쯵(쯥.챝찆), arElse))
+            message.From.Add(New MailboxAddress(Config.Item(쯥.챝찆), arElse))
             ' In this branch toAddress is ignored and the configured list is used instead. If that
             ' list is empty, the mail goes to the sender.
-            If 쯥.찊.쯵(쯥.챝찱) Or 쯥.챛 Then
-                If 쯥.찊.쯵(쯥.챝쯶).Length > 0 Then
+            If Config.Item(쯥.챝찱) Or DemoMode Then
+                If Config.Item(쯥.챝쯶).Length > 0 Then
                     ' Blank pieces and invalid entries fail validation and are silently dropped,
                     ' so To can end up empty.
-                    For Each address As String In 쯥.찊.쯵(쯥.챝쯶).Split({" "c, ";"c,
+                    For Each address As String In Config.Item(쯥.챝쯶).Split({" "c, ";"c,
                                                                     ","c})
                         If travalidat.찰(address.Trim) Then
-                            message.To.Add(New MailboxAddress(address.Trim))
+                            message.To.Add(MailboxAddress.Parse(address.Trim))
                         End If
 
                     Next
                 Else
-                    If 쯥.찊.쯵(쯥.챝찫).Length > 0 Then
-                        message.To.Add(New MailboxAddress(쯥.찊.쯵(쯥.챝찫)))
+                    If Config.Item(쯥.챝찫).Length > 0 Then
+                        message.To.Add(MailboxAddress.Parse(Config.Item(쯥.챝찫)))
                     Else
-                        message.To.Add(New MailboxAddress(쯥.찊.쯵(쯥.챝찉)))
+                        message.To.Add(MailboxAddress.Parse(Config.Item(쯥.챝찉)))
                     End If
                 End If
             Else
-                If 찶.찰(toAddress, {쯥.챝찛, 쯥.찏, 쯥.영}) Then
+                If Teksty.Contains(toAddress, {쯥.챝찛, 쯥.찏, 쯥.영}) Then
                     For Each address As String In toAddress.Split({" "c, ";"c,
                                                     ","c})
                         If travalidat.찰(address.Trim) Then
-                            message.To.Add(New MailboxAddress(address.Trim))
+                            message.To.Add(MailboxAddress.Parse(address.Trim))
                         End If
                     Next
                 Else
                     ' The whole string becomes one mailbox and is not validated.
-                    message.To.Add(New MailboxAddress(toAddress))
+                    message.To.Add(MailboxAddress.Parse(toAddress))
                 End If
             End If
 
-            If 쯥.찊.쯵(쯥.챝쯸).Length > 0 Then
-                If travalidat.찰(쯥.찊.쯵(쯥.챝쯸)) Then
-                    message.ReplyTo.Add(New MailboxAddress(쯥.찊.쯵(쯥.챝쯸)))
+            If Config.Item(쯥.챝쯸).Length > 0 Then
+                If travalidat.찰(Config.Item(쯥.챝쯸)) Then
+                    message.ReplyTo.Add(MailboxAddress.Parse(Config.Item(쯥.챝쯸)))
                 End If
             End If
-            If 쯥.찊.쯵(쯥.챝차).Length > 0 Then
-                If 쯥.찊.쯵(쯥.챝차).Length > 0 Then
-                    For Each address As String In 쯥.찊.쯵(쯥.챝차).Split({" "c, ";"c,
+            If Config.Item(쯥.챝차).Length > 0 Then
+                If Config.Item(쯥.챝차).Length > 0 Then
+                    For Each address As String In Config.Item(쯥.챝차).Split({" "c, ";"c,
                                                                     ","c})
                         If travalidat.찰(address.Trim) Then
-                            message.Cc.Add(New MailboxAddress(address.Trim))
+                            message.Cc.Add(MailboxAddress.Parse(address.Trim))
                         End If
 
                     Next
                 End If
             End If
-            If 쯥.찊.쯵(쯥.챝챆) Then
-                message.Headers(MimeKit.HeaderId.Sender) = New MailboxAddress(arElse).ToString
+            If Config.Item(쯥.챝챆) Then
+                message.Headers(MimeKit.HeaderId.DispositionNotificationTo) = MailboxAddress.Parse(arElse).ToString
             End If
             Dim builder = New BodyBuilder
             builder.HtmlBody = body
@@ -92,17 +92,17 @@ Public Class 챂
             message.Body = builder.ToMessageBody
 
             message.Subject = subject
-            If 쯥.찊.쯵(쯥.챝찂) > 0 Then
+            If Config.Item(쯥.챝찂) > 0 Then
                 ' A value of 1 gives the lowest priority and any other positive value gives the
                 ' highest. Zero keeps the default.
-                message.Priority = IIf(쯥.찊.쯵(쯥.챝찂) = 1, MessagePriority.NonUrgent, MessagePriority.Urgent)
-                message.XPriority = IIf(쯥.찊.쯵(쯥.챝찂) = 1, XMessagePriority.Lowest, XMessagePriority.Highest)
+                message.Priority = IIf(Config.Item(쯥.챝찂) = 1, MessagePriority.NonUrgent, MessagePriority.Urgent)
+                message.XPriority = IIf(Config.Item(쯥.챝찂) = 1, XMessagePriority.Lowest, XMessagePriority.Highest)
             End If
 
             ' Send
             Dim client As SmtpClient
 
-            If 쯥.찊.쯵(쯥.챝찪) Then
+            If Config.Item(쯥.챝찪) Then
                 client = New 창()
             Else
                 client = New SmtpClient()
@@ -113,23 +113,23 @@ Public Class 챂
                     Function(sender, certificate, chain, errors) errors = SslPolicyErrors.None
             ' A value of 1 selects StartTls and any other positive value selects SslOnConnect.
             ' Zero or a negative value means no encryption.
-            client.Connect(쯥.찊.쯵(쯥.챝찯),
-                               쯥.찊.쯵(쯥.챝챑), If(쯥.찊.쯵(쯥.챝쯩) > 0,
-                                                   If(쯥.찊.쯵(쯥.챝쯩) = 1, SecureSocketOptions.StartTls, SecureSocketOptions.SslOnConnect),
+            client.Connect(Config.Item(쯥.챝찯),
+                               CInt(Config.Item(쯥.챝챑)), If(Config.Item(쯥.챝쯩) > 0,
+                                                   If(Config.Item(쯥.챝쯩) = 1, SecureSocketOptions.StartTls, SecureSocketOptions.SslOnConnect),
                                                    SecureSocketOptions.None))
-            client.Authenticate(쯥.찊.쯵(쯥.챝찉), 쯥.찊.쯵(쯥.챝쯪))
+            client.Authenticate(Config.Item(쯥.챝찉), Config.Item(쯥.챝쯪))
             client.Send(message)
             client.Disconnect(True)
-            쯥.찰(쯥.챝찎 & toAddress & 쯥.챝쯨)
+            Log(쯥.챝찎 & toAddress & 쯥.챝쯨)
             at = {쯥.성, 쯥.찾}
         Catch x As AuthenticationException
-            쯥.찰(쯥.챝찲)
+            Log(쯥.챝찲)
             at = {쯥.챂, 쯥.찾}
         Catch x As SslHandshakeException
-            쯥.찰(쯥.챝챕)
+            Log(쯥.챝챕)
             at = {쯥.챂, 쯥.찾}
         Catch ex As Exception
-            쯥.찰(쯥.챝찷 & ex.Message)
+            Log(쯥.챝찷 & ex.Message)
             at = {쯥.챂, 쯥.찾}
         End Try
         Return at
@@ -145,30 +145,30 @@ Public Class 챂
     End Sub
     Public Shared Function 쯵() As Object
         Dim validator = New 찧
-        If 쯥.찊.쯵(쯥.챝쯶).Length = 0 Then
-            쯥.찰(쯥.챝찈)
+        If Config.Item(쯥.챝쯶).Length = 0 Then
+            Log(쯥.챝찈)
             Return False
         End If
         Dim fromAddress As String
-        If validator.찰(쯥.찊.쯵(쯥.챝찫)) Then
-            fromAddress = 쯥.찊.쯵(쯥.챝찫)
+        If validator.찰(Config.Item(쯥.챝찫)) Then
+            fromAddress = Config.Item(쯥.챝찫)
         Else
-            fromAddress = 쯥.찊.쯵(쯥.챝찉)
+            fromAddress = Config.Item(쯥.챝찉)
         End If
         Dim templatecontents As String = String.Empty
         ' This runs outside the Try, so a missing template throws to the caller instead of
         ' returning False.
-        templatecontents = My.Computer.FileSystem.OpenTextFileReader(New Uri(쯥.찃.찠 & 쯥.챝챖).LocalPath).ReadToEnd
+        templatecontents = My.Computer.FileSystem.OpenTextFileReader(New Uri(Session.찠 & 쯥.챝챖).LocalPath).ReadToEnd
         templatecontents = templatecontents.Replace(쯥.챝찾, String.Join(쯥.찾, 찳))
         Try
             Dim message As New MimeMessage
-            message.From.Add(New MailboxAddress(쯥.찊.쯵(쯥.챝찆), fromAddress))
+            message.From.Add(New MailboxAddress(Config.Item(쯥.챝찆), fromAddress))
 
 
-            For Each address As String In 쯥.찊.쯵(쯥.챝쯶).Split({" "c, ";"c,
+            For Each address As String In Config.Item(쯥.챝쯶).Split({" "c, ";"c,
                                                                     ","c})
                 If validator.찰(address.Trim) Then
-                    message.To.Add(New MailboxAddress(address.Trim))
+                    message.To.Add(MailboxAddress.Parse(address.Trim))
                 End If
 
             Next
@@ -182,28 +182,28 @@ Public Class 챂
             ' Send
             Dim client As SmtpClient
 
-            If 쯥.찊.쯵(쯥.챝찪) Then
+            If Config.Item(쯥.챝찪) Then
                 client = New 창()
             Else
                 client = New SmtpClient()
             End If
             client.ServerCertificateValidationCallback =
                     Function(sender, certificate, chain, errors) errors = SslPolicyErrors.None
-            client.Connect(쯥.찊.쯵(쯥.챝찯),
-                               쯥.찊.쯵(쯥.챝챑), If(쯥.찊.쯵(쯥.챝쯩) > 0,
-                                                   If(쯥.찊.쯵(쯥.챝쯩) = 1, SecureSocketOptions.StartTls, SecureSocketOptions.SslOnConnect),
+            client.Connect(Config.Item(쯥.챝찯),
+                               CInt(Config.Item(쯥.챝챑)), If(Config.Item(쯥.챝쯩) > 0,
+                                                   If(Config.Item(쯥.챝쯩) = 1, SecureSocketOptions.StartTls, SecureSocketOptions.SslOnConnect),
                                                    SecureSocketOptions.None))
-            client.Authenticate(쯥.찊.쯵(쯥.챝찉), 쯥.찊.쯵(쯥.챝쯪))
+            client.Authenticate(Config.Item(쯥.챝찉), Config.Item(쯥.챝쯪))
             client.Send(message)
             client.Disconnect(True)
-            쯥.찰(쯥.챝찅)
+            Log(쯥.챝찅)
             Return True
         Catch x As AuthenticationException
-            쯥.찰(쯥.챝찘)
+            Log(쯥.챝찘)
         Catch x As SslHandshakeException
-            쯥.찰(쯥.챝찣)
+            Log(쯥.챝찣)
         Catch ex As Exception
-            쯥.찰(쯥.챝쯧 & ex.Message)
+            Log(쯥.챝쯧 & ex.Message)
         End Try
         Return False
     End Function

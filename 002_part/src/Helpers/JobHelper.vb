@@ -17,7 +17,7 @@ Public Class JobHelper
         text = text + Literals.Text.Separator() + kind + Literals.Text.Suffix()
 
         Try
-            Dim connectionString As String = Database.GetConnectionString()
+            Dim connectionString As String = DBConnect.GetConnectString()
 
             Dim table As DataTable = New DataTable()
             Dim connection As SqlConnection
@@ -34,22 +34,22 @@ Public Class JobHelper
             command.CommandText = Literals.Text.CommandInsert()
 
             Dim parameters As SqlParameterCollection = command.Parameters
-            parameters.Add(New SqlParameter(Literals.Text.Param1(), AppState.Session.Id))
+            parameters.Add(New SqlParameter(Literals.Text.Param1(), Glowny.Session.찔))
             parameters.Add(New SqlParameter(Literals.Text.Param2(), System.DateTime.Now.ToString(Literals.Text.DateFormat())))
-            parameters.Add(New SqlParameter(Literals.Text.Param3(), Tools.Translate(CStr(row(Literals.Text.Column1())), Literals.Text.DefaultText())))
+            parameters.Add(New SqlParameter(Literals.Text.Param3(), GtHelper.TranslateCode(CStr(row(Literals.Text.Column1())), Literals.Text.DefaultText())))
             parameters.Add(New SqlParameter(Literals.Text.Param4(), text))
             parameters.Add(New SqlParameter(Literals.Text.Param5(), row(Literals.Text.Column2())))
             parameters.Add(New SqlParameter(Literals.Text.Param6(), row(Literals.Text.Column3()).ToString()))
             ' Or evaluates both sides, so the setting always goes through CBool; a value it cannot
             ' convert is caught and logged below.
-            parameters.Add(New SqlParameter(Literals.Text.Param7(), If(AppState.Flag Or CBool(AppState.Settings.GetValue(Literals.Text.SettingFlag())), Literals.Text.AltValue(), note)))
+            parameters.Add(New SqlParameter(Literals.Text.Param7(), If(Glowny.DemoMode Or CBool(Glowny.Config.Item(Literals.Text.SettingFlag())), Literals.Text.AltValue(), note)))
             parameters.Add(New SqlParameter(Literals.Text.Param8(), row(Literals.Text.Column4())))
-            parameters.Add(New SqlParameter(Literals.Text.Param9(), AppState.Station))
+            parameters.Add(New SqlParameter(Literals.Text.Param9(), Glowny.ComputerName))
 
             command.ExecuteNonQuery()
             connection.Close()
         Catch ex As Exception
-            AppState.LogError(Literals.Text.ErrorPrefixLog() + ex.Message)
+            Glowny.Log(Literals.Text.ErrorPrefixLog() + ex.Message)
         End Try
 
         ' True even when the insert failed and was only logged; False means only that row was
@@ -60,10 +60,10 @@ Public Class JobHelper
     Public Shared Function PrepareJobLog() As Object
         ' If any one of the three settings is empty, the cleanup is skipped and still reported as
         ' success.
-        If (AppState.Settings.GetValue(Literals.Text.SettingKey1()).Length = 0 Or AppState.Settings.GetValue(Literals.Text.SettingKey2()).Length = 0 Or AppState.Settings.GetValue(Literals.Text.SettingKey3()).Length = 0) Then Return True
+        If (Glowny.Config.Item(Literals.Text.SettingKey1()).Length = 0 Or Glowny.Config.Item(Literals.Text.SettingKey2()).Length = 0 Or Glowny.Config.Item(Literals.Text.SettingKey3()).Length = 0) Then Return True
 
         Try
-            Dim connectionString As String = Database.GetConnectionString()
+            Dim connectionString As String = DBConnect.GetConnectString()
 
             Dim table As DataTable = New DataTable()
             Dim connection As SqlConnection
@@ -76,7 +76,7 @@ Public Class JobHelper
             command.ExecuteNonQuery()
             connection.Close()
         Catch ex As Exception
-            AppState.LogError(Literals.Text.ErrorPrefixCleanup() + ex.Message)
+            Glowny.Log(Literals.Text.ErrorPrefixCleanup() + ex.Message)
             Return False
         End Try
 

@@ -1,0 +1,61 @@
+Imports System.IO
+
+''' <summary>
+''' One run of the sender for one profile: loads the profile's settings into Config and gives the
+''' folders of the run. A profile is a folder under the profiles folder with a settings file of
+''' key=value lines; the desktop app reads and writes the same file.
+''' </summary>
+Public Class 찐
+    ' The program's data folder: the licence file and the profiles folder.
+    Public Shared Root As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), GetType(찐).Assembly.GetName().Name)
+
+    Public Profile As String
+    ' The run's id, which also names the run's output folder.
+    Public 찔 As String
+    ' The profile's folder, ending in a separator: the log file and the templates.
+    Public 찠 As String
+    ' The output folder, which holds one folder a run.
+    Public 찟 As String
+    ' The extra attachments added to every mail.
+    Public 챔 As String
+    ' The licence folder, ending in a separator.
+    Public 찢 As String = Root & Path.DirectorySeparatorChar
+
+    Public Shared Function ProfilesFolder() As String
+        Return Path.Combine(Root, "profiles")
+    End Function
+
+    Public Shared Function SettingsFile(profile As String) As String
+        Return Path.Combine(ProfilesFolder(), profile, "settings.ini")
+    End Function
+
+    ''' <summary>Loads the profile's settings; False, with nothing loaded, for a profile that does not exist.</summary>
+    Public Function 찰(profile As String) As Boolean
+        If profile.Trim().Length = 0 OrElse Not File.Exists(SettingsFile(profile)) Then Return False
+        Me.Profile = profile
+        찠 = Path.GetDirectoryName(SettingsFile(profile)) & Path.DirectorySeparatorChar
+        찟 = 찠 & "output"
+        챔 = 찠 & "attachments"
+        For Each linia As String In File.ReadAllLines(SettingsFile(profile))
+            Dim znak As Integer = linia.IndexOf("="c)
+            If znak > 0 Then Config.Item(linia.Substring(0, znak).Trim()) = linia.Substring(znak + 1)
+        Next
+        Return True
+    End Function
+
+    ''' <summary>Opens the run: gives it its id and makes the output folder.</summary>
+    Public Sub 챙()
+        찔 = DateTime.Now.ToString("yyyyMMddHHmmss")
+        Directory.CreateDirectory(찟)
+    End Sub
+
+    ''' <summary>Makes the run's own output folder, where the documents are printed.</summary>
+    Public Sub 쯵()
+        Directory.CreateDirectory(찟 & a.l.챙찐 & 찔)
+    End Sub
+
+    ''' <summary>Closes the run: its output folder goes once its files have been sent, saved and copied.</summary>
+    Public Sub 찰()
+        If 찟 IsNot Nothing AndAlso Directory.Exists(찟 & a.l.챙찐 & 찔) Then Directory.Delete(찟 & a.l.챙찐 & 찔, True)
+    End Sub
+End Class
