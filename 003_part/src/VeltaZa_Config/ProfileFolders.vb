@@ -30,6 +30,16 @@ Public Class ProfileFolders
 
     Public SharedDataFolder As Object = settingsFolder & AppGlobals.Paths.SharedSubFolder
 
+    '📁 Folder of the program's own log
+    Public 쬹쭷 As Object = settingsFolder
+
+    '📃 The sender's run log of the current profile, shown in the log tab
+    Public ReadOnly Property 쬹쭑 As String
+        Get
+            Return System.IO.Path.GetDirectoryName(찰.찐.SettingsFile(ProfileName)) & System.IO.Path.DirectorySeparatorChar & 찰.a.l.채찓
+        End Get
+    End Property
+
 #Region "Get Directories"
     Public Sub SetProfile(ByVal name As String)
 
@@ -54,10 +64,10 @@ Public Class ProfileFolders
             ProfileName = name
 
             '📃 Folder stored in the profile
-            If System.IO.File.Exists(AppGlobals.Profiles.ProfileFolder & AppGlobals.Paths.GameFolderFile) Then
-                ' This reads the path from AppGlobals.Profiles, not from this instance, and if the
+            If System.IO.File.Exists(쬶.쮏.쮤쭚.ProfileFolder & AppGlobals.Paths.GameFolderFile) Then
+                ' This reads the path from 쮏.쮤쭚, not from this instance, and if the
                 ' file is missing GameFolder keeps the value from the previous profile.
-                GameFolder = System.IO.File.ReadAllText(AppGlobals.Profiles.ProfileFolder & AppGlobals.Paths.GameFolderFile).Trim
+                GameFolder = System.IO.File.ReadAllText(쬶.쮏.쮤쭚.ProfileFolder & AppGlobals.Paths.GameFolderFile).Trim
 
             End If
         End If
@@ -83,37 +93,37 @@ Public Class ProfileFolders
 
             ' The profile must be set before LoadSettings so that Settings holds the named
             ' profile's values.
-            AppGlobals.Profiles.SetProfile(name)
-            AppGlobals.ProfileInfo.LoadSettings()
+            쬶.쮏.쮤쭚.SetProfile(name)
+            쬶.쮏.쮤쭢.쭡()
 
             Dim Bl As Boolean
 
-            If AppGlobals.Settings(AppGlobals.Paths.ExportEnabledKey) Then
+            If 쬶.쮏.쮤쭈(AppGlobals.Paths.ExportEnabledKey) Then
 
                 ' The return value of this plain Export is ignored, and Bl is set only by the
                 ' calls below.
                 If ProfileExport.CheckExport(name) Then ProfileExport.Export(name)
 
-                If AppGlobals.Settings(AppGlobals.Paths.PublicCDLCEnabledKey) Then
+                If 쬶.쮏.쮤쭈(AppGlobals.Paths.PublicCDLCEnabledKey) Then
 
                     ' When the local client download equals the default value, the mirror
                     ' directory is passed. Otherwise the local directory is passed.
                     Bl = ProfileExport.Export(name,
-                               AppGlobals.Settings(AppGlobals.Paths.LocalClientDownloadKey),
-                               If(AppGlobals.Settings(AppGlobals.Paths.LocalClientDownloadKey) = AppGlobals.Paths.DefaultClientDownload, AppGlobals.Settings(AppGlobals.Paths.MirrorDirectoryKey), AppGlobals.Settings(AppGlobals.Paths.LocalDirectoryKey)),
-                               AppGlobals.Settings(AppGlobals.Paths.CDLCListKey),
-                               AppGlobals.Settings(AppGlobals.Paths.PublicClientDownloadKey),
-                               AppGlobals.Settings(AppGlobals.Paths.PublicCDLCFolderKey),
-                               AppGlobals.Settings(AppGlobals.Paths.PublicCDLCFileIDFolderKey))
+                               쬶.쮏.쮤쭈(AppGlobals.Paths.LocalClientDownloadKey),
+                               If(쬶.쮏.쮤쭈(AppGlobals.Paths.LocalClientDownloadKey) = AppGlobals.Paths.DefaultClientDownload, 쬶.쮏.쮤쭈(AppGlobals.Paths.MirrorDirectoryKey), 쬶.쮏.쮤쭈(AppGlobals.Paths.LocalDirectoryKey)),
+                               쬶.쮏.쮤쭈(AppGlobals.Paths.CDLCListKey),
+                               쬶.쮏.쮤쭈(AppGlobals.Paths.PublicClientDownloadKey),
+                               쬶.쮏.쮤쭈(AppGlobals.Paths.PublicCDLCFolderKey),
+                               쬶.쮏.쮤쭈(AppGlobals.Paths.PublicCDLCFileIDFolderKey))
 
                 Else
 
                     ' Public export is off here, so both public folder arguments are Nothing.
                     Bl = ProfileExport.Export(name,
-                               AppGlobals.Settings(AppGlobals.Paths.LocalClientDownloadKey),
-                               If(AppGlobals.Settings(AppGlobals.Paths.LocalClientDownloadKey) = AppGlobals.Paths.DefaultClientDownload, AppGlobals.Settings(AppGlobals.Paths.MirrorDirectoryKey), AppGlobals.Settings(AppGlobals.Paths.LocalDirectoryKey)),
-                               AppGlobals.Settings(AppGlobals.Paths.CDLCListKey),
-                               AppGlobals.Settings(AppGlobals.Paths.PublicClientDownloadKey),
+                               쬶.쮏.쮤쭈(AppGlobals.Paths.LocalClientDownloadKey),
+                               If(쬶.쮏.쮤쭈(AppGlobals.Paths.LocalClientDownloadKey) = AppGlobals.Paths.DefaultClientDownload, 쬶.쮏.쮤쭈(AppGlobals.Paths.MirrorDirectoryKey), 쬶.쮏.쮤쭈(AppGlobals.Paths.LocalDirectoryKey)),
+                               쬶.쮏.쮤쭈(AppGlobals.Paths.CDLCListKey),
+                               쬶.쮏.쮤쭈(AppGlobals.Paths.PublicClientDownloadKey),
                                Nothing,
                                Nothing)
 
@@ -133,7 +143,7 @@ Public Class ProfileFolders
 
         Catch ex As Exception
             MsgBox(AppGlobals.Texts.ExportError & ex.Message, MsgBoxStyle.Exclamation)
-            AppGlobals.WriteLog(AppGlobals.Texts.ExportErrorLog & ex.Message)
+            쬶.쮏.쮣(AppGlobals.Texts.ExportErrorLog & ex.Message)
         End Try
 
         ' Only the administrator check returns False. Every other path, including a caught
@@ -215,7 +225,7 @@ Public Class ProfileFolders
                 System.IO.Directory.CreateDirectory(profilesFolder & AppGlobals.Paths.PathSeparator & name)
 
                 '🗃 Secure the profile folder
-                AppGlobals.SecureFolder(profilesFolder & AppGlobals.Paths.PathSeparator & name)
+                쬶.쮏.쬶(profilesFolder & AppGlobals.Paths.PathSeparator & name)
 
                 '📁 Create Profile Data Folder
                 System.IO.Directory.CreateDirectory(profilesFolder & AppGlobals.Paths.PathSeparator & name & AppGlobals.Paths.DataFolder)
@@ -237,7 +247,7 @@ Public Class ProfileFolders
                 Wr.Close()
 
                 'Set ProfileInfo
-                AppGlobals.ProfileInfo.InitializeProfile(profilesFolder & AppGlobals.Paths.PathSeparator & name & AppGlobals.Paths.ProfileFile)
+                쬶.쮏.쮤쭢.InitializeProfile(profilesFolder & AppGlobals.Paths.PathSeparator & name & AppGlobals.Paths.ProfileFile)
 
                 'Copy from Installpath to Profiles Directory
                 '-------------------------------------------------------------------------------------------------
@@ -256,8 +266,8 @@ Public Class ProfileFolders
 
         Catch ex As Exception
             MsgBox(AppGlobals.Texts.CreateProfileError & name, MsgBoxStyle.Critical)
-            AppGlobals.WriteLog(AppGlobals.Texts.CreateProfileErrorLog)
-            AppGlobals.WriteLog(ex.Message)
+            쬶.쮏.쮣(AppGlobals.Texts.CreateProfileErrorLog)
+            쬶.쮏.쮣(ex.Message)
         End Try
     End Sub
 
@@ -273,7 +283,7 @@ Public Class ProfileFolders
             System.IO.Directory.Delete(profilesFolder & AppGlobals.Paths.PathSeparator & name, True)
         Catch
             MsgBox(AppGlobals.Texts.DeleteProfileError, MsgBoxStyle.Critical)
-            AppGlobals.WriteLog(AppGlobals.Texts.DeleteProfileErrorLog & name)
+            쬶.쮏.쮣(AppGlobals.Texts.DeleteProfileErrorLog & name)
         End Try
     End Sub
 
@@ -291,7 +301,7 @@ Public Class ProfileFolders
             System.IO.Directory.Move(profilesFolder & AppGlobals.Paths.PathSeparator & oldName, profilesFolder & AppGlobals.Paths.PathSeparator & newName)
         Catch
             MsgBox(AppGlobals.Texts.RenameProfileError, MsgBoxStyle.Critical)
-            AppGlobals.WriteLog(AppGlobals.Texts.RenameProfileErrorLog & oldName)
+            쬶.쮏.쮣(AppGlobals.Texts.RenameProfileErrorLog & oldName)
         End Try
 
     End Sub
@@ -398,7 +408,7 @@ Public Class ProfileFolders
 
                 ' Security is applied only when the folder is first created, not to an existing
                 ' one.
-                AppGlobals.SecureFolder(SharedDataFolder)
+                쬶.쮏.쬶(SharedDataFolder)
             End If
 
             If Not My.Computer.FileSystem.DirectoryExists(profilesFolder) Then
@@ -408,11 +418,11 @@ Public Class ProfileFolders
             End If
 
             '-----------------------------------------------------------------------------------
-            AppGlobals.Profiles.AddProfile(AppGlobals.Paths.DefaultProfileName) 'Profile Default
+            쬶.쮏.쮤쭚.AddProfile(AppGlobals.Paths.DefaultProfileName) 'Profile Default
 
         Catch ex As Exception
             MsgBox(AppGlobals.Texts.CreateConfigError, MsgBoxStyle.Critical)
-            AppGlobals.WriteLog(AppGlobals.Texts.CreateConfigErrorLog)
+            쬶.쮏.쮣(AppGlobals.Texts.CreateConfigErrorLog)
         End Try
     End Sub
 
@@ -431,7 +441,7 @@ Public Class ProfileFolders
             End If
         Catch ex As Exception
             MsgBox(AppGlobals.Texts.CreateLocalDataError, MsgBoxStyle.Critical)
-            AppGlobals.WriteLog(AppGlobals.Texts.CreateLocalDataErrorLog)
+            쬶.쮏.쮣(AppGlobals.Texts.CreateLocalDataErrorLog)
         End Try
     End Sub
 

@@ -47,7 +47,7 @@ Public Class DB
     Public Function GetAllMails()
 
         Try
-            Dim AdoAllMails As String = DBV.GetConnection()
+            Dim AdoAllMails As String = 찰.DBConnect.GetConnectString()
 
             Dim dtAllMails As DataTable = New DataTable()
 
@@ -80,14 +80,14 @@ Public Class DB
                                      Optional ByVal orderBy As String = Nothing,
                                      Optional ByVal orderByState As System.ComponentModel.ListSortDirection = System.ComponentModel.ListSortDirection.Ascending)
 
-        Dim adoMails As String = DBV.GetConnection()
+        Dim adoMails As String = 찰.DBConnect.GetConnectString()
         Dim sqlMails As String = u.쮯()
         Dim sqlMailsCount As String = u.쮯()
 
         Dim command As SqlClient.SqlCommand
         Dim dtMails As New DataTable()
 
-        If GUIState.FolderView(u.쭡쭂()).Length = 0 Or GUIState.FolderView(u.쭡쮈()).Length = 0 And Not CBool(GUIState.FolderView(u.쭡쮧())) Or GUIState.FolderView(u.쭡쭠()).Length = 0 Or GUIState.IsConnected = False Then
+        If 쮏.쮤쭈(u.쭡쭂()).Length = 0 Or 쮏.쮤쭈(u.쭡쮈()).Length = 0 And Not CBool(쮏.쮤쭈(u.쭡쮧())) Or 쮏.쮤쭈(u.쭡쭠()).Length = 0 Or 쮏.쮠쭡 = False Then
             Return dtMails
         End If
 
@@ -138,8 +138,8 @@ Public Class DB
                 sql_relations = u.쮮쮦() + whereRelations + u.쮮쭱()
             End If
 
-            If GUIState.FolderView(u.쭡쭀()) IsNot Nothing AndAlso GUIState.FolderView(u.쭡쭀()) <> u.쮯() Then
-                sql_date = u.쮮쮦() + GUIState.FolderView(u.쭡쭀()) + u.쮮쮎()
+            If 쮏.쮤쭈(u.쭡쭀()) IsNot Nothing AndAlso 쮏.쮤쭈(u.쭡쭀()) <> u.쮯() Then
+                sql_date = u.쮮쮦() + 쮏.쮤쭈(u.쭡쭀()) + u.쮮쮎()
             End If
 
             If searchRecipient.Length > 0 Then
@@ -152,65 +152,65 @@ Public Class DB
             Dim columnList() As String = dateFilter.Split(","c)
             Dim columnListToSort As New List(Of String)
             For Each column In columnList
-                Dim count As Object = GUIState.Translate(column, u.쮯())
+                Dim count As Object = 쮏.쮣(column, u.쮯())
                 If CallByName(count, u.쮮쮃(), CallType.Get) > 0 Then
                     columnListToSort.Add(count)
                 End If
             Next
             sql_check_visible_column = String.Join(u.쮣쭐(), columnListToSort.ToArray())
 
-            If CBool(GUIState.FolderView(u.쮣쭞())) Then
+            If CBool(쮏.쮤쭈(u.쮣쭞())) Then
                 sql_folder_type = u.쮮쭧()
             Else
                 sql_folder_type = u.쮮쭼()
             End If
 
-            If GUIState.FolderView(u.쮣쭦()) = 0 Then
+            If 쮏.쮤쭈(u.쮣쭦()) = 0 Then
                 sql_read_state = u.쮮쬾()
-            ElseIf GUIState.FolderView(u.쮣쭦()) = 1 Then
+            ElseIf 쮏.쮤쭈(u.쮣쭦()) = 1 Then
                 sql_read_state = u.쮮쮫()
-            ElseIf GUIState.FolderView(u.쮣쭦()) = 2 Then
+            ElseIf 쮏.쮤쭈(u.쮣쭦()) = 2 Then
                 sql_read_state = u.쮮쮔()
-            ElseIf GUIState.FolderView(u.쮣쭦()) = 3 Then
+            ElseIf 쮏.쮤쭈(u.쮣쭦()) = 3 Then
                 sql_read_state = u.쮮쮚()
-            ElseIf GUIState.FolderView(u.쮣쭦()) = 4 Then
+            ElseIf 쮏.쮤쭈(u.쮣쭦()) = 4 Then
                 sql_read_state = u.쮮쮋()
-            ElseIf GUIState.FolderView(u.쮣쭦()) = 5 Then
+            ElseIf 쮏.쮤쭈(u.쮣쭦()) = 5 Then
                 sql_read_state = u.쮮쭏()
-            ElseIf GUIState.FolderView(u.쮣쭦()) = 6 Then
+            ElseIf 쮏.쮤쭈(u.쮣쭦()) = 6 Then
                 sql_read_state = u.쮮쭶()
             End If
 
-            If GUIState.FolderView(u.쭡쮕()) <> Nothing AndAlso GUIState.FolderView(u.쭡쮕()).ToString().Length > 0 Then
+            If 쮏.쮤쭈(u.쭡쮕()) <> Nothing AndAlso 쮏.쮤쭈(u.쭡쮕()).ToString().Length > 0 Then
                 Dim listdate_filter As New List(Of String)
-                listdate_filter = GUIState.FolderView(u.쭡쮕()).ToString().Split(","c).ToList
+                listdate_filter = 쮏.쮤쭈(u.쭡쮕()).ToString().Split(","c).ToList
                 sql_markers_filter = u.쮮쮜() + String.Join(u.쮭쭂(), listdate_filter) + u.쮮쭗()
             End If
 
-            If GUIState.FolderView(u.쭡쭋()) <> Nothing AndAlso GUIState.FolderView(u.쭡쭋()).ToString().Length > 0 Then
+            If 쮏.쮤쭈(u.쭡쭋()) <> Nothing AndAlso 쮏.쮤쭈(u.쭡쭋()).ToString().Length > 0 Then
                 Dim listcategory_filter As New List(Of String)
-                listcategory_filter = GUIState.FolderView(u.쭡쭋()).ToString().Split(","c).ToList
+                listcategory_filter = 쮏.쮤쭈(u.쭡쭋()).ToString().Split(","c).ToList
                 sql_category_filter = u.쮮쭌() + String.Join(u.쮭쭂(), listcategory_filter) + u.쮮쭗()
             End If
 
-            If GUIState.FolderView(u.쭡쮓()) <> Nothing AndAlso GUIState.FolderView(u.쭡쮓()).ToString().Length > 0 Then
+            If 쮏.쮤쭈(u.쭡쮓()) <> Nothing AndAlso 쮏.쮤쭈(u.쭡쮓()).ToString().Length > 0 Then
                 Dim listattachment_filter As New List(Of String)
-                listattachment_filter = GUIState.FolderView(u.쭡쮓()).ToString().Split(","c).ToList
+                listattachment_filter = 쮏.쮤쭈(u.쭡쮓()).ToString().Split(","c).ToList
                 sql_attachment_filter = u.쮮쮗() + String.Join(u.쮭쭂(), listattachment_filter) + u.쮮쭗()
             End If
 
-            If GUIState.FolderView(u.쭡쬺()) > 0 Then
-                If GUIState.FolderView(u.쭡쬺()) = 1 Then
+            If 쮏.쮤쭈(u.쭡쬺()) > 0 Then
+                If 쮏.쮤쭈(u.쭡쬺()) = 1 Then
                     sql_state_filter = u.쮮쮢()
                 End If
-                If GUIState.FolderView(u.쭡쬺()) = 2 Then
+                If 쮏.쮤쭈(u.쭡쬺()) = 2 Then
                     sql_state_filter = u.쮮쭽()
                 End If
             End If
 
-            If GUIState.FolderView(u.쭡쭒()) <> Nothing AndAlso GUIState.FolderView(u.쭡쭒()).ToString().Length > 0 Then
+            If 쮏.쮤쭈(u.쭡쭒()) <> Nothing AndAlso 쮏.쮤쭈(u.쭡쭒()).ToString().Length > 0 Then
                 Dim listkind_filter As New List(Of String)
-                listkind_filter = GUIState.FolderView(u.쭡쭒()).ToString().Split(","c).ToList
+                listkind_filter = 쮏.쮤쭈(u.쭡쭒()).ToString().Split(","c).ToList
                 Dim kindcodeList As New List(Of String)
 
                 If listkind_filter.Contains(u.쭡쮗()) Then
@@ -253,41 +253,41 @@ Public Class DB
                 sql_kind = u.쮮쭕() + String.Join(u.쮮쭭(), kindcodeList) + u.쭇쮛()
             End If
 
-            If GUIState.FolderView(u.쭡쮲()) <> Nothing AndAlso GUIState.FolderView(u.쭡쮲()).ToString().Length > 0 Then
+            If 쮏.쮤쭈(u.쭡쮲()) <> Nothing AndAlso 쮏.쮤쭈(u.쭡쮲()).ToString().Length > 0 Then
                 Dim prioritycodeList As New List(Of String)
 
-                If GUIState.FolderView(u.쭡쮲()).Contains(u.쮠쭄()) Then
+                If 쮏.쮤쭈(u.쭡쮲()).Contains(u.쮠쭄()) Then
                     prioritycodeList.Add(u.쮮쭬())
                 End If
-                If GUIState.FolderView(u.쭡쮲()).Contains(u.쮠쭍()) Then
+                If 쮏.쮤쭈(u.쭡쮲()).Contains(u.쮠쭍()) Then
                     prioritycodeList.Add(u.쮮쮊())
                 End If
-                If GUIState.FolderView(u.쭡쮲()).Contains(u.쮠쭈()) Then
+                If 쮏.쮤쭈(u.쭡쮲()).Contains(u.쮠쭈()) Then
                     prioritycodeList.Add(u.쮮쬽())
                 End If
-                If GUIState.FolderView(u.쭡쮲()).Contains(u.쮠쭚()) Then
+                If 쮏.쮤쭈(u.쭡쮲()).Contains(u.쮠쭚()) Then
                     prioritycodeList.Add(u.쮮쭞())
                 End If
-                If GUIState.FolderView(u.쭡쮲()).Contains(u.쮠쭯()) Then
+                If 쮏.쮤쭈(u.쭡쮲()).Contains(u.쮠쭯()) Then
                     prioritycodeList.Add(u.쮮쭝())
                 End If
-                If GUIState.FolderView(u.쭡쮲()).Contains(u.쮠쮪()) Then
+                If 쮏.쮤쭈(u.쭡쮲()).Contains(u.쮠쮪()) Then
                     prioritycodeList.Add(u.쮮쬸())
                 End If
 
                 sql_priority = u.쮮쭕() + String.Join(u.쮮쭺(), prioritycodeList) + u.쭇쮛()
             End If
 
-            If GUIState.FolderView(u.쭡쭩()) <> Nothing AndAlso GUIState.FolderView(u.쭡쭩()).ToString().Length > 0 Then
-                sql_operator = u.쮮쭃() + GUIState.FolderView(u.쭡쭩()) + u.쭇쮛()
+            If 쮏.쮤쭈(u.쭡쭩()) <> Nothing AndAlso 쮏.쮤쭈(u.쭡쭩()).ToString().Length > 0 Then
+                sql_operator = u.쮮쭃() + 쮏.쮤쭈(u.쭡쭩()) + u.쭇쮛()
             End If
 
-            If GUIState.FolderView(u.쭡쭓()) <> Nothing AndAlso GUIState.FolderView(u.쭡쭓()).Length > 0 Then
-                sql_string = u.쮮쭅() + GUIState.FolderView(u.쭡쭓()) + u.쭇쮛()
+            If 쮏.쮤쭈(u.쭡쭓()) <> Nothing AndAlso 쮏.쮤쭈(u.쭡쭓()).Length > 0 Then
+                sql_string = u.쮮쭅() + 쮏.쮤쭈(u.쭡쭓()) + u.쭇쮛()
             End If
 
-            If GUIState.FolderView(u.쮥쭟()).Length > 0 Then
-                sql_markers_list = u.쮮쭤() + GUIState.FolderView(u.쮥쭟())
+            If 쮏.쮤쭈(u.쮥쭟()).Length > 0 Then
+                sql_markers_list = u.쮮쭤() + 쮏.쮤쭈(u.쮥쭟())
             End If
 
             If limit >= 0 Then
@@ -304,7 +304,7 @@ Public Class DB
             sqlMailsCount = u.쮮쭵() + sql_folder_type + u.쮮쭥() + sql_folder_type + u.쮮쭈() + sql_mailbox + u.쮮쬻() + sql_check_visible_column + u.쮮쭚() + sql_markers_filter + sql_category_filter + sql_kind + sql_showonly + sql_sender + sql_relations + sql_date + sql_operator + sql_title + sql_body + sql_string + sql_state_filter + sql_attachment_filter + sql_recipient + sql_markers_list + u.쮤쮕()
 
         Catch ex As Exception
-            GUIState.ShowNotification(u.쮮쭢() + ex.Message)
+            쮏.쮣(u.쮮쭢() + ex.Message)
         End Try
 
         Try
@@ -378,7 +378,7 @@ Public Class DB
                         waitReplySend = u.쭇쮟()
                     End If
 
-                    dtMailsFiltered.Rows.Add(newRow(0), GUIState.Translate(CStr(newRow(1)), u.쮯()), Date.Parse(CStr(newRow(2))).ToString(u.쭹쭣()), newRow(3), newRow(4), newRow(5), newRow(6), newRow(7), newRow(8), newRow(9), Date.Parse(CStr(newRow(10))).ToString(u.쭹쭣()), newRow(11), newRow(12), newRow(13), newRow(14), newRow(15), replyForwardState, waitMainSend, waitReplySend, If(Not IsDBNull(newRow(19)), Date.Parse(CStr(newRow(19))).ToString(u.쮨쭙()), u.쭇쮐()), If(Not IsDBNull(newRow(20)), Date.Parse(CStr(newRow(20))).ToString(u.쮨쭙()), u.쭇쮐()), If(Not IsDBNull(newRow(21)), Date.Parse(CStr(newRow(21))).ToString(u.쮨쭙()), u.쭇쮐()))
+                    dtMailsFiltered.Rows.Add(newRow(0), 쮏.쮣(CStr(newRow(1)), u.쮯()), Date.Parse(CStr(newRow(2))).ToString(u.쭹쭣()), newRow(3), newRow(4), newRow(5), newRow(6), newRow(7), newRow(8), newRow(9), Date.Parse(CStr(newRow(10))).ToString(u.쭹쭣()), newRow(11), newRow(12), newRow(13), newRow(14), newRow(15), replyForwardState, waitMainSend, waitReplySend, If(Not IsDBNull(newRow(19)), Date.Parse(CStr(newRow(19))).ToString(u.쮨쭙()), u.쭇쮐()), If(Not IsDBNull(newRow(20)), Date.Parse(CStr(newRow(20))).ToString(u.쮨쭙()), u.쭇쮐()), If(Not IsDBNull(newRow(21)), Date.Parse(CStr(newRow(21))).ToString(u.쮨쭙()), u.쭇쮐()))
                 Next
                 dtMailsFiltered.Columns(0).ReadOnly = True
                 dtMailsFiltered.Columns(1).ReadOnly = True
@@ -408,8 +408,8 @@ Public Class DB
 
         Catch ex As Exception
             MsgBox(u.쮨쭹(), MsgBoxStyle.Critical)
-            GUIState.ShowNotification(u.쮨쮭() + sqlMails)
-            GUIState.ShowNotification(u.쬹쭓() + ex.ToString)
+            쮏.쮣(u.쮨쮭() + sqlMails)
+            쮏.쮣(u.쬹쭓() + ex.ToString)
             Return dtMails
         End Try
 
@@ -451,7 +451,7 @@ Public Class DB
     ''' </summary>
     Public Shared Function GetMailData(mailId As Integer)
 
-        Dim adoConnectionString As String = DBV.GetConnection()
+        Dim adoConnectionString As String = 찰.DBConnect.GetConnectString()
         Dim connection As SqlClient.SqlConnection
         Dim mail As New DataTable
 
@@ -477,7 +477,7 @@ Public Class DB
     ''' <param name="mailId">The mail identifier.</param>
     Public Function UpdateMailData(mailId As Integer)
 
-        Dim adoConnectionString As String = DBV.GetConnection()
+        Dim adoConnectionString As String = 찰.DBConnect.GetConnectString()
 
         Dim connection As SqlClient.SqlConnection
         Dim command As SqlClient.SqlCommand
@@ -503,7 +503,7 @@ Public Class DB
 
     Public Function MarkMailAsUnread(mailId As Integer)
 
-        Dim adoConnectionString As String = DBV.GetConnection()
+        Dim adoConnectionString As String = 찰.DBConnect.GetConnectString()
 
         Dim connection As SqlClient.SqlConnection
         Dim command As SqlClient.SqlCommand
@@ -537,7 +537,7 @@ Public Class DB
     End Function
 
     Public Function AddMarkerToMail(mailId As Integer, ByVal kind_of_marker As String, ByVal markerValue As Integer)
-        Dim adoConnectionString As String = DBV.GetConnection()
+        Dim adoConnectionString As String = 찰.DBConnect.GetConnectString()
 
         Dim command As SqlClient.SqlCommand
         Dim connection As SqlClient.SqlConnection
@@ -562,7 +562,7 @@ Public Class DB
 
     Public Function RemoveMarkerFromMail(mailID As String, ByVal kind_of_marker As String)
 
-        Dim adoConnectionString As String = DBV.GetConnection()
+        Dim adoConnectionString As String = 찰.DBConnect.GetConnectString()
         Dim connection As SqlClient.SqlConnection
         Dim command As SqlClient.SqlCommand
         connection = New SqlClient.SqlConnection(adoConnectionString)
@@ -585,7 +585,7 @@ Public Class DB
     ''' <param name="mailId">The mail identifier.</param>
     Public Function UpdateSelectedData(mailId As Integer, select_type As String)
 
-        If GUIState.FolderView(u.쮣쭦()) = 1 Then
+        If 쮏.쮤쭈(u.쮣쭦()) = 1 Then
             Return GetSenderIdAndUpdate(mailId, select_type.Trim)
         Else
             Return GetRecipientIdAndUpdate(mailId, select_type.Trim)
@@ -594,7 +594,7 @@ Public Class DB
     End Function
 
     Public Function GetRecipientIdAndUpdate(mailId As Integer, select_type As String)
-        Dim adoConnectionString As String = DBV.GetConnection()
+        Dim adoConnectionString As String = 찰.DBConnect.GetConnectString()
         Dim command2 As SqlClient.SqlCommand
         Dim connection As SqlClient.SqlConnection
         Dim command As SqlClient.SqlCommand
@@ -646,7 +646,7 @@ Public Class DB
 
     Public Function GetSenderIdAndUpdate(mailId As Integer, select_type As String)
         Dim words As List(Of String) = select_type.Split(New Char() {" "c, ";"c, ","c}).ToList
-        Dim adoConnectionString As String = DBV.GetConnection()
+        Dim adoConnectionString As String = 찰.DBConnect.GetConnectString()
         Try
             Dim command2 As SqlClient.SqlCommand
             Dim connection As SqlClient.SqlConnection
@@ -703,7 +703,7 @@ Public Class DB
 
     Public Function UpdateSelectedSender(mailId As Integer, select_type As String)
 
-        Dim adoConnectionString As String = DBV.GetConnection()
+        Dim adoConnectionString As String = 찰.DBConnect.GetConnectString()
         Dim command2 As SqlClient.SqlCommand
         Dim connection As SqlClient.SqlConnection
         Dim command As SqlClient.SqlCommand
@@ -758,7 +758,7 @@ Public Class DB
 
     Public Function UpdateSelectedRecipient(mailid As Integer, select_type As String)
 
-        Dim adoConnectionString As String = DBV.GetConnection()
+        Dim adoConnectionString As String = 찰.DBConnect.GetConnectString()
         Dim connection As SqlClient.SqlConnection
         Dim command As SqlClient.SqlCommand
         connection = New SqlClient.SqlConnection(adoConnectionString)

@@ -8,7 +8,7 @@ Public Class FastSearchSettingsForm
     End Sub
 
     Private Sub SingleFlatsSearchSettingsForm_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Me.cmbColumns.DataSource = 쭪.쮥쮲.쮤().쮠쭙
+        Me.cmbColumns.DataSource = My.Forms.o.쮠쭙
         Me.cmbColumns.DisplayMemberSingleItem = My.Resources.Resources.gxY
         Me.cmbColumns.DisplayMember = My.Resources.Resources.gyg
         Me.cmbColumns.ValueMember = My.Resources.Resources.gyd
@@ -25,11 +25,11 @@ Public Class FastSearchSettingsForm
             Dim iColId = 쮏.쮠쬶(Me.cmbColumns.CheckBoxItems.IndexOf(oCheckBox)).Id
             ' Every checkbox is compared on each change, and Visible is written only where it
             ' differs from the box.
-            If oCheckBox.Checked <> 쭪.쮥쮲.쮤().쮀.Columns(iColId).Visible Then
+            If oCheckBox.Checked <> My.Forms.o.dgDokumenty.Columns(iColId).Visible Then
                 If oCheckBox.Checked Then
-                    쭪.쮥쮲.쮤().쮀.Columns(iColId).Visible = True
+                    My.Forms.o.dgDokumenty.Columns(iColId).Visible = True
                 Else
-                    쭪.쮥쮲.쮤().쮀.Columns(iColId).Visible = False
+                    My.Forms.o.dgDokumenty.Columns(iColId).Visible = False
                 End If
             End If
         Next
@@ -44,10 +44,10 @@ Public Class FastSearchSettingsForm
         ' The setting is stored before the grid is changed. Turning it off also passes the grid
         ' and a second stored setting to 쭡.
         If 쮏.쮤쭈(My.Resources.Resources.gxo) Then
-            쭪.쮥쮲.쮤().쮀.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+            My.Forms.o.dgDokumenty.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
         Else
-            쭪.쮥쮲.쮤().쮀.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
-            쮏.쭡(쭪.쮥쮲.쮤().쮀, 쮏.쮤쭈(My.Resources.Resources.gxL))
+            My.Forms.o.dgDokumenty.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
+            쮏.쭡(My.Forms.o.dgDokumenty, 쮏.쮤쭈(My.Resources.Resources.gxL))
         End If
     End Sub
 End Class

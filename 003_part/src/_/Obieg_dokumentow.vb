@@ -27,7 +27,7 @@ Partial Public Class o
         Dim l_GUID As New List(Of String)
         Dim filePath As String = a.u.쮯()
         Try
-            For Each r As DataGridViewRow In 쮀().Rows
+            For Each r As DataGridViewRow In dgDokumenty.Rows
                 ' Column 0 must be a checkbox column, or DirectCast throws and the outer handler
                 ' reports the error.
                 Dim cell = DirectCast(r.Cells(0), DataGridViewCheckBoxCell)
@@ -54,8 +54,8 @@ Partial Public Class o
             Try
                 If m.Length > 0 Then
                     sharePath = a.u.쭇쮰() & m.Groups(a.u.쭇쮂()).Value
-                    쭠.쭡(sharePath, True)
-                    쭠.쬶(sharePath, m.Groups(a.u.쮥쭑()).Value, m.Groups(a.u.쭡쭌()).Value)
+                    찰.NetworkShare.DisconnectRemote(sharePath, True)
+                    찰.NetworkShare.ConnectToRemote(sharePath, m.Groups(a.u.쮥쭑()).Value, m.Groups(a.u.쭡쭌()).Value)
                 End If
             Catch ex As Exception
                 쮏.쮣(a.u.쭇쭛() & ex.Message)
@@ -72,7 +72,7 @@ Partial Public Class o
                 Exit Sub
             End If
             Me.Cursor = Cursors.WaitCursor
-            Dim connString As String = 쮓.쬶()
+            Dim connString As String = 찰.DBConnect.GetConnectString()
             ' The joined list sits between two fixed fragments. For the values x and y, the middle
             ' becomes x','y.
             Dim obieg_sql As String = a.u.쭇쭞() & String.Join("','", l_GUID) & a.u.쭇쭝()
@@ -191,11 +191,11 @@ Partial Public Class o
             End Using
             ' Ticks are cleared only after the whole file is written. After a failure they stay,
             ' so the same selection can be exported again.
-            For Each r As DataGridViewRow In 쮀().Rows
+            For Each r As DataGridViewRow In dgDokumenty.Rows
                 r.Cells(0).Value = False
             Next
             If m.Length > 0 Then
-                쭠.쭡(sharePath, True)
+                찰.NetworkShare.DisconnectRemote(sharePath, True)
             End If
             GC.Collect()
             Me.Cursor = Cursors.Default

@@ -14,7 +14,7 @@ Public Class ProfileManagerForm
             Me.Close()
             Return
         End If
-        Dim dtProfiles As DataTable = 쮏.쮤쭚.쬶(True)
+        Dim dtProfiles As DataTable = 쮏.쮤쭚.GetProfiles(True)
         ' Only the four designer columns are shown, bound by DataPropertyName. Cells(0) is the
         ' name and Cells(3) the schedule flag.
         Me.dgProfiles.AutoGenerateColumns = False
@@ -32,28 +32,28 @@ Public Class ProfileManagerForm
             Case My.Resources.Resources.gwX
                 MsgBox(My.Resources.Resources.gwT, MsgBoxStyle.Exclamation)
                 Exit Sub
-            Case 쮏.쮤쭚.쬹쭀
+            Case 쮏.쮤쭚.ProfileName
                 MsgBox(My.Resources.Resources.gwR, MsgBoxStyle.Exclamation)
                 Exit Sub
         End Select
 
         Dim dlgResult = MessageBox.Show(My.Resources.Resources.gxS & sProfile & My.Resources.Resources.gvH, My.Resources.Resources.gxI, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
         If dlgResult = Windows.Forms.DialogResult.Yes Then
-            쮏.쮤쭚.쬹(sProfile)
+            쮏.쮤쭚.DeleteProfile(sProfile)
             ' The schedule cell text is converted to Boolean, so only scheduled profiles reach
             ' 쮦.쬶.
             If Me.dgProfiles.SelectedRows(0).Cells(3).Value.ToString() <> My.Resources.Resources.ftB Then
                 If Me.dgProfiles.SelectedRows(0).Cells(3).Value.ToString() Then
-                    쮦.쬶(sProfile)
+                    Scheduler.Usun(sProfile)
                 End If
             End If
             ProfileManagerForm_Load(Nothing, Nothing)
             ' The search starts at index 3, so the first three drop-down items are never matched.
             ' It stops after the first match, so removing an item inside the loop never skips one.
-            For iCounter As Integer = 3 To 쭪.쮥쮲.쮤().쭺().DropDownItems.Count - 1
-                Dim oMenuItem As ToolStripMenuItem = CType(쭪.쮥쮲.쮤().쭺().DropDownItems(iCounter), ToolStripMenuItem)
+            For iCounter As Integer = 3 To My.Forms.o.ProfileToolStripMenuItem.DropDownItems.Count - 1
+                Dim oMenuItem As ToolStripMenuItem = CType(My.Forms.o.ProfileToolStripMenuItem.DropDownItems(iCounter), ToolStripMenuItem)
                 If oMenuItem.Text = sProfile Then
-                    쭪.쮥쮲.쮤().쭺().DropDownItems.RemoveAt(iCounter)
+                    My.Forms.o.ProfileToolStripMenuItem.DropDownItems.RemoveAt(iCounter)
                     Exit For
                 End If
             Next
@@ -71,7 +71,7 @@ Public Class ProfileManagerForm
             Case My.Resources.Resources.gwX
                 MsgBox(My.Resources.Resources.gwZ, MsgBoxStyle.Exclamation)
                 Exit Sub
-            Case 쮏.쮤쭚.쬹쭀
+            Case 쮏.쮤쭚.ProfileName
                 MsgBox(My.Resources.Resources.gwR, MsgBoxStyle.Exclamation)
                 Exit Sub
         End Select
@@ -88,16 +88,16 @@ Public Class ProfileManagerForm
             Exit Sub
         End If
 
-        If 쮏.쮤쭚.쮥(sNewProfile) Then
+        If 쮏.쮤쭚.ProfileFileExists(sNewProfile) Then
             MsgBox(My.Resources.Resources.gwx, MsgBoxStyle.Exclamation)
             Exit Sub
         End If
 
-        쮏.쮤쭚.쬶(sProfile, sNewProfile)
+        쮏.쮤쭚.RenameProfile(sProfile, sNewProfile)
 
         If Me.dgProfiles.SelectedRows(0).Cells(3).Value.ToString() <> My.Resources.Resources.ftB Then
             If Me.dgProfiles.SelectedRows(0).Cells(3).Value.ToString() Then
-                쮦.쬶(sProfile)
+                Scheduler.Usun(sProfile)
 
                 ' The Verb is applied only when UseShellExecute is True.
                 Dim objProc As New ProcessStartInfo
@@ -114,10 +114,10 @@ Public Class ProfileManagerForm
         End If
 
         ProfileManagerForm_Load(Nothing, Nothing)
-        For iCounter As Integer = 3 To 쭪.쮥쮲.쮤().쭺().DropDownItems.Count - 1
-            Dim oMenuItem As ToolStripMenuItem = CType(쭪.쮥쮲.쮤().쭺().DropDownItems(iCounter), ToolStripMenuItem)
+        For iCounter As Integer = 3 To My.Forms.o.ProfileToolStripMenuItem.DropDownItems.Count - 1
+            Dim oMenuItem As ToolStripMenuItem = CType(My.Forms.o.ProfileToolStripMenuItem.DropDownItems(iCounter), ToolStripMenuItem)
             If oMenuItem.Text = sProfile Then
-                CType(쭪.쮥쮲.쮤().쭺().DropDownItems(iCounter), ToolStripMenuItem).Text = sNewProfile
+                CType(My.Forms.o.ProfileToolStripMenuItem.DropDownItems(iCounter), ToolStripMenuItem).Text = sNewProfile
                 Exit For
             End If
         Next

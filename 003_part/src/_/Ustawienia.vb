@@ -71,8 +71,8 @@ Public Class Ustawienia
             If IO.File.Exists(sciezka & a.u.쬼쮱() & definicja(0)) Then
                 ' The old copy is deleted first because CopyFile throws when the target already
                 ' exists.
-                If IO.File.Exists(쮏.쮤쭚.쬹쭠 & a.u.쬼쮱() & definicja(0)) Then My.Computer.FileSystem.DeleteFile(쮏.쮤쭚.쬹쭠 & a.u.쬼쮱() & definicja(0))
-                My.Computer.FileSystem.CopyFile(sciezka & a.u.쬼쮱() & definicja(0), 쮏.쮤쭚.쬹쭠 & a.u.쬼쮱() & definicja(0))
+                If IO.File.Exists(쮏.쮤쭚.ProfileFolder & a.u.쬼쮱() & definicja(0)) Then My.Computer.FileSystem.DeleteFile(쮏.쮤쭚.ProfileFolder & a.u.쬼쮱() & definicja(0))
+                My.Computer.FileSystem.CopyFile(sciezka & a.u.쬼쮱() & definicja(0), 쮏.쮤쭚.ProfileFolder & a.u.쬼쮱() & definicja(0))
             End If
 
             ' Stops the document from resolving any external resources while it loads.
@@ -115,8 +115,8 @@ Public Class Ustawienia
         End If
 
         If definicja(0).Length > 0 Then
-            If IO.File.Exists(쮏.쮤쭚.쬹쭠 & a.u.쬼쮱() & definicja(0)) Then
-                wynik.Add(a.u.쮤쭎(), IO.File.ReadAllText(쮏.쮤쭚.쬹쭠 & a.u.쬼쮱() & definicja(0)))
+            If IO.File.Exists(쮏.쮤쭚.ProfileFolder & a.u.쬼쮱() & definicja(0)) Then
+                wynik.Add(a.u.쮤쭎(), IO.File.ReadAllText(쮏.쮤쭚.ProfileFolder & a.u.쬼쮱() & definicja(0)))
             Else
                 MsgBox(a.u.쬼쮙() & definicja(0) & a.u.쬼쮝(), MsgBoxStyle.Exclamation)
                 ' A missing template file is restored from the defaults, and then the read is
@@ -142,7 +142,7 @@ Public Class Ustawienia
 
         If definicja(0).Length > 0 Then
             ' A newline is always appended to the text that is saved.
-            IO.File.WriteAllText(쮏.쮤쭚.쬹쭠 & a.u.쬼쮱() & definicja(0), tresc + Environment.NewLine)
+            IO.File.WriteAllText(쮏.쮤쭚.ProfileFolder & a.u.쬼쮱() & definicja(0), tresc + Environment.NewLine)
         End If
 
         Return True

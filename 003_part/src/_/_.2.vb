@@ -35,12 +35,12 @@ Module 쮏
     Public 쮤쭈 As Dictionary(Of String, String) = New Dictionary(Of String, String)
 
     Public 쮤쬻 As 쬺 = New 쬺
-    Public 쮤쭚 As 쮟 = New 쮟
+    Public 쮤쭚 As VeltaZa_Config.ProfileFolders = New VeltaZa_Config.ProfileFolders
     Public 쮤쭢 As 쮓 = New 쮓
-    Public 쮤쭯 As 쮄 = New 쮄
+    Public 쮤쭯 As DB = New DB
     Public 쮤쭮 As 쮳 = New 쮳
-    Public 쮤쮪 As 쭷 = New 쭷
-    Public 쮤쭜 As 쮌 = New 쮌
+    Public 쮤쮪 As 찰.찧 = New 찰.찧
+    Public 쮤쭜 As 찰.쯾 = New 찰.쯾
 
     'Lists
     Public 쮤쮖 As List(Of String) = New List(Of String) From {
@@ -60,7 +60,7 @@ Module 쮏
 
             Dim postData As String
             postData = a.u.쭹쮣() & 쬶() _
-                            & a.u.쭹쮤() & System.Web.HttpUtility.UrlEncode(쮤쭜.쭡쮪) _
+                            & a.u.쭹쮤() & System.Web.HttpUtility.UrlEncode(쮤쭜.창) _
                             & a.u.쭹쮠() & System.Web.HttpUtility.UrlEncode(title & a.u.쭹쬹() & description) _
                             & a.u.쭹쮥() & System.Web.HttpUtility.UrlEncode(System.Environment.OSVersion.VersionString & a.u.쭹쭙() & If(System.Environment.Is64BitOperatingSystem, a.u.쭹쮭(), a.u.쭹쭹()))
 
@@ -142,7 +142,7 @@ Module 쮏
     Public Function 쬶(ByVal asServerName As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand As String = a.u.쭹쭇()
 
-        Dim connectionString As String = 쮓.쬶(asServerName, asUser, asPassword, aIntegrated)
+        Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, aIntegrated)
         Dim connection As SqlConnection = Nothing
         Dim command As SqlCommand
         Dim reader As SqlDataReader = Nothing
@@ -234,7 +234,7 @@ Module 쮏
                 Dict(a.u.쭡쮒()) = parts(0)
             End If
 
-            쮣(a.u.쭹쭾() & 쮤쭚.쬹쭀 & a.u.쭹쮑() & Dict(a.u.쭡쮄()) & a.u.쭑() & Dict(a.u.쭡쮒()))
+            쮣(a.u.쭹쭾() & 쮤쭚.ProfileName & a.u.쭹쮑() & Dict(a.u.쭡쮄()) & a.u.쭑() & Dict(a.u.쭡쮒()))
         Catch ex As System.Exception
         End Try
 
@@ -409,7 +409,7 @@ Module 쮏
 
     Public Function 쬶(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand As String = a.u.쭹쭂()
-        Dim connectionString As String = 쮓.쬶(asServerName, asUser, asPassword, asDatabase, aIntegrated)
+        Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, asDatabase, aIntegrated)
         Dim connection As SqlConnection
         Dim command As SqlCommand
         Dim reader As SqlDataReader
@@ -444,7 +444,7 @@ Module 쮏
 
     Public Function 쭡(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand As String = a.u.쭹쮧()
-        Dim connectionString As String = 쮓.쬶(asServerName, asUser, asPassword, asDatabase, aIntegrated)
+        Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, asDatabase, aIntegrated)
         Dim connection As SqlConnection
         Dim command As SqlCommand
         Dim reader As SqlDataReader
@@ -479,7 +479,7 @@ Module 쮏
 
     Public Function 쮣(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand As String = a.u.쭹쮈()
-        Dim connectionString As String = 쮓.쬶(asServerName, asUser, asPassword, asDatabase, aIntegrated)
+        Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, asDatabase, aIntegrated)
         Dim connection As SqlConnection
         Dim command As SqlCommand
         Dim reader As SqlDataReader
@@ -514,7 +514,7 @@ Module 쮏
 
     Public Function 쮤(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand As String = a.u.쭹쮌()
-        Dim connectionString As String = 쮓.쬶(asServerName, asUser, asPassword, asDatabase, aIntegrated)
+        Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, asDatabase, aIntegrated)
         Dim connection As SqlConnection
         Dim command As SqlCommand
         Dim reader As SqlDataReader
@@ -633,7 +633,7 @@ Module 쮏
 
     Public Function 쮠() As Object
         Dim asCommand As String = a.u.쭹쭂()
-        Dim connectionString As String = 쮓.쬶()
+        Dim connectionString As String = 찰.DBConnect.GetConnectString()
         Dim connection As SqlConnection
         Dim command As SqlCommand
         Dim reader As SqlDataReader
@@ -665,7 +665,7 @@ Module 쮏
 
     Public Function 쬹() As Object
         Dim asCommand As String = a.u.쭹쭸()
-        Dim connectionString As String = 쮓.쬶()
+        Dim connectionString As String = 찰.DBConnect.GetConnectString()
         Dim connection As SqlConnection
         Dim command As SqlCommand
         Dim reader As SqlDataReader
@@ -696,7 +696,7 @@ Module 쮏
     End Function
 
     Public Function 쮣(ByVal name As String,
-                       Optional kind As String = "") As Object
+                       ByVal kind As String) As Object
         Dim result As String = a.u.쮯()
         If kind.Length = 0 OrElse kind = a.u.쭡쮗() Then
             Select Case name.Trim
@@ -803,7 +803,7 @@ Module 쮏
         Dim connectionString As String
 
         Try
-            connectionString = 쮓.쬶(server, user, password, Integrated)
+            connectionString = 찰.DBConnect.GetConnectString(server, user, password, Integrated)
             쮠쭡 = True
 
             쮤쮡.Clear()
@@ -869,7 +869,7 @@ Module 쮏
                        ByVal integrated As Boolean) As Object
         Dim result As Boolean = False
         Try
-            Dim connectionString As String = 쮓.쬶(server, user, password, integrated)
+            Dim connectionString As String = 찰.DBConnect.GetConnectString(server, user, password, integrated)
             Dim connection As SqlConnection
             Dim command As SqlCommand
             Dim reader As SqlDataReader
@@ -903,7 +903,7 @@ Module 쮏
                        ByVal integrated As Boolean) As Object
         Dim result As String = database
         Try
-            Dim connectionString As String = 쮓.쬶(server, user, password, integrated)
+            Dim connectionString As String = 찰.DBConnect.GetConnectString(server, user, password, integrated)
             Dim connection As SqlConnection
             Dim command As SqlCommand
             Dim reader As SqlDataReader
@@ -926,7 +926,7 @@ Module 쮏
 
     Public Function 쮥(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand2 As String = a.u.쭹쭆()
-        Dim connectionString As String = 쮓.쬶(asServerName, asUser, asPassword, asDatabase, aIntegrated)
+        Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, asDatabase, aIntegrated)
         Dim connection As SqlConnection
         Dim command As SqlCommand
         Dim reader As SqlDataReader
@@ -969,7 +969,7 @@ Module 쮏
 
     Public Function 쭙(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand2 As String = a.u.쭹쭥()
-        Dim connectionString As String = 쮓.쬶(asServerName, asUser, asPassword, asDatabase, aIntegrated)
+        Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, asDatabase, aIntegrated)
         Dim connection As SqlConnection
         Dim command As SqlCommand
         Dim reader As SqlDataReader
@@ -1009,7 +1009,7 @@ Module 쮏
 
     Public Function 쭹(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand2 As String = a.u.쭹쭄()
-        Dim connectionString As String = 쮓.쬶(asServerName, asUser, asPassword, asDatabase, aIntegrated)
+        Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, asDatabase, aIntegrated)
         Dim connection As SqlConnection
         Dim command As SqlCommand
         Dim reader As SqlDataReader
@@ -1044,7 +1044,7 @@ Module 쮏
 
     Public Function 쮭(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand2 As String = a.u.쭹쭔()
-        Dim connectionString As String = 쮓.쬶(asServerName, asUser, asPassword, asDatabase, aIntegrated)
+        Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, asDatabase, aIntegrated)
         Dim connection As SqlConnection
         Dim command As SqlCommand
         Dim reader As SqlDataReader
@@ -1084,7 +1084,7 @@ Module 쮏
 
     Public Function 쭪(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand2 As String = a.u.쭹쭍()
-        Dim connectionString As String = 쮓.쬶(asServerName, asUser, asPassword, asDatabase, aIntegrated)
+        Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, asDatabase, aIntegrated)
         Dim connection As SqlConnection
         Dim command As SqlCommand
         Dim reader As SqlDataReader
@@ -1117,7 +1117,7 @@ Module 쮏
     End Function
 
     Public Function 쬶(ByVal id As Integer) As Object
-        Dim connectionString As String = 쮓.쬶()
+        Dim connectionString As String = 찰.DBConnect.GetConnectString()
 
         Dim result As New DataTable
         Dim connection As New SqlConnection(connectionString)
@@ -1141,7 +1141,7 @@ Module 쮏
 
     Public Function 쭇(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand2 As String = a.u.쭹쬻()
-        Dim connectionString As String = 쮓.쬶(asServerName, asUser, asPassword, asDatabase, aIntegrated)
+        Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, asDatabase, aIntegrated)
         Dim connection As SqlConnection
         Dim command As SqlCommand
 
@@ -1165,7 +1165,7 @@ Module 쮏
 
     Public Function 쭫(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand2 As String = a.u.쭹쭚()
-        Dim connectionString As String = 쮓.쬶(asServerName, asUser, asPassword, asDatabase, aIntegrated)
+        Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, asDatabase, aIntegrated)
         Dim connection As SqlConnection
         Dim command As SqlCommand
         Dim reader As SqlDataReader
@@ -1200,12 +1200,12 @@ Module 쮏
 #Region "Special"
 
     Public Function 쬶(ByVal fileName As String,
-                       Optional limit As Integer = 1000) As Object
+                       ByVal limit As Integer) As Object
         Dim Dziennik As String = fileName
-        If IO.File.ReadAllLines(Dziennik).Length > limit Then
+        If IO.File.Exists(Dziennik) AndAlso IO.File.ReadAllLines(Dziennik).Length > limit Then
             Dim gdzie As Integer = limit - 60
             Dim listCopy As New List(Of String)(IO.File.ReadAllLines(Dziennik))
-            listCopy.RemoveRange(0, gdzie)
+            listCopy.RemoveRange(0, listCopy.Count - gdzie)
             IO.File.WriteAllLines(Dziennik, listCopy.ToArray)
         End If
 

@@ -17,9 +17,9 @@ Public Class 쮯
     Private Sub btnInterrupt_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnInterrupt.Click
         If MessageBox.Show(a.u.쮮쭂(), a.u.쭡쮴(), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes And 쬹쮳 <> a.u.쮯() Then
             If 쬹쮳 = a.u.쭇쭶() Then
-                쭪.쮥쮲.쮤.쮑.CancelAsync()
+                My.Forms.o.bgSendNow.CancelAsync()
             ElseIf 쬹쮳 = a.u.쭇쮢() Then
-                쭪.쮥쮲.쮤.쮍.CancelAsync()
+                My.Forms.o.bgSendSelected.CancelAsync()
             End If
             btnInterrupt.Enabled = False
             lblDescription.Text = a.u.쮮쮧()

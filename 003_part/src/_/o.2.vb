@@ -198,7 +198,7 @@ Partial Public Class o
 #Region " Windows Form Designer generated code "
 
     <System.Diagnostics.DebuggerStepThrough()>
-    Private Sub InitializeComponent() Handles Me.Closing
+    Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Dim CheckBoxProperties1 As PresentationControls.CheckBoxProperties = New PresentationControls.CheckBoxProperties()
         Dim CheckBoxProperties2 As PresentationControls.CheckBoxProperties = New PresentationControls.CheckBoxProperties()

@@ -31,17 +31,17 @@ Partial Public Class o
     Friend WithEvents 쬹쮨 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents 쬹쬼 As System.Windows.Forms.ToolStripMenuItem
     Private Sub 쮠(ByVal sender As Object, ByVal e As EventArgs)
-        쮤().Text = CStr(Global.쬶.쮏.쬶(Global.쬶.쮏.쮤쭚.쬹쭑, 1000))
-        쮤().SelectionStart = 쮤().Text.Length
-        쮤().ScrollToCaret()
-        쮤().Refresh()
+        txtLogFile.Text = CStr(Global.쬶.쮏.쬶(Global.쬶.쮏.쮤쭚.쬹쭑, 1000))
+        txtLogFile.SelectionStart = txtLogFile.Text.Length
+        txtLogFile.ScrollToCaret()
+        txtLogFile.Refresh()
     End Sub
     '
     Private Sub 쬹(ByVal sender As Object, ByVal e As EventArgs)
         ' Any answer other than No clears the log and reloads its text.
         If MessageBox.Show(a.u.쭇쮝(), a.u.쭇쭂(), MessageBoxButtons.YesNo) <> DialogResult.No Then
             Global.쬶.쮏.쮠(Global.쬶.쮏.쮤쭚.쬹쭑)
-            쮤().Text = CStr(Global.쬶.쮏.쬶(Global.쬶.쮏.쮤쭚.쬹쭑, 1000))
+            txtLogFile.Text = CStr(Global.쬶.쮏.쬶(Global.쬶.쮏.쮤쭚.쬹쭑, 1000))
         End If
     End Sub
     '
@@ -54,48 +54,48 @@ Partial Public Class o
         If newName.Length = 0 Then Exit Sub
         ' A new profile name must match the pattern before it is stored.
         If Regex.IsMatch(newName, a.u.쭡쭕()) = False Then MsgBox(a.u.쭇쭠(), MsgBoxStyle.Exclamation) : Exit Sub
-        Global.쬶.쮏.쮤쭚.쮠(newName)
+        Global.쬶.쮏.쮤쭚.AddProfile(newName)
         ' Each pass removes index 2, so the first two menu entries stay and every entry after them
         ' goes. For example, with 5 entries the loop runs for i = 2 to 4 and removes three,
         ' leaving 2.
-        For i = 2 To 쭺().DropDownItems.Count - 1
-            쭺().DropDownItems.RemoveAt(2)
+        For i = 2 To ProfileToolStripMenuItem.DropDownItems.Count - 1
+            ProfileToolStripMenuItem.DropDownItems.RemoveAt(2)
         Next
         ' Rebuilds the profile entries, checks the new one, and gives each entry the same click
         ' handler.
-        For Each profileName As String In Global.쬶.쮏.쮤쭚.쬶(False)
+        For Each profileName As String In Global.쬶.쮏.쮤쭚.GetProfiles(False)
             Dim item As New ToolStripMenuItem(profileName)
             If profileName = newName Then item.Checked = True
-            쭺().DropDownItems.Add(item)
-            AddHandler item.Click, AddressOf 쮣
+            ProfileToolStripMenuItem.DropDownItems.Add(item)
+            AddHandler item.Click, AddressOf UserMapMenuItem_Click
         Next
         ' The new profile becomes the current one before the form reloads its settings.
-        Global.쬶.쮏.쮤쭚.쬶(newName)
+        Global.쬶.쮏.쮤쭚.SetProfile(newName)
         Me.쬶(True, True)
         쬹쮑 = False
     End Sub
     '
     Private Sub 쭙(ByVal sender As Object, ByVal e As EventArgs)
-        If MessageBox.Show(a.u.쭇쭎() + Global.쬶.쮏.쮤쭚.쬹쭀, a.u.쭇쭑(), MessageBoxButtons.YesNo) = DialogResult.No Then Exit Sub
-        Global.쬶.쮏.쮤쭚.쬹(Global.쬶.쮏.쮤쭚.쬹쭀)
+        If MessageBox.Show(a.u.쭇쭎() + Global.쬶.쮏.쮤쭚.ProfileName, a.u.쭇쭑(), MessageBoxButtons.YesNo) = DialogResult.No Then Exit Sub
+        Global.쬶.쮏.쮤쭚.DeleteProfile(Global.쬶.쮏.쮤쭚.ProfileName)
         ' The For bound is fixed when the loop starts, but removing an item shrinks the list. The
         ' exit check at the bottom stops the loop once i reaches the current last index, so
         ' DropDownItems(i) never reads past the end.
-        For i As Integer = 0 To 쭺().DropDownItems.Count - 1
-            Dim item As ToolStripItem = 쭺().DropDownItems(i)
+        For i As Integer = 0 To ProfileToolStripMenuItem.DropDownItems.Count - 1
+            Dim item As ToolStripItem = ProfileToolStripMenuItem.DropDownItems(i)
             If TypeOf item Is System.Windows.Forms.ToolStripMenuItem Then
-                If CType(item, ToolStripMenuItem).Text = Global.쬶.쮏.쮤쭚.쬹쭀 Then
-                    쭺().DropDownItems.Remove(CType(item, ToolStripMenuItem))
+                If CType(item, ToolStripMenuItem).Text = Global.쬶.쮏.쮤쭚.ProfileName Then
+                    ProfileToolStripMenuItem.DropDownItems.Remove(CType(item, ToolStripMenuItem))
                 End If
                 If CType(item, ToolStripMenuItem).Text = a.u.쭡쭰() Then
                     CType(item, ToolStripMenuItem).Checked = True
                 End If
             End If
-            If i >= 쭺().DropDownItems.Count - 1 Then Exit For
+            If i >= ProfileToolStripMenuItem.DropDownItems.Count - 1 Then Exit For
         Next
         ' After a delete, the profile named here becomes the current one and its menu entry is
         ' checked.
-        Global.쬶.쮏.쮤쭚.쬶(a.u.쭡쭰())
+        Global.쬶.쮏.쮤쭚.SetProfile(a.u.쭡쭰())
         Me.쬶(True, True)
         쬹쮑 = False
     End Sub
@@ -104,47 +104,47 @@ Partial Public Class o
         ' Returns how many rows fit in the grid's height, using the height of the first displayed
         ' row. For example, 400 / 22 = 18.18 is returned as 18. At least one row must be
         ' displayed, or the row lookup fails.
-        Dim myRowHiehht As Integer = 쮀().Rows(쮀().FirstDisplayedScrollingRowIndex).Height
-        myRowHiehht = CInt(쮀().Height / myRowHiehht)
+        Dim myRowHiehht As Integer = dgDokumenty.Rows(dgDokumenty.FirstDisplayedScrollingRowIndex).Height
+        myRowHiehht = CInt(dgDokumenty.Height / myRowHiehht)
         Return myRowHiehht
     End Function
     '
     Private Sub 쭹(ByVal sender As Object, ByVal e As EventArgs)
         ' The search needs non-blank text in this box.
-        If CType(쭶(), ComboBox).Text.Trim.Length = 0 Then MsgBox(a.u.쭇쭀(), MsgBoxStyle.Exclamation) : Exit Sub
+        If CType(cbDokFilterType, ComboBox).Text.Trim.Length = 0 Then MsgBox(a.u.쭇쭀(), MsgBoxStyle.Exclamation) : Exit Sub
         Cursor = Cursors.WaitCursor
         Try
-            쮀().AutoGenerateColumns = False
-            쮀().Columns(1).Visible = False
-            쮀().Columns(2).FillWeight = 50
-            쮀().Columns(5).FillWeight = 250
-            쮀().Columns(6).FillWeight = 200
-            쮀().Columns(7).FillWeight = 200
-            쮀().Columns(9).FillWeight = 130
-            쮀().Columns(8).FillWeight = 70
-            쮀().Columns(10).FillWeight = 70
-            쮀().Columns(17).FillWeight = 45
-            쮀().Columns(18).FillWeight = 45
-            쮀().Columns(19).FillWeight = 45
-            쮀().Columns(17).ReadOnly = True
-            쮀().Columns(18).ReadOnly = True
-            쮀().Columns(19).ReadOnly = True
-            쮀().DataSource = Nothing
-            쮠쭹.Checked = False
+            dgDokumenty.AutoGenerateColumns = False
+            dgDokumenty.Columns(1).Visible = False
+            dgDokumenty.Columns(2).FillWeight = 50
+            dgDokumenty.Columns(5).FillWeight = 250
+            dgDokumenty.Columns(6).FillWeight = 200
+            dgDokumenty.Columns(7).FillWeight = 200
+            dgDokumenty.Columns(9).FillWeight = 130
+            dgDokumenty.Columns(8).FillWeight = 70
+            dgDokumenty.Columns(10).FillWeight = 70
+            dgDokumenty.Columns(17).FillWeight = 45
+            dgDokumenty.Columns(18).FillWeight = 45
+            dgDokumenty.Columns(19).FillWeight = 45
+            dgDokumenty.Columns(17).ReadOnly = True
+            dgDokumenty.Columns(18).ReadOnly = True
+            dgDokumenty.Columns(19).ReadOnly = True
+            dgDokumenty.DataSource = Nothing
+            cbColumns.Checked = False
             ' If no sort is set, the default is column 3, descending. The sort is read before
             ' binding so it can be applied again after the new DataSource is set.
-            If 쮀().쬶() Is Nothing Then 쮀().쬶(쮀().Columns(3), System.ComponentModel.ListSortDirection.Descending)
-            Dim sortColumn As DataGridViewColumn = 쮀().쬶()
-            Dim sortDirection As System.ComponentModel.ListSortDirection = 쮀().쭡()
-            Dim table As DataTable = CType(Global.쬶.쮏.쮤쭯.쬶(Me.쬺().Value.ToString(a.u.쭹쭣(), CultureInfo.InvariantCulture), Me.쭩().Value.ToString(a.u.쭹쭣(), CultureInfo.InvariantCulture), CType(쭶(), ComboBox).Text, CStr(Global.쬶.쮏.쬶(쭲())), CStr(Global.쬶.쮏.쬶(쮁())), CStr(Global.쬶.쮏.쬶(쮛())), Me.쮎().Text, 0, sortColumn.DataPropertyName, sortDirection), DataTable)
+            If dgDokumenty.쬶() Is Nothing Then dgDokumenty.쬶(dgDokumenty.Columns(3), System.ComponentModel.ListSortDirection.Descending)
+            Dim sortColumn As DataGridViewColumn = dgDokumenty.쬶()
+            Dim sortDirection As System.ComponentModel.ListSortDirection = dgDokumenty.쭡()
+            Dim table As DataTable = CType(Global.쬶.쮏.쮤쭯.GetMailsInFolder(dtDokFilterFrom.Value.ToString(a.u.쭹쭣(), CultureInfo.InvariantCulture), dtDokFilterTo.Value.ToString(a.u.쭹쭣(), CultureInfo.InvariantCulture), CType(cbDokFilterType, ComboBox).Text, CStr(Global.쬶.쮏.쬶(cbFilterStash)), CStr(Global.쬶.쮏.쬶(cbFilterTrait)), CStr(Global.쬶.쮏.쬶(cbFilterGroup)), txtFilterDocument.Text, 0, sortColumn.DataPropertyName, sortDirection), DataTable)
             ' The shared table and binding are replaced only when the search returns rows. On an
             ' empty result the grid stays unbound, because its DataSource was cleared above.
             If table.Rows.Count > 0 Then
-                Global.쬶.쮏.쮤쭯.쬹쮯 = table
-                Global.쬶.쮏.쮤쭯.쬹쮒.DataSource = Global.쬶.쮏.쮤쭯.쬹쮯
-                쮀().DataSource = Global.쬶.쮏.쮤쭯.쬹쮒
-                쮀().쬶(sortColumn, sortDirection)
-                Me.쭴().Text = CStr(Global.쬶.쮏.쬶(쮀(), 0, True)) + a.u.쭇쮘() + CStr(Global.쬶.쮏.쮤쭯.쬹쮟)
+                Global.쬶.쮏.쮤쭯.DataTable = table
+                Global.쬶.쮏.쮤쭯.DataBinding.DataSource = Global.쬶.쮏.쮤쭯.DataTable
+                dgDokumenty.DataSource = Global.쬶.쮏.쮤쭯.DataBinding
+                dgDokumenty.쬶(sortColumn, sortDirection)
+                lblNaleznosciCount.Text = CStr(Global.쬶.쮏.쬶(dgDokumenty, 0, True)) + a.u.쭇쮘() + CStr(Global.쬶.쮏.쮤쭯.DiskMessagesCount)
             Else
                 MsgBox(a.u.쭇쮬(), MsgBoxStyle.Exclamation)
             End If
@@ -162,14 +162,14 @@ Partial Public Class o
         dialog.Title = a.u.쭇쭓()
         dialog.FileName = Format(DateTime.Now, a.u.쭇쭩()) + a.u.쭹쭨() + Global.쬶.쮏.쮤쮡(Global.쬶.쮏.쮤쭈(a.u.쭡쭠())) + a.u.쭇쮓()
         If dialog.ShowDialog() = DialogResult.OK And dialog.FileName <> a.u.쮯() Then
-            Global.쬶.쮏.쬶(쮀(), dialog.FileName, 0)
+            Global.쬶.쮏.쬶(dgDokumenty, dialog.FileName, 0)
             dialog.Dispose()
             MsgBox(a.u.쭇쬺(), MsgBoxStyle.Information)
         End If
     End Sub
     '
     Private Sub 쭪(ByVal sender As Object, ByVal e As EventArgs)
-        Me.쭴().Text = CStr(Global.쬶.쮏.쬶(쮀(), 0, True)) + a.u.쭇쮘() + CStr(Global.쬶.쮏.쮤쭯.쬹쮟)
+        lblNaleznosciCount.Text = CStr(Global.쬶.쮏.쬶(dgDokumenty, 0, True)) + a.u.쭇쮘() + CStr(Global.쬶.쮏.쮤쭯.DiskMessagesCount)
     End Sub
     '
     Private Sub 쭇(ByVal sender As Object, ByVal e As EventArgs)
@@ -179,10 +179,10 @@ Partial Public Class o
         ' This handler skips header-row events, rows whose column-5 value is empty, and column 9
         ' while the setting read here is above zero.
         If e.RowIndex = -1 Then Exit Sub
-        If 쮀().Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() = a.u.쮯() Then Exit Sub
+        If dgDokumenty.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() = a.u.쮯() Then Exit Sub
         If e.ColumnIndex = 9 And CDbl(Global.쬶.쮏.쮤쭈(a.u.쮣쭦())) > 0 Then Exit Sub
-        Dim value As String = 쮀().Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue.ToString.Trim
-        Dim rowId As String = 쮀().Rows(e.RowIndex).Cells(1).EditedFormattedValue.ToString()
+        Dim value As String = dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue.ToString.Trim
+        Dim rowId As String = dgDokumenty.Rows(e.RowIndex).Cells(1).EditedFormattedValue.ToString()
         If value = a.u.쮯() Then Exit Sub
         If e.ColumnIndex = 9 Then
             ' If the text contains one of these markers, it is split on space, semicolon and
@@ -191,15 +191,15 @@ Partial Public Class o
             If value.Contains(a.u.쮤쮕()) OrElse value.Contains(a.u.쮣쭚()) OrElse value.Contains(a.u.쮣쭐()) Then
                 Dim parts As String() = value.Split(New Char() {" "c, ";"c, ","c})
                 For i As Integer = 0 To parts.Length - 1
-                    If Global.쬶.쮏.쮤쮪.쬶(parts(i).Trim) = False Then 쮀().Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                    If Global.쬶.쮏.쮤쮪.찰(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
                 Next
             Else
-                If Global.쬶.쮏.쮤쮪.쬶(value.Trim) = False Then 쮀().Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                If Global.쬶.쮏.쮤쮪.찰(value.Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
             End If
             '
-            If CBool(Global.쬶.쮏.쮤쭯.쮣(CInt(rowId), value)) Then
-                Dim groupValue As String = 쮀().Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString()
-                For Each myRow As DataGridViewRow In 쮀().Rows
+            If CBool(Global.쬶.쮏.쮤쭯.UpdateSelectedData(CInt(rowId), value)) Then
+                Dim groupValue As String = dgDokumenty.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString()
+                For Each myRow As DataGridViewRow In dgDokumenty.Rows
                     If myRow.Cells(5).Value.ToString = groupValue And myRow.Index <> e.RowIndex Then
                         myRow.Cells(9).Value = value
                     End If
@@ -212,19 +212,19 @@ Partial Public Class o
         ' Applies the same checks and column-9 validation as the handler above, but it does not
         ' store the value or copy it to other rows.
         If e.RowIndex = -1 Then Exit Sub
-        If 쮀().Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() = a.u.쮯() Then Exit Sub
+        If dgDokumenty.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() = a.u.쮯() Then Exit Sub
         If e.ColumnIndex = 9 And CDbl(Global.쬶.쮏.쮤쭈(a.u.쮣쭦())) > 0 Then Exit Sub
-        Dim value As String = 쮀().Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue.ToString.Trim
-        Dim rowId As String = 쮀().Rows(e.RowIndex).Cells(1).EditedFormattedValue.ToString()
+        Dim value As String = dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue.ToString.Trim
+        Dim rowId As String = dgDokumenty.Rows(e.RowIndex).Cells(1).EditedFormattedValue.ToString()
         If value = a.u.쮯() Then Exit Sub
         If e.ColumnIndex = 9 Then
             If value.Contains(a.u.쮤쮕()) OrElse value.Contains(a.u.쮣쭚()) OrElse value.Contains(a.u.쮣쭐()) Then
                 Dim parts As String() = value.Split(New Char() {" "c, ";"c, ","c})
                 For i As Integer = 0 To parts.Length - 1
-                    If Global.쬶.쮏.쮤쮪.쬶(parts(i).Trim) = False Then 쮀().Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                    If Global.쬶.쮏.쮤쮪.찰(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
                 Next
             Else
-                If Global.쬶.쮏.쮤쮪.쬶(value.Trim) = False Then 쮀().Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                If Global.쬶.쮏.쮤쮪.찰(value.Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
             End If
         End If
     End Sub

@@ -1,0 +1,60 @@
+Imports System.IO
+
+Namespace 쬶
+''' <summary>
+''' The profile's settings store: 쮏.쮤쭈 holds the settings of the current profile, read from and
+''' written to the profile's settings file, the same file of key=value lines that the sender's
+''' Session loads. The connection strings are the sender's DBConnect.
+''' </summary>
+Public Class 쮓
+
+    ''' <summary>Writes every setting of 쮏.쮤쭈 to the current profile's settings file.</summary>
+    Public Function 쬶(ByVal reload As Boolean) As Object
+        Dim file As String = 찰.찐.SettingsFile(쮏.쮤쭚.ProfileName)
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        IO.File.WriteAllLines(file, 쮏.쮤쭈.Select(Function(p) p.Key & "=" & p.Value))
+        If reload Then 쭡()
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Reads the default settings that ship beside the program, then the current profile's own
+    ''' into 쮏.쮤쭈, and the profile into the sender's settings for DBConnect.
+    ''' </summary>
+    Public Function 쭡() As Object
+        쮏.쮤쭈.Clear()
+        Read(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "defaults.ini"))
+        Dim file As String = 찰.찐.SettingsFile(쮏.쮤쭚.ProfileName)
+        If Not IO.File.Exists(file) Then Return False
+        Read(file)
+        Return New 찰.찐().찰(쮏.쮤쭚.ProfileName)
+    End Function
+
+    Private Sub Read(ByVal file As String)
+        If Not IO.File.Exists(file) Then Return
+        For Each line As String In IO.File.ReadAllLines(file)
+            Dim sign As Integer = line.IndexOf("="c)
+            If sign > 0 Then 쮏.쮤쭈(line.Substring(0, sign).Trim()) = line.Substring(sign + 1)
+        Next
+    End Sub
+
+    ''' <summary>A new profile starts with the settings of the current one, written to its profile file.</summary>
+    Public Function InitializeProfile(ByVal file As String) As Object
+        IO.File.AppendAllLines(file, 쮏.쮤쭈.Select(Function(p) p.Key & "=" & p.Value))
+        Return True
+    End Function
+End Class
+
+''' <summary>Writes one setting of a profile to its settings file.</summary>
+Public Class 쮙
+    Public Shared Function 쬶(ByVal profile As String, ByVal key As String, ByVal value As Object, ByVal section As String) As Object
+        Dim file As String = 찰.찐.SettingsFile(profile)
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        Dim lines As List(Of String) = If(IO.File.Exists(file), IO.File.ReadAllLines(file).ToList(), New List(Of String))
+        lines.RemoveAll(Function(l) l.StartsWith(key & "="))
+        lines.Add(key & "=" & CStr(value))
+        IO.File.WriteAllLines(file, lines)
+        Return True
+    End Function
+End Class
+End Namespace

@@ -1,0 +1,42 @@
+Imports System.ComponentModel
+
+Namespace 쬶
+''' <summary>
+''' The document grid: it keeps its sort column and direction, so that a new data source is sorted
+''' the same way again.
+''' </summary>
+Public Class 쭴
+    Inherits DataGridView
+
+    ''' <summary>The kept sort column, or Nothing.</summary>
+    Public Property SortColumn As DataGridViewColumn
+    ''' <summary>The kept sort direction.</summary>
+    Public Property sortArrowDirection As ListSortDirection = ListSortDirection.Ascending
+
+    ''' <summary>The kept sort column, or Nothing.</summary>
+    Public Function 쬶() As DataGridViewColumn
+        Return SortColumn
+    End Function
+
+    ''' <summary>The kept sort direction.</summary>
+    Public Function 쭡() As ListSortDirection
+        Return sortArrowDirection
+    End Function
+
+    ''' <summary>Keeps the sort and sorts the rows by it where a data source is bound.</summary>
+    Public Sub 쬶(ByVal column As DataGridViewColumn, ByVal direction As ListSortDirection)
+        SortColumn = column
+        sortArrowDirection = direction
+        If DataSource IsNot Nothing AndAlso column IsNot Nothing Then Sort(column, direction)
+    End Sub
+
+    ''' <summary>A header click sorts as the grid does, and the sort is kept.</summary>
+    Protected Overrides Sub OnColumnHeaderMouseClick(ByVal e As DataGridViewCellMouseEventArgs)
+        MyBase.OnColumnHeaderMouseClick(e)
+        If SortedColumn IsNot Nothing Then
+            SortColumn = SortedColumn
+            sortArrowDirection = If(SortOrder = SortOrder.Descending, ListSortDirection.Descending, ListSortDirection.Ascending)
+        End If
+    End Sub
+End Class
+End Namespace
