@@ -430,7 +430,7 @@ Module 쮏
             reader = command.ExecuteReader()
 
             While reader.Read
-                returnTable.Rows.Add(reader.GetString(1), reader.GetString(1))
+                returnTable.Rows.Add(reader.GetSqlInt32(0).ToString, reader.GetString(1))
             End While
 
             connection.Close()

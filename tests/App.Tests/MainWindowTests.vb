@@ -1,0 +1,152 @@
+Imports System.IO
+Imports Xunit
+Imports 쬶
+
+Public Class MainWindowJobs
+    Private Shared Function Profile(name As String) As String
+        Return 찰.찐.SettingsFile(name)
+    End Function
+
+    <Fact>
+    Public Sub StartsWithTheDocumentWindowAndSavesItsStateOnClose()
+        UI.Run(Sub(form)
+                   Assert.Equal(23, form.dgDokumenty.Columns.Count)
+                   Assert.Equal({form.TabPage5, form.TabPage6, form.TabPage2}, form.TabControl1.TabPages.Cast(Of TabPage)())
+                   Assert.True(form.txtLogFile.Multiline)
+                   Assert.Equal(AppGlobals.Paths.DefaultProfileName, form.lblProfile.Text)
+                   Assert.Equal(form.MenuStrip1, form.MainMenuStrip)
+                   form.Close()
+               End Sub)
+        Dim saved As String() = File.ReadAllLines(Profile(AppGlobals.Paths.DefaultProfileName))
+        For Each key As String In {a.u.쮥쭭, a.u.쭡쭧, a.u.쭡쮃, a.u.쮥쭬, a.u.쮥쮊, a.u.쮥쮖, a.u.쮥쬽}
+            Assert.Contains(saved, Function(l) l.StartsWith(key & "="))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ProfilesSwitchAndDeleteOnDiskWhileAddingAndTheManagerAskForAdministratorRights()
+        UI.Run(Sub(form)
+                   ' Adding needs administrator rights, which the hidden group id never matches here.
+                   form.NowyToolStripMenuItem.PerformClick()
+                   Assert.Equal({a.u.쭇쮧}, UI.Messages)
+                   Call New ProfileManagerForm().ShowDialog()
+                   Assert.Equal({a.u.쭇쮧, Global.My.Resources.Resources.gxd}, UI.Messages)
+
+                   쮏.쮤쭚.AddProfile("second")
+                   Dim item As New ToolStripMenuItem("second")
+                   form.ProfileToolStripMenuItem.DropDownItems.Add(item)
+                   AddHandler item.Click, CType([Delegate].CreateDelegate(GetType(EventHandler), form, "UserMapMenuItem_Click"), EventHandler)
+                   item.PerformClick()
+                   Assert.Equal("second", 쮏.쮤쭚.ProfileName)
+                   Assert.Equal("second", form.lblProfile.Text)
+                   Assert.True(item.Checked)
+                   Dim folder As String = 쮏.쮤쭚.ProfileFolder
+                   Assert.True(Directory.Exists(folder))
+               End Sub)
+        UI.Run(Sub(form)
+                   form.쬹쭫.PerformClick()
+                   Assert.Equal("second", 쮏.쮤쭚.ProfileName)
+               End Sub, DialogResult.No)
+        UI.Run(Sub(form)
+                   Dim folder As String = 쮏.쮤쭚.ProfileFolder
+                   form.쬹쭫.PerformClick()
+                   Assert.False(Directory.Exists(folder))
+                   Assert.Equal(AppGlobals.Paths.DefaultProfileName, 쮏.쮤쭚.ProfileName)
+               End Sub, DialogResult.Yes)
+    End Sub
+
+    <Fact>
+    Public Sub LogLoadsIntoTheBoxAndClearsAfterTheQuestion()
+        UI.Run(Sub(form)
+                   Directory.CreateDirectory(Path.GetDirectoryName(쮏.쮤쭚.쬹쭑))
+                   File.WriteAllLines(쮏.쮤쭚.쬹쭑, {"first run", "second run"})
+                   UI.Press(form.btnGetLog)
+                   Assert.Contains("second run", form.txtLogFile.Text)
+               End Sub)
+        UI.Run(Sub(form)
+                   UI.Press(form.btn_FlushLog)
+                   Assert.Contains("second run", form.txtLogFile.Text)
+               End Sub, DialogResult.No)
+        UI.Run(Sub(form)
+                   UI.Press(form.btn_FlushLog)
+                   ' Cleared to the hidden empty text.
+                   Assert.Equal(a.u.쮯, form.txtLogFile.Text)
+                   Assert.Equal(a.u.쮯, File.ReadAllText(쮏.쮤쭚.쬹쭑))
+               End Sub, DialogResult.Yes)
+    End Sub
+
+    <Fact>
+    Public Sub FtpSettingsShowAndSaveToTheProfileWhileEscapeAndCancelDoNot()
+        UI.Run(Sub(form)
+                   쮏.쮤쭈(a.u.쮥쭲) = "ftp.example.test"
+                   form.UstawieniaFTPToolStripMenuItem.PerformClick()
+               End Sub, UI.Dialog(Sub(f)
+                            Dim dialog As 쭊 = CType(f, 쭊)
+                            Assert.Equal("ftp.example.test", dialog.txtFTPServer.Text)
+                            dialog.txtFTPServer.Text = "other.example.test"
+                            dialog.txtFTPPort.Text = "2121"
+                            dialog.btnSaveSchedule.PerformClick()
+                        End Sub))
+        Dim file As String = 찰.찐.SettingsFile(쮏.쮤쭚.ProfileName)
+        Assert.Contains(a.u.쮥쭲 & "=other.example.test", IO.File.ReadAllLines(file))
+        Assert.Contains(a.u.쮥쮴 & "=2121", IO.File.ReadAllLines(file))
+        UI.Run(Sub(form) form.UstawieniaFTPToolStripMenuItem.PerformClick(),
+               UI.Dialog(Sub(f)
+                   CType(f, 쭊).txtFTPServer.Text = "cancelled.example.test"
+                   CType(f, 쭊).btnCancel.PerformClick()
+               End Sub))
+        UI.Run(Sub(form) form.UstawieniaFTPToolStripMenuItem.PerformClick(),
+               UI.Dialog(Sub(f)
+                   CType(f, 쭊).txtFTPServer.Text = "escaped.example.test"
+                   f.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {New KeyEventArgs(Keys.Escape)})
+               End Sub))
+        Assert.Contains(a.u.쮥쭲 & "=other.example.test", IO.File.ReadAllLines(file))
+        Assert.Equal("other.example.test", 쮏.쮤쭈(a.u.쮥쭲))
+    End Sub
+
+    <Fact>
+    Public Sub FastSearchSettingsShowHideColumnsAndSwitchAutoSize()
+        UI.Run(Sub(form) form.menuListSettings.PerformClick(),
+               UI.Dialog(Sub(f)
+                   Dim dialog As FastSearchSettingsForm = CType(f, FastSearchSettingsForm)
+                   Dim grid As DataGridView = Global.My.MyProject.Forms.o.dgDokumenty
+                   Dim box As CheckBox = dialog.cmbColumns.CheckBoxItems(0)
+                   box.Checked = True
+                   Assert.True(grid.Columns(쮏.쮠쬶(0).Id).Visible)
+                   box.Checked = False
+                   Assert.False(grid.Columns(쮏.쮠쬶(0).Id).Visible)
+                   dialog.cbColumnsAutoSize.Checked = True
+                   Assert.Equal(DataGridViewAutoSizeColumnsMode.Fill, grid.AutoSizeColumnsMode)
+                   dialog.cbColumnsAutoSize.Checked = False
+                   Assert.Equal(DataGridViewAutoSizeColumnsMode.None, grid.AutoSizeColumnsMode)
+                   dialog.btnSave.PerformClick()
+               End Sub))
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsTheVersion()
+        UI.Run(Sub(form) form.AboutToolStripMenuItem.PerformClick(),
+               UI.Dialog(Sub(f)
+                   Assert.Equal(GetType(o).Assembly.GetName().Version.ToString(), CType(f, Okno_O_Programie).lblVersion.Text)
+                   f.Close()
+               End Sub))
+    End Sub
+
+    <Fact>
+    Public Sub SearchExportCellCheckAndCsvExportRefuseWhatTheCodeRefuses()
+        UI.Run(Sub(form)
+                   form.cbDokFilterType.Text = ""
+                   UI.Press(form.btnDokFilter)
+                   Assert.Equal({a.u.쭇쭀}, UI.Messages)
+                   form.menuitemSaveAsCSV.PerformClick()
+                   Assert.Equal({a.u.쭇쭀, "Zaznacz co najmniej jeden dokument."}, UI.Messages)
+
+                   ' An e-mail cell that does not pass the check is emptied, and nothing is stored.
+                   form.dgDokumenty.Rows.Add(False, "7", "FS", "2026-12-01", "FV 7", "Klient", "", "", False, "not an address")
+                   Dim endEdit = GetType(DataGridView).GetMethod("OnCellEndEdit", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                   endEdit.Invoke(form.dgDokumenty, {New DataGridViewCellEventArgs(9, 0)})
+                   Assert.Equal(a.u.쮯, form.dgDokumenty.Rows(0).Cells(9).Value)
+                   form.dgDokumenty.Rows.Clear()
+               End Sub)
+    End Sub
+End Class
