@@ -4,7 +4,7 @@ Imports System.Runtime.InteropServices
 Imports System.Text.RegularExpressions
 Imports InsERT
 
-Module Glowny
+Public Module Glowny
 
     Public Config As New KolejkaSlownikow(Of String, String)
     Public Variables As Dictionary(Of String, String)

@@ -206,6 +206,9 @@ Namespace Microsoft.Win32.TaskScheduler
                 Return _definition
             End Get
         End Property
+
+        ''' <summary>Whether the task may run; this stand-in runs none either way.</summary>
+        Public Property Enabled As Boolean = True
     End Class
 
     ''' <summary>What a task is: its description, account, triggers and actions.</summary>

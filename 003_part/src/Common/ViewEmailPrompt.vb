@@ -15,7 +15,7 @@ Public Class ViewEmailPrompt
 
         ' Get the email addresses.
         Dim emailAddressCount As Integer = 0
-        Dim connString As String = sDBA.getLocalConnString()
+        Dim connString As String = 찰.DBConnect.GetConnectString()
         Dim oSqlCmd As SqlClient.SqlCommand
         Dim oConnection As SqlClient.SqlConnection
         Dim oReader As SqlClient.SqlDataReader
@@ -62,7 +62,7 @@ Public Class ViewEmailPrompt
         Catch ex As SqlClient.SqlException
             ' Only SQL errors are caught, and the dialog still opens with whatever entries were
             ' read before the error.
-            logError("Error occurred building view email addresses control: " & ex.ToString())
+            쬶.쮏.쮣("Error occurred building view email addresses control: " & ex.ToString())
         End Try
 
         ' The dictionary is bound through a BindingSource, so each item is a KeyValuePair and Key
@@ -78,12 +78,12 @@ Public Class ViewEmailPrompt
     End Sub
 
     Private Sub btnSend_Click(sender As Object, e As EventArgs) Handles btnSend.Click
-        ' The typed text is used when no list item supplies a value.
-        Me.EmailRecipient = CStr(IIf(cbEmail.SelectedValue = Nothing, cbEmail.Text, cbEmail.SelectedValue))
-        Me.EmailRecipient.Replace(";", ";")
-        Me.EmailRecipient.Replace(vbNewLine, ";")
-        Me.EmailRecipient.Replace(vbCrLf, ";")
-        Me.EmailRecipient.Replace(vbTab, ";")
+        ' The address is the text shown: the chosen entry's address, or the typed text.
+        Me.EmailRecipient = cbEmail.Text
+        Me.EmailRecipient = Me.EmailRecipient.Replace(";", ";")
+        Me.EmailRecipient = Me.EmailRecipient.Replace(vbNewLine, ";")
+        Me.EmailRecipient = Me.EmailRecipient.Replace(vbCrLf, ";")
+        Me.EmailRecipient = Me.EmailRecipient.Replace(vbTab, ";")
 
         If (Me.EmailRecipient.Contains(";")) Then
             Dim emails As String() = Me.EmailRecipient.Split(";")
@@ -91,10 +91,10 @@ Public Class ViewEmailPrompt
             For Each email As String In emails
                 ' The first invalid part shows a message and leaves the dialog open with no result
                 ' set.
-                If (Not sValidate.IsEmail(email.Trim)) Then MsgBox("One of the email addresses is invalid.", MsgBoxStyle.Exclamation) : Exit Sub
+                If (Not 쬶.쮏.쮤쮪.찰(email.Trim)) Then MsgBox("One of the email addresses is invalid.", MsgBoxStyle.Exclamation) : Exit Sub
             Next
         Else
-            If (Not sValidate.IsEmail(Me.EmailRecipient)) Then MsgBox("Email address is invalid", MsgBoxStyle.Exclamation) : Exit Sub
+            If (Not 쬶.쮏.쮤쮪.찰(Me.EmailRecipient)) Then MsgBox("Email address is invalid", MsgBoxStyle.Exclamation) : Exit Sub
         End If
 
         ' OK is set only after every address passes the check.

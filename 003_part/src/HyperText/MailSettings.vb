@@ -10,7 +10,7 @@ Public Class MailSettings
     ''' recipients.
     ''' </summary>
     Private Sub btnMailTest_Click(sender As Object, e As EventArgs) Handles btnMailTest.Click
-        Dim validator As New MailValidator
+        Dim validator As New 찰.찧
         Dim recipients As New List(Of String)
 
         ' A login is required because Authenticate is always called before sending.
@@ -21,16 +21,16 @@ Public Class MailSettings
         ' Recipients come from the saved ReportEmail setting, not from txtReportEmail, so edits
         ' there reach the test only after saving. Entries may be separated by spaces, semicolons
         ' or commas.
-        If AppCore.Settings(SettingKeys.ReportEmail).Length > 0 Then
-            For Each address In AppCore.Settings(SettingKeys.ReportEmail).Split({" "c, ";"c, ","c})
-                If validator.IsValid(address.Trim) Then recipients.Add(address.Trim)
+        If 쬶.쮏.쮤쭈(SettingKeys.ReportEmail).Length > 0 Then
+            For Each address In 쬶.쮏.쮤쭈(SettingKeys.ReportEmail).Split({" "c, ";"c, ","c})
+                If validator.찰(address.Trim) Then recipients.Add(address.Trim)
             Next
-        ElseIf recipients.Count = 0 AndAlso validator.IsValid(txtMailAddress.Text) Then
+        ElseIf recipients.Count = 0 AndAlso validator.찰(txtMailAddress.Text) Then
             recipients.Add(txtMailAddress.Text)
         Else
             recipients.Add(txtMailUsername.Text)
         End If
-        If recipients.Count = 0 And AppCore.Settings(SettingKeys.ReportEmail).Length = 0 Then
+        If recipients.Count = 0 And 쬶.쮏.쮤쭈(SettingKeys.ReportEmail).Length = 0 Then
             MsgBox("Musisz podać email dodatkowego adresata!", MsgBoxStyle.Exclamation)
             Exit Sub
         End If
@@ -38,19 +38,19 @@ Public Class MailSettings
             Dim app As New MimeMessage
             ' If the address field does not validate, the username is used as the sender. The
             ' read-receipt header below uses the same fallback.
-            app.From.Add(New MailboxAddress(txtMailFrom.Text, If(validator.IsValid(txtMailAddress.Text), txtMailAddress.Text, txtMailUsername.Text)))
+            app.From.Add(New MailboxAddress(txtMailFrom.Text, If(validator.찰(txtMailAddress.Text), txtMailAddress.Text, txtMailUsername.Text)))
             For Each s In recipients
-                app.To.Add(New MailboxAddress(s.Trim))
+                app.To.Add(MailboxAddress.Parse(s.Trim))
             Next
-            If txtMailRespondTo.Text.Length > 0 AndAlso validator.IsValid(txtMailRespondTo.Text) Then app.ReplyTo.Add(New MailboxAddress(txtMailRespondTo.Text))
+            If txtMailRespondTo.Text.Length > 0 AndAlso validator.찰(txtMailRespondTo.Text) Then app.ReplyTo.Add(MailboxAddress.Parse(txtMailRespondTo.Text))
             If txtMailCC.Text.Length > 0 Then
                 ' Only entries the validator accepts are added; the rest are dropped without
                 ' notice.
                 For Each s In txtMailCC.Text.Split({" "c, ";"c, ","c})
-                    If validator.IsValid(s.Trim) Then app.Cc.Add(New MailboxAddress(s.Trim))
+                    If validator.찰(s.Trim) Then app.Cc.Add(MailboxAddress.Parse(s.Trim))
                 Next
             End If
-            If chkRequireMDN.Checked Then app.Headers(MimeKit.HeaderId.DispositionNotificationTo) = New MailboxAddress(If(validator.IsValid(txtMailAddress.Text), txtMailAddress.Text, txtMailUsername.Text)).ToString
+            If chkRequireMDN.Checked Then app.Headers(MimeKit.HeaderId.DispositionNotificationTo) = MailboxAddress.Parse(If(validator.찰(txtMailAddress.Text), txtMailAddress.Text, txtMailUsername.Text)).ToString
             app.Subject = "Gonieci - Test ustawień serwera"
             Dim builder As New BodyBuilder With {.HtmlBody = "<h2 style=""color: #e44c65; font-size: 2em;"">Test działania pocztowych ustawień serwera dla serwera Gonieci GT.</h2>" + txtMailFrom.Text + "<p style=""font-size:2em;"">Gonieci</p>"}
             app.Body = builder.ToMessageBody
@@ -63,7 +63,7 @@ Public Class MailSettings
 
             Dim client As SmtpClient
             If chkRequireDSN.Checked Then
-                client = New DsnSmtpClient
+                client = New 찰.창
             Else
                 client = New SmtpClient
             End If
@@ -80,16 +80,16 @@ Public Class MailSettings
             client.Send(app)
             client.Disconnect(True)
             MsgBox("Email testowy został wysłany pomyślnie!", MsgBoxStyle.Information)
-            AppCore.Log("Wysłano testowy email do: " & String.Join(", ", recipients) & ".")
+            쬶.쮏.쮣("Wysłano testowy email do: " & String.Join(", ", recipients) & ".")
         Catch ex As MailKit.Security.AuthenticationException
             MsgBox("Nieprawidłowe dane uwierzytelnienia pocztowego.", MsgBoxStyle.Critical)
-            AppCore.Log("Błąd uwierzytelnienia podczas testu poczty: " & ex.ToString)
+            쬶.쮏.쮣("Błąd uwierzytelnienia podczas testu poczty: " & ex.ToString)
         Catch ex As MailKit.Security.SslHandshakeException
             MsgBox("Serwer SMTP odrzucił próbę połączenia. Należy przejrzeć certyfikat serwera oraz port połączenia.", MsgBoxStyle.Critical)
-            AppCore.Log("Błąd połączenia SSL podczas testu poczty: " & ex.ToString)
+            쬶.쮏.쮣("Błąd połączenia SSL podczas testu poczty: " & ex.ToString)
         Catch ex As Exception
             MsgBox("Wystąpił wyjątek w procesie wysyłania emailu, szczegóły: " & ex.Message, MsgBoxStyle.Critical)
-            AppCore.Log("Błąd wysyłania testowego emaila: " & ex.ToString)
+            쬶.쮏.쮣("Błąd wysyłania testowego emaila: " & ex.ToString)
         End Try
     End Sub
 
@@ -110,25 +110,25 @@ Public Class MailSettings
         cmbMailEncryption.DataSource = New BindingSource(encryptions, Nothing)
         cmbMailEncryption.ValueMember = "Key"
         cmbMailEncryption.DisplayMember = "Value"
-        txtMailServer.Text = AppCore.Settings(SettingKeys.MailServer)
-        txtMailPort.Text = AppCore.Settings(SettingKeys.MailPort)
-        txtMailUsername.Text = AppCore.Settings(SettingKeys.MailUsername)
-        txtMailPassword.Text = AppCore.Settings(SettingKeys.MailPassword)
-        txtMailFrom.Text = AppCore.Settings(SettingKeys.MailFrom)
-        cmbMailEncryption.SelectedValue = CInt(AppCore.Settings(SettingKeys.MailEncryption))
-        cmbMailPriority.SelectedIndex = AppCore.Settings(SettingKeys.MailPriority)
-        txtMailAddress.Text = AppCore.Settings(SettingKeys.MailAddress)
-        txtMailRespondTo.Text = AppCore.Settings(SettingKeys.MailRespondTo)
-        txtMailCC.Text = AppCore.Settings(SettingKeys.MailCC)
-        chkRequireDSN.Checked = AppCore.Settings(SettingKeys.RequireDSN)
-        chkRequireMDN.Checked = AppCore.Settings(SettingKeys.RequireMDN)
+        txtMailServer.Text = 쬶.쮏.쮤쭈(SettingKeys.MailServer)
+        txtMailPort.Text = 쬶.쮏.쮤쭈(SettingKeys.MailPort)
+        txtMailUsername.Text = 쬶.쮏.쮤쭈(SettingKeys.MailUsername)
+        txtMailPassword.Text = 쬶.쮏.쮤쭈(SettingKeys.MailPassword)
+        txtMailFrom.Text = 쬶.쮏.쮤쭈(SettingKeys.MailFrom)
+        cmbMailEncryption.SelectedValue = CInt(쬶.쮏.쮤쭈(SettingKeys.MailEncryption))
+        cmbMailPriority.SelectedIndex = 쬶.쮏.쮤쭈(SettingKeys.MailPriority)
+        txtMailAddress.Text = 쬶.쮏.쮤쭈(SettingKeys.MailAddress)
+        txtMailRespondTo.Text = 쬶.쮏.쮤쭈(SettingKeys.MailRespondTo)
+        txtMailCC.Text = 쬶.쮏.쮤쭈(SettingKeys.MailCC)
+        chkRequireDSN.Checked = 쬶.쮏.쮤쭈(SettingKeys.RequireDSN)
+        chkRequireMDN.Checked = 쬶.쮏.쮤쭈(SettingKeys.RequireMDN)
         ' A NumericUpDown rejects values outside its Minimum and Maximum (1..300 here, 1..999 for
         ' the limit). The error resumes, and the old value stays.
-        numMailInterval.Value = AppCore.Settings(SettingKeys.MailInterval)
-        numMailLimit.Value = AppCore.Settings(SettingKeys.MailLimit)
-        chkMailInterval.Checked = AppCore.Settings(SettingKeys.MailIntervalEnabled)
-        chkMailLimit.Checked = AppCore.Settings(SettingKeys.MailLimitEnabled)
-        txtReportEmail.Text = AppCore.Settings(SettingKeys.ReportEmail)
+        numMailInterval.Value = 쬶.쮏.쮤쭈(SettingKeys.MailInterval)
+        numMailLimit.Value = 쬶.쮏.쮤쭈(SettingKeys.MailLimit)
+        chkMailInterval.Checked = 쬶.쮏.쮤쭈(SettingKeys.MailIntervalEnabled)
+        chkMailLimit.Checked = 쬶.쮏.쮤쭈(SettingKeys.MailLimitEnabled)
+        txtReportEmail.Text = 쬶.쮏.쮤쭈(SettingKeys.ReportEmail)
     End Sub
 
 
@@ -136,25 +136,25 @@ Public Class MailSettings
     ''' Procedura zapisania nowych ustawień poczty
     ''' </summary>
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
-        AppCore.Settings(SettingKeys.MailServer) = txtMailServer.Text
-        AppCore.Settings(SettingKeys.MailUsername) = txtMailUsername.Text
-        AppCore.Settings(SettingKeys.MailPassword) = txtMailPassword.Text
-        AppCore.Settings(SettingKeys.MailFrom) = txtMailFrom.Text
+        쬶.쮏.쮤쭈(SettingKeys.MailServer) = txtMailServer.Text
+        쬶.쮏.쮤쭈(SettingKeys.MailUsername) = txtMailUsername.Text
+        쬶.쮏.쮤쭈(SettingKeys.MailPassword) = txtMailPassword.Text
+        쬶.쮏.쮤쭈(SettingKeys.MailFrom) = txtMailFrom.Text
         ' The stored key (0..2) is what Load selects and what the test maps to a socket option.
-        AppCore.Settings(SettingKeys.MailEncryption) = cmbMailEncryption.SelectedValue
-        AppCore.Settings(SettingKeys.MailPort) = txtMailPort.Text
-        AppCore.Settings(SettingKeys.MailPriority) = cmbMailPriority.SelectedIndex
-        AppCore.Settings(SettingKeys.MailAddress) = txtMailAddress.Text
-        AppCore.Settings(SettingKeys.MailRespondTo) = txtMailRespondTo.Text
-        AppCore.Settings(SettingKeys.MailCC) = txtMailCC.Text
-        AppCore.Settings(SettingKeys.RequireDSN) = chkRequireDSN.Checked
-        AppCore.Settings(SettingKeys.RequireMDN) = chkRequireMDN.Checked
-        AppCore.Settings(SettingKeys.MailLimitEnabled) = chkMailLimit.Checked
-        AppCore.Settings(SettingKeys.MailIntervalEnabled) = chkMailInterval.Checked
-        AppCore.Settings(SettingKeys.MailInterval) = numMailInterval.Value
-        AppCore.Settings(SettingKeys.MailLimit) = numMailLimit.Value
-        AppCore.Settings(SettingKeys.ReportEmail) = txtReportEmail.Text
-        AppCore.Config.Save(False)
+        쬶.쮏.쮤쭈(SettingKeys.MailEncryption) = cmbMailEncryption.SelectedValue
+        쬶.쮏.쮤쭈(SettingKeys.MailPort) = txtMailPort.Text
+        쬶.쮏.쮤쭈(SettingKeys.MailPriority) = cmbMailPriority.SelectedIndex
+        쬶.쮏.쮤쭈(SettingKeys.MailAddress) = txtMailAddress.Text
+        쬶.쮏.쮤쭈(SettingKeys.MailRespondTo) = txtMailRespondTo.Text
+        쬶.쮏.쮤쭈(SettingKeys.MailCC) = txtMailCC.Text
+        쬶.쮏.쮤쭈(SettingKeys.RequireDSN) = chkRequireDSN.Checked
+        쬶.쮏.쮤쭈(SettingKeys.RequireMDN) = chkRequireMDN.Checked
+        쬶.쮏.쮤쭈(SettingKeys.MailLimitEnabled) = chkMailLimit.Checked
+        쬶.쮏.쮤쭈(SettingKeys.MailIntervalEnabled) = chkMailInterval.Checked
+        쬶.쮏.쮤쭈(SettingKeys.MailInterval) = numMailInterval.Value
+        쬶.쮏.쮤쭈(SettingKeys.MailLimit) = numMailLimit.Value
+        쬶.쮏.쮤쭈(SettingKeys.ReportEmail) = txtReportEmail.Text
+        쬶.쮏.쮤쭢.쬶(False)
         Me.Close()
     End Sub
 

@@ -21,7 +21,7 @@ Public Class MessageRule
     ''' </summary>
     Private Shared Function GetGroupIds(ByVal sourceId As Integer)
         Dim query As String = Texts.GroupIdsQuery() & sourceId
-        Dim connectionString As String = ConnectionInfo.GetConnectionString()
+        Dim connectionString As String = 찰.DBConnect.GetConnectString()
         Dim connection As SqlClient.SqlConnection
         Dim reader As SqlClient.SqlDataReader
         Dim groupIds As New List(Of Integer)
@@ -37,7 +37,7 @@ Public Class MessageRule
             connection.Close()
             Return groupIds
         Catch ex As SqlClient.SqlException
-            Tools.Log(Texts.SqlErrorText() & ex.ToString)
+            쬶.쮏.쮣(Texts.SqlErrorText() & ex.ToString)
         End Try
         Return groupIds
     End Function
@@ -49,8 +49,8 @@ Public Class MessageRule
     ''' </summary>
     Public Shared Function FindTemplate(ByRef document As SqlClient.SqlDataReader)
         Dim groupIds As New List(Of Integer)
-        Dim query As Object = Texts.RulesQueryStart() & Tools.BuildFilter(document(Texts.DocKeyColumn()), document(Texts.DocKindColumn())) & Texts.RulesQueryEnd()
-        Dim connectionString As String = ConnectionInfo.GetConnectionString()
+        Dim query As Object = Texts.RulesQueryStart() & 쬶.쮏.쮣(document(Texts.DocKeyColumn()), document(Texts.DocKindColumn())) & Texts.RulesQueryEnd()
+        Dim connectionString As String = 찰.DBConnect.GetConnectString()
         Dim table As New DataTable
         Try
             Using connection As New SqlClient.SqlConnection(connectionString)
@@ -91,7 +91,7 @@ Public Class MessageRule
                                                             ' a channel other than the no-channel value. The
                                                             ' contact is loaded only in that case.
                                                             If (Not IsDBNull(rule(Texts.ChannelColumn()))) AndAlso (Not rule(Texts.ChannelColumn()).ToString() = Texts.NoChannelValue()) Then
-                                                                Dim contact As DataRow = Contacts.GetRow(CInt(document(Texts.DocContactColumn())))
+                                                                Dim contact As DataRow = 찰.SelectDocument.GetSourceRow(CInt(document(Texts.DocContactColumn())))
                                                                 ' Each channel is tied to its own contact column,
                                                                 ' and a null or zero there skips this rule and tries
                                                                 ' the next one. A channel matching none of the six
@@ -121,9 +121,9 @@ Public Class MessageRule
                 End Using
             End Using
         Catch ex As SqlClient.SqlException
-            Tools.Log(Texts.SqlErrorText() & ex.ToString)
+            쬶.쮏.쮣(Texts.SqlErrorText() & ex.ToString)
         Catch ex As Exception
-            Tools.Log(ex.Message & ex.StackTrace)
+            쬶.쮏.쮣(ex.Message & ex.StackTrace)
         End Try
         Return False
     End Function
@@ -150,7 +150,7 @@ Public Class MessageRule
             Case Texts.Kind105() : kindId = 105
         End Select
         Dim query As String = Texts.OptionsQueryStart() & kindId & Texts.OptionsQueryMiddle() & kindId & Texts.OptionsQueryEnd()
-        Dim connectionString As String = ConnectionInfo.GetConnectionString()
+        Dim connectionString As String = 찰.DBConnect.GetConnectString()
         Dim options As New Dictionary(Of Integer, String)
         Dim connection As SqlClient.SqlConnection
         Dim reader As SqlClient.SqlDataReader
@@ -169,21 +169,21 @@ Public Class MessageRule
             connection.Dispose()
             Return options
         Catch ex As SqlClient.SqlException
-            Tools.Log(Texts.SqlErrorText() & ex.ToString)
+            쬶.쮏.쮣(Texts.SqlErrorText() & ex.ToString)
         End Try
         Return options
     End Function
 
     Public Shared Function GetRulesTable()
-        Dim connectionString As String = ConnectionInfo.GetConnectionString()
+        Dim connectionString As String = 찰.DBConnect.GetConnectString()
         Dim query As String = Texts.EmptyText()
         Dim rulesTable As New DataTable()
         ' And binds tighter than Or in Visual Basic, so a missing user name blocks the listing
         ' only when integrated security is off. For example, with the server and database set, the
         ' user name empty and integrated security on, the listing goes ahead. Any other missing
-        ' setting, or Tools.IsConfigured being False, returns an empty table without touching the
+        ' setting, or 쬶.쮏.쮠쭡 being False, returns an empty table without touching the
         ' database.
-        If (Tools.Settings(Texts.ServerSettingKey()).Length = 0) Or (Tools.Settings(Texts.UserSettingKey()).Length = 0) And (Tools.Settings(Texts.IntegratedSecurityKey()) = False) Or (Tools.Settings(Texts.DatabaseSettingKey()).Length = 0) Or (Tools.IsConfigured = False) Then : Return rulesTable
+        If (쬶.쮏.쮤쭈(Texts.ServerSettingKey()).Length = 0) Or (쬶.쮏.쮤쭈(Texts.UserSettingKey()).Length = 0) And (쬶.쮏.쮤쭈(Texts.IntegratedSecurityKey()) = False) Or (쬶.쮏.쮤쭈(Texts.DatabaseSettingKey()).Length = 0) Or (쬶.쮏.쮠쭡 = False) Then : Return rulesTable
         Else
             ' Runs before every listing. A failure there is reported but does not stop the
             ' listing.
@@ -252,7 +252,7 @@ Public Class MessageRule
                 ' On error the user sees the full exception, and the raw table, possibly partly
                 ' filled, is returned instead of the summary.
                 MsgBox(ex.ToString, MsgBoxStyle.Critical)
-                Tools.Log(Texts.RulesListErrorText() & ex.ToString())
+                쬶.쮏.쮣(Texts.RulesListErrorText() & ex.ToString())
                 Return rulesTable
             End Try
         End If
@@ -263,7 +263,7 @@ Public Class MessageRule
     ''' </summary>
     Public Function Insert()
         Dim query As String = Texts.InsertRuleQuery()
-        Using connection As SqlClient.SqlConnection = New SqlClient.SqlConnection(ConnectionInfo.GetConnectionString)
+        Using connection As SqlClient.SqlConnection = New SqlClient.SqlConnection(찰.DBConnect.GetConnectString())
             Using command As SqlClient.SqlCommand = New SqlClient.SqlCommand()
                 command.Connection = connection
                 command.CommandType = CommandType.Text
@@ -291,7 +291,7 @@ Public Class MessageRule
                     connection.Open()
                     command.ExecuteNonQuery()
                 Catch ex As SqlClient.SqlException
-                    Tools.Log(ex.Message)
+                    쬶.쮏.쮣(ex.Message)
                     Return False
                 End Try
             End Using
@@ -308,7 +308,7 @@ Public Class MessageRule
         Dim Connection As SqlClient.SqlConnection
         Dim Reader As SqlClient.SqlDataReader
         Dim SqlString As String = Texts.SelectRuleQuery()
-        Connection = New SqlClient.SqlConnection(ConnectionInfo.GetConnectionString)
+        Connection = New SqlClient.SqlConnection(찰.DBConnect.GetConnectString())
         Try
             Command = New SqlClient.SqlCommand()
             Try
@@ -341,7 +341,7 @@ Public Class MessageRule
                         End If
                     End While
                 Catch ex As SqlClient.SqlException
-                    Tools.Log(ex.Message)
+                    쬶.쮏.쮣(ex.Message)
                     Return False
                 End Try
             Finally
@@ -359,7 +359,7 @@ Public Class MessageRule
 
     Public Function Update(ByVal ruleId As Integer)
         Dim query As String = Texts.UpdateRuleQuery()
-        Using connection As SqlClient.SqlConnection = New SqlClient.SqlConnection(ConnectionInfo.GetConnectionString)
+        Using connection As SqlClient.SqlConnection = New SqlClient.SqlConnection(찰.DBConnect.GetConnectString())
             Using command As SqlClient.SqlCommand = New SqlClient.SqlCommand()
                 command.Connection = connection
                 command.CommandType = CommandType.Text
@@ -385,7 +385,7 @@ Public Class MessageRule
                     connection.Open()
                     command.ExecuteNonQuery()
                 Catch ex As SqlClient.SqlException
-                    Tools.Log(ex.Message)
+                    쬶.쮏.쮣(ex.Message)
                     Return False
                 End Try
             End Using
@@ -398,7 +398,7 @@ Public Class MessageRule
     ''' </summary>
     Public Function Delete(ByVal ruleId As Integer)
         Dim query As String = Texts.DeleteRuleQuery()
-        Using connection As SqlClient.SqlConnection = New SqlClient.SqlConnection(ConnectionInfo.GetConnectionString)
+        Using connection As SqlClient.SqlConnection = New SqlClient.SqlConnection(찰.DBConnect.GetConnectString())
             Using command As SqlClient.SqlCommand = New SqlClient.SqlCommand()
                 command.Connection = connection
                 command.CommandType = CommandType.Text
@@ -408,7 +408,7 @@ Public Class MessageRule
                     connection.Open()
                     command.ExecuteNonQuery()
                 Catch ex As SqlClient.SqlException
-                    Tools.Log(ex.Message)
+                    쬶.쮏.쮣(ex.Message)
                     Return False
                 End Try
             End Using
@@ -422,7 +422,7 @@ Public Class MessageRule
     ''' </summary>
     Public Shared Function PrepareTables()
         Try
-            Dim SqlString As String = ConnectionInfo.GetConnectionString()
+            Dim SqlString As String = 찰.DBConnect.GetConnectString()
             Dim sqlConnection As New SqlClient.SqlConnection(SqlString)
             Dim dbCommand As SqlClient.SqlCommand = sqlConnection.CreateCommand
             sqlConnection.Open()
@@ -443,7 +443,7 @@ Public Class MessageRule
             sqlConnection.Close()
             sqlConnection.Dispose()
         Catch ex As Exception
-            Tools.Log(ex.Message)
+            쬶.쮏.쮣(ex.Message)
             MsgBox(Texts.PrepareErrorText(), MsgBoxStyle.Critical)
         End Try
         Return True

@@ -7,31 +7,13 @@ Imports Org.BouncyCastle.Crypto.Parameters
 Imports Org.BouncyCastle.Pkcs
 Imports Org.BouncyCastle.X509
 
-Namespace VeltaZa
-Partial Public Class FormGlowny
-    Inherits System.Windows.Forms.Form
+Namespace 쬶
+Partial Public Class o
 
     ''' <summary>
     ''' When set, this template is used for every document instead of the one chosen per document.
     ''' </summary>
     Public WybranyWzorzec As String
-
-#Region "Konsola"
-    <DllImport("kernel32.dll")>
-    Private Shared Function GenerateConsoleCtrlEvent(sigevent As KONSOLA, dwProcessGroupId As Integer) _
-        As Boolean
-    End Function
-
-    <DllImport("kernel32.dll")>
-    Private Shared Function AttachConsole(dwProcessId As Integer) As Boolean
-    End Function
-
-    <DllImport("kernel32.dll")>
-    Private Shared Function SetConsoleCtrlHandler(HandlerRoutine As HandlerRoutine,
-                                                  Add As Boolean) As Boolean
-    End Function
-
-#End Region
 
     ''' <summary>
     ''' Column 19 is made writable only for the update and then locked again. The index depends on
@@ -39,20 +21,20 @@ Partial Public Class FormGlowny
     ''' </summary>
     Private Sub CofnijWyslanie(ByVal sender As Object, ByVal e As EventArgs)
         Dim rozrachunek = 19
-        dgvDokumenty.Columns(rozrachunek).ReadOnly = False
-        For Each wiersz As DataGridViewRow In dgvDokumenty.SelectedRows
+        dgDokumenty.Columns(rozrachunek).ReadOnly = False
+        For Each wiersz As DataGridViewRow In dgDokumenty.SelectedRows
             Rejestr.ZapiszStatus(wiersz.Cells(1).Value, "")
             wiersz.Cells(rozrachunek).Value = 0
             wiersz.Cells(rozrachunek).Style.BackColor = Color.White
             wiersz.Cells(rozrachunek).Style.ForeColor = Color.Black
         Next
-        dgvDokumenty.Columns(rozrachunek).ReadOnly = True
+        dgDokumenty.Columns(rozrachunek).ReadOnly = True
     End Sub
 
     Private Sub CofnijRozrachunek(ByVal sender As Object, ByVal e As EventArgs)
         Dim rozrachunek = 17
-        dgvDokumenty.Columns(rozrachunek).ReadOnly = False
-        For Each wiersz As DataGridViewRow In dgvDokumenty.SelectedRows
+        dgDokumenty.Columns(rozrachunek).ReadOnly = False
+        For Each wiersz As DataGridViewRow In dgDokumenty.SelectedRows
             Rejestr.ZapiszStatusPlatnosci(wiersz.Cells(1).Value, "")
             ' Rows already marked Opłacono keep their cell text. The stored status is cleared for
             ' every selected row.
@@ -62,13 +44,13 @@ Partial Public Class FormGlowny
                 wiersz.Cells(rozrachunek).Style.ForeColor = Color.FromArgb(100, 100, 100)
             End If
         Next
-        dgvDokumenty.Columns(rozrachunek).ReadOnly = True
+        dgDokumenty.Columns(rozrachunek).ReadOnly = True
     End Sub
 
     Private Sub CofnijStatus(ByVal sender As Object, ByVal e As EventArgs)
         Dim rozrachunek = 19
-        dgvDokumenty.Columns(rozrachunek).ReadOnly = False
-        For Each wiersz As DataGridViewRow In dgvDokumenty.SelectedRows
+        dgDokumenty.Columns(rozrachunek).ReadOnly = False
+        For Each wiersz As DataGridViewRow In dgDokumenty.SelectedRows
             Rejestr.ZapiszStatusPlatnosci(wiersz.Cells(1).Value, "")
             If Not wiersz.Cells(rozrachunek).Value = Rozrachunki.Opłacono Then
                 wiersz.Cells(rozrachunek).Value = ""
@@ -76,7 +58,7 @@ Partial Public Class FormGlowny
                 wiersz.Cells(rozrachunek).Style.ForeColor = Color.FromArgb(100, 100, 100)
             End If
         Next
-        dgvDokumenty.Columns(rozrachunek).ReadOnly = True
+        dgDokumenty.Columns(rozrachunek).ReadOnly = True
     End Sub
 
     ''' <summary>
@@ -84,11 +66,11 @@ Partial Public Class FormGlowny
     ''' with no selection.
     ''' </summary>
     Private Sub WyslijWybrane(ByVal sender As Object, ByVal e As EventArgs)
-        If dgvDokumenty.SelectedRows.Count > 0 Then
-            For Each wiersz As DataGridViewRow In dgvDokumenty.Rows
+        If dgDokumenty.SelectedRows.Count > 0 Then
+            For Each wiersz As DataGridViewRow In dgDokumenty.Rows
                 wiersz.Cells(0).Value = False
             Next
-            For Each wiersz As DataGridViewRow In dgvDokumenty.SelectedRows
+            For Each wiersz As DataGridViewRow In dgDokumenty.SelectedRows
                 wiersz.Cells(0).Value = True
             Next
             Me.WyslijZaznaczone(sender, e)
@@ -96,11 +78,11 @@ Partial Public Class FormGlowny
     End Sub
 
     Private Sub GenerujIWyslijPdf(ByVal sender As Object, ByVal e As EventArgs)
-        For Each wiersz As DataGridViewRow In dgvDokumenty.Rows
+        For Each wiersz As DataGridViewRow In dgDokumenty.Rows
             wiersz.Cells(0).Value = False
         Next
 
-        For Each wiersz As DataGridViewRow In dgvDokumenty.SelectedRows
+        For Each wiersz As DataGridViewRow In dgDokumenty.SelectedRows
             wiersz.Cells(0).Value = True
         Next
 
@@ -110,10 +92,10 @@ Partial Public Class FormGlowny
         Dim dodatki As InsERT.Dodatki
         Dim listFilesXL As New List(Of String)
 
-        Dim startupPath As String = Konfiguracja.KatalogGlowny & IO_file() & Konfiguracja.KatalogPdf
+        Dim startupPath As String = 쮏.쮤쭚.ProfileFolder & IO_file() & Konfiguracja.KatalogPdf
         Dim listPDF As New List(Of String)
 
-        Konfiguracja.watcherCheckPermisosFiles()
+        쮏.쮥(쮏.쮤쭚.ProfileFolder)
         If Not (Directory.Exists(startupPath)) Then Directory.CreateDirectory(startupPath)
 
         ' This flag stays True when signing is not configured. The condition before signing
@@ -123,13 +105,13 @@ Partial Public Class FormGlowny
         Dim cCert As ICollection(Of X509Certificate) = New List(Of X509Certificate)
 
         Try
-            If (CBool(setup.Item(optionEnable.PodpisPdf))) And (Not CBool(setup.Item(optionEnable.Provider))) Then
+            If (CBool(쮏.쮤쭈(optionEnable.PodpisPdf))) And (Not CBool(쮏.쮤쭈(optionEnable.Provider))) Then
                 Dim sPKCS12 As Pkcs12Store
-                Using plikPfx As New FileStream(path:=setup.Item(optionProv.CertyfikatPlik),
+                Using plikPfx As New FileStream(path:=쮏.쮤쭈(optionProv.CertyfikatPlik),
                                                 mode:=FileMode.Open,
                                                 access:=FileAccess.Read)
-                    sPKCS12 = New Pkcs12Store(plikPfx,
-                                              password:=setup.Item(optionProv.CertyfikatHaslo))
+                    sPKCS12 = New Pkcs12StoreBuilder().Build()
+                sPKCS12.Load(plikPfx, CStr(쮏.쮤쭈(optionProv.CertyfikatHaslo)).ToCharArray())
                 End Using
                 ' This alias stays in use when no entry has a private key. The first alias holding
                 ' a private key wins, and its full chain is passed to SetCrypto.
@@ -149,12 +131,12 @@ Partial Public Class FormGlowny
                 privateKey = keyPFX.Key
             End If
         Catch ex As Exception
-            Loguj(mailTyp.the & ex.Message & mailTyp.certError)
+            쮏.쮣(mailTyp.the & ex.Message & mailTyp.certError)
             signPDFenabled = False
         End Try
 
         Try
-            For Each wiersz As DataGridViewRow In dgvDokumenty.Rows
+            For Each wiersz As DataGridViewRow In dgDokumenty.Rows
                 Dim cb As DataGridViewCheckBoxCell = CType(wiersz.Cells(0), DataGridViewCheckBoxCell)
                 ' The checkbox value is Nothing for rows never ticked, so it is tested before
                 ' comparing with True.
@@ -176,7 +158,7 @@ Partial Public Class FormGlowny
 
             Me.Cursor = Cursors.WaitCursor
 
-            Dim connectionString As String = BazaDanych.ConnectionString()
+            Dim connectionString As String = 찰.DBConnect.GetConnectString()
 
             Dim Query As String = mailTyp.tosend _
                 & String.Join(mailTyp.semicolon, listFilesXL) _
@@ -190,28 +172,28 @@ Partial Public Class FormGlowny
 
             ' If a Navireo key is set, Navireo is used and all GT connection settings below are
             ' ignored.
-            If Konfiguracja.NavireoKlucz IsNot Nothing Then
+            If 찰.Glowny.NavireoParameter IsNot Nothing Then
                 GetInsert = New InsERT.Navireo
-                GetInsert.Uruchom(Konfiguracja.NavireoKlucz)
+                GetInsert.Uruchom(찰.Glowny.NavireoParameter)
 
             Else
                 If GT Is Nothing Then
-                    Loguj(mailTyp.no_insert)
+                    쮏.쮣(mailTyp.no_insert)
                     Exit Sub
                 End If
                 GT.Produkt = InsERT.ProduktEnum.gtaProduktSubiekt
-                GT.Serwer = setup.Item(optionProv.Serwer)
-                GT.Baza = setup.Item(optionProv.Baza)
+                GT.Serwer = 쮏.쮤쭈(optionProv.Serwer)
+                GT.Baza = 쮏.쮤쭈(optionProv.Baza)
                 GT.Autentykacja = InsERT.AutentykacjaEnum.gtaAutentykacjaMieszana
-                GT.Uzytkownik = setup.Item(optionProv.Uzytkownik)
-                GT.UzytkownikHaslo = dodatki.Szyfruj(setup.Item(optionProv.UzytkownikHaslo))
-                GT.Operator = setup.Item(optionProv.Operator)
-                GT.OperatorHaslo = dodatki.Szyfruj(setup.Item(optionProv.Password))
+                GT.Uzytkownik = 쮏.쮤쭈(optionProv.Uzytkownik)
+                GT.UzytkownikHaslo = dodatki.Szyfruj(쮏.쮤쭈(optionProv.UzytkownikHaslo))
+                GT.Operator = 쮏.쮤쭈(optionProv.Operator)
+                GT.OperatorHaslo = dodatki.Szyfruj(쮏.쮤쭈(optionProv.Password))
                 GetInsert = GT.Uruchom(0, 6)
             End If
 
             If GetInsert Is Nothing Then
-                Loguj(mailTyp.error_conn)
+                쮏.쮣(mailTyp.error_conn)
                 Exit Sub
             End If
 
@@ -230,7 +212,7 @@ Partial Public Class FormGlowny
 
                 ' A file with the same name is removed first, so the saved document never mixes
                 ' with an older one.
-                Dim filename As String = ExecQueryObject(setup.Item(optionProv.NazwaPliku), ssqlread)
+                Dim filename As String = 쮏.쬶(쮏.쮤쭈(optionProv.NazwaPliku), ssqlread)
                 If IO.File.Exists(startupPath & IO_file() & filename) Then
                     My.Computer.FileSystem.DeleteFile(startupPath & IO_file() & filename)
                 End If
@@ -246,7 +228,7 @@ Partial Public Class FormGlowny
                     sign = WybranyWzorzec
 
                 Else
-                    sign = Wzorce.PobierzWzorzec(ssqlread)
+                    sign = Rules.MessageRule.FindTemplate(ssqlread)
                 End If
 
                 If Not CBool(sign) Then
@@ -266,7 +248,7 @@ Partial Public Class FormGlowny
                 ' Sign_cond_provider list. IO_array() is first replaced there by mailTyp.Minvidx,
                 ' and the row value goes through PobierzWartosc with the same Minvidx, so both
                 ' sides compare in the same form.
-                If (CBool(setup.Item(optionEnable.PodpisPdf))) And (signPDFenabled) And (Not CBool(setup.Item(optionEnable.Provider))) And (setup.Item(optionProv.Sign_cond_provider).Replace(IO_array(), mailTyp.Minvidx).Split(New Char() {","c}).Contains(CStr(PobierzWartosc(CStr(ssqlread.GetInt32(2)), mailTyp.Minvidx)))) Then
+                If (CBool(쮏.쮤쭈(optionEnable.PodpisPdf))) And (signPDFenabled) And (Not CBool(쮏.쮤쭈(optionEnable.Provider))) And (쮏.쮤쭈(optionProv.Sign_cond_provider).Replace(IO_array(), mailTyp.Minvidx).Split(New Char() {","c}).Contains(CStr(쮏.쮣(CStr(ssqlread.GetInt32(2)), mailTyp.Minvidx)))) Then
 
                     Dim existingFile As String = startupPath & IO_file() & filename
                     ' The signed copy goes to a separate path because PdfReader still holds the
@@ -280,10 +262,10 @@ Partial Public Class FormGlowny
 
                     Dim appearance As PdfSignatureAppearance = stamper.SignatureAppearance
 
-                    appearance.Reason = setup.Item(optionProv.PodpisPowod)
-                    appearance.Location = setup.Item(optionProv.PodpisMiejsce)
+                    appearance.Reason = 쮏.쮤쭈(optionProv.PodpisPowod)
+                    appearance.Location = 쮏.쮤쭈(optionProv.PodpisMiejsce)
                     appearance.SignDate = DateTime.Now
-                    appearance.SetCrypto(privateKey, cCert.ToArray(), Nothing, PdfSignatureAppearance.WINCER_SIGNED)
+                    appearance.SetCrypto(privateKey, cCert.ToArray(), Nothing, PdfSignatureAppearance.WincerSigned)
 
                     ' This certification level forbids later changes, so any edit after this step
                     ' invalidates the signature.
@@ -316,7 +298,7 @@ Partial Public Class FormGlowny
 
             sqlcon.Close()
             ' Checkboxes are cleared so later actions don't pick up rows from this run.
-            For Each wiersz As DataGridViewRow In dgvDokumenty.Rows
+            For Each wiersz As DataGridViewRow In dgDokumenty.Rows
                 wiersz.Cells(0).Value = False
             Next
 
@@ -324,40 +306,40 @@ Partial Public Class FormGlowny
             Me.Cursor = Cursors.Default
         Catch ex As Exception
             Me.Cursor = Cursors.Default
-            MsgBox(message.MailMsg & ex.Message, MsgBoxStyle.Exclamation)
-            Loguj(mailTyp.send_error & ex.Message)
+            MsgBox(a.message.MailMsg & ex.Message, MsgBoxStyle.Exclamation)
+            쮏.쮣(mailTyp.send_error & ex.Message)
         End Try
 
     End Sub
 
     Private Sub PokazOpcje(ByVal sender As Object, ByVal e As EventArgs)
-        Dim okno = New FormOpcje()
+        Dim okno = New OptionsForm()
         okno.ShowDialog()
         okno.Dispose()
     End Sub
 
-    Private Sub Formularz_Load(ByVal sender As Object, ByVal e As CancelEventArgs) Handles MyBase.Load
+    Private Sub Formularz_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
 
     End Sub
 
     Private Sub DrukujZWzorcem(ByVal sender As Object, ByVal e As EventArgs)
-        If dgvDokumenty.SelectedRows.Count > 0 Then
+        If dgDokumenty.SelectedRows.Count > 0 Then
 
-            For Each wiersz As DataGridViewRow In dgvDokumenty.Rows
+            For Each wiersz As DataGridViewRow In dgDokumenty.Rows
                 wiersz.Cells(0).Value = False
             Next
 
-            For Each wiersz As DataGridViewRow In dgvDokumenty.SelectedRows
+            For Each wiersz As DataGridViewRow In dgDokumenty.SelectedRows
                 wiersz.Cells(0).Value = True
             Next
 
             ' The template dialog is built for the column 2 value of the first selected row only.
-            Dim file_row As String = dgvDokumenty.SelectedRows(0).Cells(2).Value.ToString
+            Dim file_row As String = dgDokumenty.SelectedRows(0).Cells(2).Value.ToString
             Dim Part2 = New FormWzorce(file_row)
 
             If Part2.ShowDialog = DialogResult.OK Then
                 WybranyWzorzec = Part2.Wzorzec
-                DrukujZaznaczone(sender, e)
+                GenerujIWyslijPdf(sender, e)
             End If
 
             ' The template is reset so later runs fall back to each document's own template.
@@ -370,15 +352,15 @@ Partial Public Class FormGlowny
     ''' share one column 2 value. Minvidx marks "no value yet". Example: values A, A, B disable it
     ''' at the third row.
     ''' </summary>
-    Private Sub UstawDostepnoscWzorca(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Closing
-        tsmiWzorzec.Enabled = True
+    Private Sub UstawDostepnoscWzorca(ByVal sender As Object, ByVal e As EventArgs) 
+        menuUseTemplateAnd.Enabled = True
         Dim buf = mailTyp.Minvidx
-        For Each wiersz As DataGridViewRow In dgvDokumenty.Rows
+        For Each wiersz As DataGridViewRow In dgDokumenty.Rows
             Dim cb As DataGridViewCheckBoxCell = CType(wiersz.Cells(0), DataGridViewCheckBoxCell)
             If cb.Value IsNot Nothing Then
                 If cb.Value = True Then
                     If (Not buf = mailTyp.Minvidx) And (Not buf = wiersz.Cells(2).Value.ToString) Then
-                        tsmiWzorzec.Enabled = False
+                        menuUseTemplateAnd.Enabled = False
                         Exit For
                     End If
                     buf = wiersz.Cells(2).Value.ToString
@@ -387,9 +369,9 @@ Partial Public Class FormGlowny
         Next
 
         buf = mailTyp.Minvidx
-        For Each wiersz As DataGridViewRow In dgvDokumenty.SelectedRows
+        For Each wiersz As DataGridViewRow In dgDokumenty.SelectedRows
             If (Not buf = mailTyp.Minvidx) And (Not buf = wiersz.Cells(2).Value.ToString) Then
-                tsmiWzorzec.Enabled = False
+                menuUseTemplateAnd.Enabled = False
                 Exit Sub
             End If
             buf = wiersz.Cells(2).Value.ToString
@@ -397,17 +379,17 @@ Partial Public Class FormGlowny
     End Sub
 
     Private Sub GenerujPdfZWzorcem(ByVal sender As Object, ByVal e As EventArgs)
-        If dgvDokumenty.SelectedRows.Count > 0 Then
+        If dgDokumenty.SelectedRows.Count > 0 Then
 
-            For Each wiersz As DataGridViewRow In dgvDokumenty.Rows
+            For Each wiersz As DataGridViewRow In dgDokumenty.Rows
                 wiersz.Cells(0).Value = False
             Next
 
-            For Each wiersz As DataGridViewRow In dgvDokumenty.SelectedRows
+            For Each wiersz As DataGridViewRow In dgDokumenty.SelectedRows
                 wiersz.Cells(0).Value = True
             Next
 
-            Dim file_row As String = dgvDokumenty.SelectedRows(0).Cells(2).Value.ToString
+            Dim file_row As String = dgDokumenty.SelectedRows(0).Cells(2).Value.ToString
             Dim Part2 = New FormWzorce(file_row)
 
             If Part2.ShowDialog = DialogResult.OK Then
@@ -420,17 +402,17 @@ Partial Public Class FormGlowny
     End Sub
 
     Private Sub WyslijZWzorcem(ByVal sender As Object, ByVal e As EventArgs)
-        If dgvDokumenty.SelectedRows.Count > 0 Then
+        If dgDokumenty.SelectedRows.Count > 0 Then
 
-            For Each wiersz As DataGridViewRow In dgvDokumenty.Rows
+            For Each wiersz As DataGridViewRow In dgDokumenty.Rows
                 wiersz.Cells(0).Value = False
             Next
 
-            For Each wiersz As DataGridViewRow In dgvDokumenty.SelectedRows
+            For Each wiersz As DataGridViewRow In dgDokumenty.SelectedRows
                 wiersz.Cells(0).Value = True
             Next
 
-            Dim file_row As String = dgvDokumenty.SelectedRows(0).Cells(2).Value.ToString
+            Dim file_row As String = dgDokumenty.SelectedRows(0).Cells(2).Value.ToString
             Dim Part2 = New FormWzorce(file_row)
 
             If Part2.ShowDialog = DialogResult.OK Then
@@ -438,7 +420,7 @@ Partial Public Class FormGlowny
                 Me.WyslijZaznaczone(sender, e)
             End If
 
-
+            WybranyWzorzec = Nothing
         End If
     End Sub
 

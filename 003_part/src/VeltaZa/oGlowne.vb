@@ -5,21 +5,11 @@ Imports System.ComponentModel
 Imports System.IO.Compression
 Imports System.Runtime.InteropServices
 
-Namespace VeltaZa
-Partial Class oGlowne
-    Inherits Form
+Namespace 쬶
+Partial Class o
 
     Public WynikEdycji As String
     Public TrwaLadowanie As Boolean
-    <DllImport("kernel32.dll", EntryPoint:="GenerateConsoleCtrlEvent")>
-    Private Shared Function GenerateConsoleCtrlEvent(ByVal sygnal As CtrlTypes, ByVal grupaProcesow As Integer) As Boolean
-    End Function
-    <DllImport("kernel32.dll", EntryPoint:="AttachConsole")>
-    Private Shared Function AttachConsole(ByVal idProcesu As Integer) As Boolean
-    End Function
-    <DllImport("kernel32.dll", EntryPoint:="SetConsoleCtrlHandler")>
-    Private Shared Function SetConsoleCtrlHandler(ByVal obsluga As HandlerRoutine, ByVal dodaj As Boolean) As Boolean
-    End Function
     ''' <summary>
     ''' Exports every ticked row (checkbox in column 0, document id in column 1) to one file chosen
     ''' by the user. It connects through Navireo when its parameters are set, otherwise by starting
@@ -33,7 +23,7 @@ Partial Class oGlowne
         Dim sciezka As String = ""
         Try
             Dim dialog As SaveFileDialog
-            For Each wiersz As DataGridViewRow In dgvDokumenty.Rows
+            For Each wiersz As DataGridViewRow In dgDokumenty.Rows
                 Dim zaznaczenie As DataGridViewCheckBoxCell = CType(wiersz.Cells(0), DataGridViewCheckBoxCell)
                 ' Checkbox cells that were never ticked hold Nothing, so the value is tested
                 ' before it is compared.
@@ -47,7 +37,7 @@ Partial Class oGlowne
                 Exit Sub
             End If
             dialog = New SaveFileDialog()
-            dialog.InitialDirectory = QuickAutomat("")
+            dialog.InitialDirectory = 쮏.쮤쭈("")
             dialog.Filter = ""
             If dialog.ShowDialog() = DialogResult.OK Then
                 sciezka = dialog.FileName
@@ -58,29 +48,29 @@ Partial Class oGlowne
             Me.Cursor = Cursors.WaitCursor
             gt = CType(CreateObject(""), InsERT.GT)
             dodatki = CType(CreateObject(""), InsERT.Dodatki)
-            If Konfiguracja.ParametryNavireo IsNot Nothing Then
+            If 찰.Glowny.NavireoParameter IsNot Nothing Then
                 aplikacja = New InsERT.Navireo
-                aplikacja.Zaloguj(Konfiguracja.ParametryNavireo)
+                aplikacja.Zaloguj(찰.Glowny.NavireoParameter)
             Else
                 If gt Is Nothing Then
                     MsgBox("", MsgBoxStyle.Exclamation)
                     Exit Sub
                 End If
                 gt.Produkt = InsERT.ProduktEnum.gtaProduktSubiekt
-                gt.Serwer = QuickAutomat("")
-                gt.Baza = QuickAutomat("")
+                gt.Serwer = 쮏.쮤쭈("")
+                gt.Baza = 쮏.쮤쭈("")
                 gt.Autentykacja = InsERT.AutentykacjaEnum.gtaAutentykacjaMieszana
-                gt.Uzytkownik = QuickAutomat("")
-                gt.UzytkownikHaslo = dodatki.Szyfruj(QuickAutomat(""))
-                gt.Operator = QuickAutomat("")
-                gt.OperatorHaslo = dodatki.Szyfruj(QuickAutomat(""))
+                gt.Uzytkownik = 쮏.쮤쭈("")
+                gt.UzytkownikHaslo = dodatki.Szyfruj(쮏.쮤쭈(""))
+                gt.Operator = 쮏.쮤쭈("")
+                gt.OperatorHaslo = dodatki.Szyfruj(쮏.쮤쭈(""))
                 aplikacja = gt.Uruchom(0, 6)
             End If
             aplikacja.Okno.Widoczne = False
             CType(aplikacja.SuDokumentyManager.WczytajDokumenty("" & String.Join("", identyfikatory) & "" & String.Join("", identyfikatory) & "", ""), InsERT.SuDokumentyKolekcja).ZapiszDoPliku(sciezka, False, "")
             ' Ticks are cleared only after the file has been written, so a failed export leaves
             ' the selection in place for a retry.
-            For Each wiersz As DataGridViewRow In dgvDokumenty.Rows
+            For Each wiersz As DataGridViewRow In dgDokumenty.Rows
                 wiersz.Cells(0).Value = False
             Next
             ' The application is closed before its references are dropped. GC.Collect lets the
@@ -95,13 +85,13 @@ Partial Class oGlowne
         Catch ex As Exception
             Me.Cursor = Cursors.Default
             MsgBox("" & ex.Message, MsgBoxStyle.Exclamation)
-            Loguj("" & ex.Message)
+            쮏.쮣("" & ex.Message)
         End Try
     End Sub
 
     Private Sub PokazLiczbeZaznaczonych(ByVal sender As Object, ByVal e As EventArgs)
         ' This counts selected rows, not ticked ones, against the row limit.
-        Me.lblZaznaczone.Text = dgvDokumenty.SelectedRows.Count & " / " & ParametryAplikacji.LimitWierszyWKolekcji
+        Me.lblNaleznosciCount.Text = dgDokumenty.SelectedRows.Count & " / " & 쮏.쮤쭯.DiskMessagesCount
     End Sub
 
     ''' <summary>
@@ -109,11 +99,11 @@ Partial Class oGlowne
     ''' cleared first so that only the selected rows are exported.
     ''' </summary>
     Private Sub EksportujWybrane(ByVal sender As Object, ByVal e As EventArgs)
-        If dgvDokumenty.SelectedRows.Count > 0 Then
-            For Each wiersz As DataGridViewRow In dgvDokumenty.Rows
+        If dgDokumenty.SelectedRows.Count > 0 Then
+            For Each wiersz As DataGridViewRow In dgDokumenty.Rows
                 wiersz.Cells(0).Value = False
             Next
-            For Each wybrany As DataGridViewRow In dgvDokumenty.SelectedRows
+            For Each wybrany As DataGridViewRow In dgDokumenty.SelectedRows
                 wybrany.Cells(0).Value = True
             Next
             EksportujZaznaczone(sender, e)
@@ -121,7 +111,7 @@ Partial Class oGlowne
     End Sub
 
     Private Sub OdswiezKlik(ByVal sender As Object, ByVal e As EventArgs)
-        Me.OdswiezListe(sender, e)
+        Me.쭹(sender, e)
     End Sub
 
     ''' <summary>
@@ -129,74 +119,74 @@ Partial Class oGlowne
     ''' made by cbOkres_SelectedIndexChanged itself.
     ''' </summary>
     Private Sub DataOdFokus(ByVal sender As Object, ByVal e As EventArgs)
-        If Me.dtpOd.Focused Then
-            cbOkres.SelectedIndex = -1
+        If Me.dtDokFilterFrom.Focused Then
+            cbPeriod.SelectedIndex = -1
         End If
     End Sub
 
     Private Sub DataDoFokus(ByVal sender As Object, ByVal e As EventArgs)
-        If Me.dtpDo.Focused Then
-            cbOkres.SelectedIndex = -1
+        If Me.dtDokFilterTo.Focused Then
+            cbPeriod.SelectedIndex = -1
         End If
     End Sub
 
 
     Private Sub cbOkres_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
-        Select Case cbOkres.SelectedIndex
+        Select Case cbPeriod.SelectedIndex
             Case 0
-                Me.dtpOd.Value = DateTime.Now.AddDays(-30)
-                Me.dtpDo.Value = DateTime.Now
+                Me.dtDokFilterFrom.Value = DateTime.Now.AddDays(-30)
+                Me.dtDokFilterTo.Value = DateTime.Now
             Case 1
-                Me.dtpOd.Value = DateTime.Now.AddDays(-7)
-                Me.dtpDo.Value = DateTime.Now
+                Me.dtDokFilterFrom.Value = DateTime.Now.AddDays(-7)
+                Me.dtDokFilterTo.Value = DateTime.Now
             Case 2
                 ' Previous full month. For example, on 15 March this gives 1 February to the last
                 ' day of February, because one month is added to the 1st and one day taken away.
                 ' CDate reads the string in the current culture, so it is taken as day-first only
                 ' where that culture orders the day first.
                 Dim poprzedniMiesiac As DateTime = DateTime.Now.AddMonths(-1)
-                Me.dtpOd.Value = CDate("01-" & poprzedniMiesiac.Month & "-" & poprzedniMiesiac.Year)
-                Me.dtpDo.Value = CDate("01-" & poprzedniMiesiac.Month & "-" & poprzedniMiesiac.Year).AddMonths(+1).AddDays(-1)
+                Me.dtDokFilterFrom.Value = CDate("01-" & poprzedniMiesiac.Month & "-" & poprzedniMiesiac.Year)
+                Me.dtDokFilterTo.Value = CDate("01-" & poprzedniMiesiac.Month & "-" & poprzedniMiesiac.Year).AddMonths(+1).AddDays(-1)
             Case 3
                 ' DayOfWeek counts Sunday as 0, so weeks run Sunday to Saturday. On a Wednesday
                 ' (3) this steps back 3 days, and the previous week starts 7 days before that.
                 Dim poczatekTygodnia As DateTime = DateTime.Now.AddDays(-DateTime.Now.DayOfWeek)
                 Dim poprzedniTydzien As DateTime = poczatekTygodnia.AddDays(-7)
-                Me.dtpOd.Value = poprzedniTydzien
-                Me.dtpDo.Value = poprzedniTydzien.AddDays(6)
+                Me.dtDokFilterFrom.Value = poprzedniTydzien
+                Me.dtDokFilterTo.Value = poprzedniTydzien.AddDays(6)
             Case 4
                 Dim biezacyMiesiac As DateTime = DateTime.Now
-                Me.dtpOd.Value = CDate("01-" & biezacyMiesiac.Month & "-" & biezacyMiesiac.Year)
-                Me.dtpDo.Value = CDate("01-" & biezacyMiesiac.Month & "-" & biezacyMiesiac.Year).AddMonths(+1).AddDays(-1)
+                Me.dtDokFilterFrom.Value = CDate("01-" & biezacyMiesiac.Month & "-" & biezacyMiesiac.Year)
+                Me.dtDokFilterTo.Value = CDate("01-" & biezacyMiesiac.Month & "-" & biezacyMiesiac.Year).AddMonths(+1).AddDays(-1)
             Case 5
                 Dim biezacyTydzien As DateTime = DateTime.Now.AddDays(-DateTime.Now.DayOfWeek)
-                Me.dtpOd.Value = biezacyTydzien
-                Me.dtpDo.Value = biezacyTydzien.AddDays(6)
+                Me.dtDokFilterFrom.Value = biezacyTydzien
+                Me.dtDokFilterTo.Value = biezacyTydzien.AddDays(6)
         End Select
         ' Only a choice made by the user reloads the list, not an index set from code.
-        If cbOkres.Focused Then
-            Me.OdswiezListe(sender, e)
+        If cbPeriod.Focused Then
+            Me.쭹(sender, e)
         End If
         ' The index is saved on every change, including the -1 set by the date pickers.
-        QuickAutomat("DzisiajWtyg") = CStr(cbOkres.SelectedIndex)
-        IniPlik.Write(Konfiguracja.PlikIni, "DzisiajWtyg", QuickAutomat("DzisiajWtyg"), "Formatki")
+        쮏.쮤쭈("DzisiajWtyg") = CStr(cbPeriod.SelectedIndex)
+        쮙.쬶(쮏.쮤쭚.ProfileName, "DzisiajWtyg", 쮏.쮤쭈("DzisiajWtyg"), "Formatki")
 
     End Sub
 
     Private Sub EdytujDokument(ByVal sender As Object, ByVal e As EventArgs)
         ' The first selected row supplies the document id from column 1. After an OK result the
         ' selection is turned into ticks so that ZastosujWynik works on those rows.
-        Dim BW_index As Integer = CInt(dgvDokumenty.SelectedRows(0).Cells(1).Value)
-        Dim okno As New oEdycjaDokumentu(BW_index)
+        Dim BW_index As Integer = CInt(dgDokumenty.SelectedRows(0).Cells(1).Value)
+        Dim okno As New Common.ViewEmailPrompt(BW_index)
         If okno.ShowDialog() = DialogResult.OK Then
-            If dgvDokumenty.SelectedRows.Count > 0 Then
-                For Each wiersz As DataGridViewRow In dgvDokumenty.Rows
+            If dgDokumenty.SelectedRows.Count > 0 Then
+                For Each wiersz As DataGridViewRow In dgDokumenty.Rows
                     wiersz.Cells(0).Value = False
                 Next
-                For Each wybrany As DataGridViewRow In dgvDokumenty.SelectedRows
+                For Each wybrany As DataGridViewRow In dgDokumenty.SelectedRows
                     wybrany.Cells(0).Value = True
                 Next
-                WynikEdycji = okno.Wynik()
+                WynikEdycji = okno.EmailRecipient
                 Me.ZastosujWynik(sender, e)
             End If
         End If
@@ -209,33 +199,33 @@ Partial Class oGlowne
         ' read the controls.
         Dim s As New ObiektSprawa1(Nothing)
         s.Okno = Me
-        s.DataOd = Me.dtpOd.Value.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
-        s.DataDo = Me.dtpDo.Value.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
-        s.Status = CType(cbStatus, ComboBox).Text
-        s.Magazyn = WartoscWybrana(cbMagazyny)
-        s.Kategoria = CType(cbKategoria, ListControl).SelectedValue
-        s.Kontrahent = CType(cbKontrahent, ListControl).SelectedValue
-        s.Szukaj = Me.txtSzukaj.Text
-        s.LiczbaWierszy = dgvDokumenty.Rows.Count
+        s.DataOd = Me.dtDokFilterFrom.Value.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
+        s.DataDo = Me.dtDokFilterTo.Value.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
+        s.Status = CType(cbDokFilterType, ComboBox).Text
+        s.Magazyn = 쮏.쬶(cbFilterStash)
+        s.Kategoria = CType(cbFilterTrait, ListControl).SelectedValue
+        s.Kontrahent = CType(cbFilterGroup, ListControl).SelectedValue
+        s.Szukaj = Me.txtFilterDocument.Text
+        s.LiczbaWierszy = dgDokumenty.Rows.Count
 
-        If dgvDokumenty.KolumnaSortowania IsNot Nothing Then
-            s.KolumnaSortowania = dgvDokumenty.KolumnaSortowania.DataPropertyName
+        If dgDokumenty.SortColumn IsNot Nothing Then
+            s.KolumnaSortowania = dgDokumenty.SortColumn.DataPropertyName
         Else
             s.KolumnaSortowania = Nothing
         End If
-        s.KierunekSortowania = dgvDokumenty.KierunekSortowania
+        s.KierunekSortowania = dgDokumenty.sortArrowDirection
         Try
             If (e.Type = System.Windows.Forms.ScrollEventType.LargeIncrement) Or (e.Type = System.Windows.Forms.ScrollEventType.SmallIncrement) Or (e.Type = System.Windows.Forms.ScrollEventType.Last) Then
-                ' More rows are loaded once the scroll position is within PrzesuniecieWierszy + 30
+                ' More rows are loaded once the scroll position is within 쭡쮮() + 30
                 ' rows of the end. For example, with 200 rows and an offset of 10, loading starts
                 ' at position 160 or later.
-                If e.NewValue >= dgvDokumenty.Rows.Count - PrzesuniecieWierszy - 30 Then
-                    If dgvDokumenty.Rows.Count < ParametryAplikacji.LimitWierszyWKolekcji Then
+                If e.NewValue >= dgDokumenty.Rows.Count - 쭡쮮() - 30 Then
+                    If dgDokumenty.Rows.Count < 쮏.쮤쭯.DiskMessagesCount Then
                         If Not TrwaLadowanie Then
                             ' The flag is set before the thread starts, so scroll events that
                             ' arrive during a load do not start a second one.
                             TrwaLadowanie = True
-                            dgvDokumenty.Cursor = Cursors.WaitCursor
+                            dgDokumenty.Cursor = Cursors.WaitCursor
                             Dim t As New Thread(AddressOf s.JakaKolwiekNazwaMetodyDlaZabawyElokwencji)
                             t.Start()
                         End If
@@ -262,46 +252,46 @@ Partial Class oGlowne
             kolumna.HeaderCell.SortGlyphDirection = SortOrder.Descending
         End If
         Dim kierunek As SortOrder = kolumna.HeaderCell.SortGlyphDirection
-        dgvDokumenty.KolumnaSortowania = kolumna
-        dgvDokumenty.KierunekSortowania = If(kierunek = SortOrder.Descending, ListSortDirection.Descending, ListSortDirection.Ascending)
+        dgDokumenty.SortColumn = kolumna
+        dgDokumenty.sortArrowDirection = If(kierunek = SortOrder.Descending, ListSortDirection.Descending, ListSortDirection.Ascending)
 
 
-        Me.OdswiezListe(Nothing, Nothing)
+        Me.쭹(Nothing, Nothing)
 
         ' If saving the sort settings fails, the sort itself is kept.
         On Error Resume Next
-        QuickAutomat("SortowanieKoIn") = dgvDokumenty.KolumnaSortowania.Index
+        쮏.쮤쭈("SortowanieKoIn") = dgDokumenty.SortColumn.Index
         ' Fix stores the enum's integer value: 0 for Ascending and 1 for Descending.
-        QuickAutomat("SortowanieKoDir") = Fix(dgvDokumenty.KierunekSortowania)
+        쮏.쮤쭈("SortowanieKoDir") = Fix(dgDokumenty.sortArrowDirection)
     End Sub
 
     Private Sub PokazUstawienia(ByVal sender As Object, ByVal e As EventArgs)
-        My.Forms.oUstawienia.ShowDialog()
+        Call New OptionsForm().ShowDialog()
     End Sub
 
     Private Sub dgvDokumenty_CellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs)
         ' A row cannot be edited while column 5 is empty. Column 9 stays locked whenever FLAGI is
         ' above 0.
-        If dgvDokumenty.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() = "" Then
+        If dgDokumenty.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() = "" Then
             e.Cancel = True
             Return
         End If
 
 
-        If e.ColumnIndex = 9 And QuickAutomat("FLAGI") > 0 Then
+        If e.ColumnIndex = 9 And 쮏.쮤쭈("FLAGI") > 0 Then
             e.Cancel = True
             Return
         End If
     End Sub
 
     Private Sub PokazParametry(ByVal sender As Object, ByVal e As EventArgs)
-        Dim okno As New oParametry()
+        Dim okno As New OptionsForm()
         okno.ShowDialog()
     End Sub
 
 
     Private Sub PokazSzablony(ByVal sender As Object, ByVal e As EventArgs)
-        Dim okno As New oSzablony()
+        Dim okno As New TemplatesForm()
         okno.ShowDialog()
     End Sub
 
@@ -328,13 +318,13 @@ Partial Class oGlowne
     End Sub
 
     Private Sub PokazOProgramie(ByVal sender As Object, ByVal e As EventArgs)
-        Dim okno As New oOProgramie()
+        Dim okno As New Okno_O_Programie()
         okno.ShowDialog()
     End Sub
 
     Private Sub PokazMenu(ByVal sender As Object, ByVal e As EventArgs)
         ' The menu opens just below the button.
-        cmsMenu.Show(btnMenu, New Point(0, btnMenu.Height))
+        btnSaveAsContextMenu.Show(btnSaveAs, New Point(0, btnSaveAs.Height))
     End Sub
 End Class
 End Namespace

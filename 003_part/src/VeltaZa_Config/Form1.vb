@@ -2,21 +2,9 @@ Imports System.Data.SqlClient
 Imports System.Text.RegularExpressions
 Imports System.Xml
 
-Namespace VeltaZa_Config
-Partial Public Class Form1
-    Inherits System.Windows.Forms.Form
+Namespace 쬶
+Partial Public Class o
 
-    Friend WithEvents UstawieniaToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents btnSaveAsContextMenu As ContextMenuStrip
-    Friend WithEvents menuitemSaveAsXML As ToolStripMenuItem
-    Friend WithEvents btnDokFilter As FontAwesome.Sharp.IconButton
-    Friend WithEvents btnGetLog As FontAwesome.Sharp.IconButton
-    Friend WithEvents colId As DataGridViewTextBoxColumn
-    Friend WithEvents colData As DataGridViewTextBoxColumn
-    Friend WithEvents colKlient As DataGridViewTextBoxColumn
-    Friend WithEvents colOdbiorca As DataGridViewTextBoxColumn
-    Friend WithEvents colEmail As DataGridViewTextBoxColumn
-    Friend WithEvents menuSaveSelectedTo As ToolStripMenuItem
 
     ''' <summary>
     ''' These values match the Windows console control event codes passed to a handler routine.
@@ -46,7 +34,7 @@ Partial Public Class Form1
         Dim selectedRows As New List(Of String)
         Dim path As String = Texts.DefaultText()
         Try
-            For Each row As DataGridViewRow In dataGridView.Rows
+            For Each row As DataGridViewRow In dgDokumenty.Rows
                 Dim cell As DataGridViewCheckBoxCell = row.Cells(0)
                 ' A checkbox the user never touched can hold Nothing, which counts as not
                 ' selected.
@@ -63,7 +51,7 @@ Partial Public Class Form1
             End If
 
             'wyciagniecie listy faktur z filtra
-            Dim qFilter As String = Globals.Settings(Texts.KeyFilter())
+            Dim qFilter As String = 쮏.쮤쭈(Texts.KeyFilter())
             ' A zero-length match means no stored filter. The same Match is checked again after
             ' the export to decide whether to prepare the filter a second time.
             Dim HasFilter As Match = Regex.Match(qFilter, Texts.FilterPattern(), RegexOptions.IgnoreCase)
@@ -72,11 +60,11 @@ Partial Public Class Form1
             Try
                 If HasFilter.Length > 0 Then
                     qFilter = Texts.FilterPrefix() + HasFilter.Groups(Texts.FilterGroupA()).Value
-                    DocFilter.Prepare(qFilter, True)
-                    DocFilter.Load(qFilter, HasFilter.Groups(Texts.FilterGroupB()).Value, HasFilter.Groups(Texts.FilterGroupC()).Value)
+                    찰.NetworkShare.DisconnectRemote(qFilter, True)
+                    찰.NetworkShare.ConnectToRemote(qFilter, HasFilter.Groups(Texts.FilterGroupB()).Value, HasFilter.Groups(Texts.FilterGroupC()).Value)
                 End If
             Catch ex As Exception
-                Globals.WriteLog(Texts.LogFilterError() + ex.Message)
+                쮏.쮣(Texts.LogFilterError() + ex.Message)
             End Try
             Me.Cursor = Cursors.Default
 
@@ -92,7 +80,7 @@ Partial Public Class Form1
                 Exit Sub
             End If
             Me.Cursor = Cursors.WaitCursor
-            Dim connString As String = Db.ConnectionString()
+            Dim connString As String = 찰.DBConnect.GetConnectString()
             ' The ids are joined into a single query, so the header query runs once for all
             ' selected records.
             Dim query As String = Texts.QueryHead() & String.Join(Texts.QuerySeparator(), selectedRows) & Texts.QueryTail()
@@ -121,7 +109,7 @@ Partial Public Class Form1
                         ' ToString, throws on DBNull, so those columns must never be null. Columns
                         ' passed through ToString write an empty element for DBNull.
                         xmlWriter.WriteElementString(Texts.Field01(), row(Texts.ColId()))
-                        xmlWriter.WriteElementString(Texts.Field02(), Globals.Nz(row(Texts.ColDocType()), Texts.DefaultText()))
+                        xmlWriter.WriteElementString(Texts.Field02(), Nz(row(Texts.ColDocType()), Texts.DefaultText()))
                         xmlWriter.WriteElementString(Texts.Field03(), row(Texts.Col03()))
                         ' IIf evaluates both branches, which is harmless here because reading a
                         ' row value does not throw.
@@ -193,7 +181,7 @@ Partial Public Class Form1
                         xmlWriter.WriteStartElement(Texts.ElemItems())
                         ' A null document type is mapped to the default text. Only the five listed
                         ' type codes use item query A, and every other type uses item query B.
-                        If {Texts.TypeCode1(), Texts.TypeCode2(), Texts.TypeCode3(), Texts.TypeCode4(), Texts.TypeCode5()}.Contains(Globals.Nz(row(Texts.ColDocType()), Texts.DefaultText())) Then
+                        If {Texts.TypeCode1(), Texts.TypeCode2(), Texts.TypeCode3(), Texts.TypeCode4(), Texts.TypeCode5()}.Contains(Nz(row(Texts.ColDocType()), Texts.DefaultText())) Then
                             dok = Texts.ItemQueryHeadA() & row(Texts.ColId()) & Texts.ItemQueryTail()
                         Else
                             dok = Texts.ItemQueryHeadB() & row(Texts.ColId()) & Texts.ItemQueryTail()
@@ -244,13 +232,13 @@ Partial Public Class Form1
 
             ' Ticks are cleared only after the whole file is written. After an error they stay as
             ' the user left them.
-            For Each row As DataGridViewRow In dataGridView.Rows
+            For Each row As DataGridViewRow In dgDokumenty.Rows
                 row.Cells(0).Value = False
             Next
             ' qFilter already holds the prefixed form built before the export, so this call gets
-            ' the same argument as the first Prepare.
+            ' the same argument as the first DisconnectRemote.
             If HasFilter.Length > 0 Then
-                DocFilter.Prepare(qFilter, True)
+                찰.NetworkShare.DisconnectRemote(qFilter, True)
             End If
             GC.Collect()
             Me.Cursor = Cursors.Default
@@ -260,7 +248,7 @@ Partial Public Class Form1
             ' box.
             Me.Cursor = Cursors.Default
             MsgBox(Texts.MsgError() + ex.Message, vbExclamation)
-            Globals.WriteLog(Texts.LogError() + ex.Message)
+            쮏.쮣(Texts.LogError() + ex.Message)
         End Try
     End Sub
 
@@ -269,14 +257,14 @@ Partial Public Class Form1
     ''' were ticked but are not selected are unticked. Nothing happens when no row is selected.
     ''' </summary>
     Private Sub menuSaveSelected(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        If dataGridView.SelectedRows.Count > 0 Then
-            For Each row As DataGridViewRow In dataGridView.Rows
+        If dgDokumenty.SelectedRows.Count > 0 Then
+            For Each row As DataGridViewRow In dgDokumenty.Rows
                 row.Cells(0).Value = False
             Next
-            For Each row As DataGridViewRow In dataGridView.SelectedRows
+            For Each row As DataGridViewRow In dgDokumenty.SelectedRows
                 row.Cells(0).Value = True
             Next
-            menuSaveAsXML(sender, e)
+            menuSaveSelectedKsef(sender, e)
         End If
     End Sub
 
@@ -285,11 +273,11 @@ Partial Public Class Form1
     ''' row, nothing is exported and existing ticks are kept.
     ''' </summary>
     Private Sub menuSaveSelectedTo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        If dataGridView.SelectedRows.Count > 0 Then
-            For Each row As DataGridViewRow In dataGridView.Rows
+        If dgDokumenty.SelectedRows.Count > 0 Then
+            For Each row As DataGridViewRow In dgDokumenty.Rows
                 row.Cells(0).Value = False
             Next
-            For Each row As DataGridViewRow In dataGridView.SelectedRows
+            For Each row As DataGridViewRow In dgDokumenty.SelectedRows
                 row.Cells(0).Value = True
             Next
             menuSaveSelectedKsef(sender, e)
@@ -299,7 +287,7 @@ Partial Public Class Form1
     Private Sub btnDokFilter_Click(sender As Object, e As EventArgs)
 
         ' The filter dialog is modal, so the grid cannot be used until the dialog closes.
-        Dim formularz As New frmDokFilter
+        Dim formularz As New FastSearchSettingsForm
         formularz.ShowDialog()
     End Sub
 

@@ -1,11 +1,8 @@
 Imports System.ComponentModel
 Imports System.IO
 
-Namespace VeltaZa_Config
-Partial Public Class MainForm
-	Inherits System.Windows.Forms.Form
-
-    Public 쬹쭴 As ProgressForm
+Namespace 쬶
+Partial Public Class o
 
     Public 쬹쮘 As String
 	Public 쬹쭂 As String
@@ -13,49 +10,49 @@ Partial Public Class MainForm
 
 	Private Sub dgvLog_SelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
 		' The label shows selected rows, then the separator, then all rows.
-		Me.lblLogCount.Text = String.Concat(Me.dgvLog.SelectedRows.Count, StringTable.Entries.CountSeparator(), Me.dgvLog.Rows.Count)
+		Me.lblHistoryCount.Text = String.Concat(Me.dgHistoria.SelectedRows.Count, StringTable.Entries.CountSeparator(), Me.dgHistoria.Rows.Count)
 	End Sub
 
 	Private Sub dgvLog_DataBindingComplete(ByVal sender As Object, ByVal e As DataGridViewBindingCompleteEventArgs)
-		Me.lblLogCount.Text = String.Concat(Me.dgvLog.SelectedRows.Count, StringTable.Entries.CountSeparator(), Me.dgvLog.Rows.Count)
+		Me.lblHistoryCount.Text = String.Concat(Me.dgHistoria.SelectedRows.Count, StringTable.Entries.CountSeparator(), Me.dgHistoria.Rows.Count)
 		' This assumes the log table has at least eight columns in this order.
-		Me.dgvLog.Columns(0).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-		Me.dgvLog.Columns(1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-		Me.dgvLog.Columns(2).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-		Me.dgvLog.Columns(3).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
-		Me.dgvLog.Columns(4).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
-		Me.dgvLog.Columns(5).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
-		Me.dgvLog.Columns(6).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
-		Me.dgvLog.Columns(7).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-		Dim lastRow As Integer = Me.dgvLog.Rows.Count - 1
+		Me.dgHistoria.Columns(0).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgHistoria.Columns(1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgHistoria.Columns(2).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgHistoria.Columns(3).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
+		Me.dgHistoria.Columns(4).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
+		Me.dgHistoria.Columns(5).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
+		Me.dgHistoria.Columns(6).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+		Me.dgHistoria.Columns(7).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Dim lastRow As Integer = Me.dgHistoria.Rows.Count - 1
 		Dim i As Integer = 0
 		While i <= lastRow
 			' The cell text is lowercased before the check, so the marker must be lowercase to
 			' match. Any other status gets the green style.
-			If Me.dgvLog.Rows(i).Cells(2).Value.ToString().ToLower().Contains(StringTable.Entries.ErrorMarker()) Then
-				Me.dgvLog.Rows(i).Cells(2).Style.BackColor = Color.FromArgb(255, 186, 186)
-				Me.dgvLog.Rows(i).Cells(2).Style.ForeColor = Color.FromArgb(216, 0, 12)
+			If Me.dgHistoria.Rows(i).Cells(2).Value.ToString().ToLower().Contains(StringTable.Entries.ErrorMarker()) Then
+				Me.dgHistoria.Rows(i).Cells(2).Style.BackColor = Color.FromArgb(255, 186, 186)
+				Me.dgHistoria.Rows(i).Cells(2).Style.ForeColor = Color.FromArgb(216, 0, 12)
 			Else
-				Me.dgvLog.Rows(i).Cells(2).Style.BackColor = Color.FromArgb(223, 242, 191)
-				Me.dgvLog.Rows(i).Cells(2).Style.ForeColor = Color.FromArgb(79, 138, 16)
+				Me.dgHistoria.Rows(i).Cells(2).Style.BackColor = Color.FromArgb(223, 242, 191)
+				Me.dgHistoria.Rows(i).Cells(2).Style.ForeColor = Color.FromArgb(79, 138, 16)
 			End If
 			i += 1
 		End While
 	End Sub
 
 	Private Sub btnLogFilter_Click(ByVal sender As Object, ByVal e As EventArgs)
-		Dim dataTable As DataTable = Common.MailLog.Search(Me.dtpFrom.Value, Me.dtpTo.Value, CType(Me.cbxStatus, ComboBox).Text, Me.txtSearch.Text)
+		Dim dataTable As DataTable = Common.MailLog.Search(Me.datHistoryFrom.Value, Me.datHistoryTo.Value, CType(Me.cbHistoryFilterType, ComboBox).Text, Me.txtHistoryFilter.Text)
 		' When the search returns no rows, the grid keeps the previous result and only the count
 		' label is updated.
 		If dataTable.Rows.Count > 0 Then
-			Me.dgvLog.DataSource = dataTable
-			Me.dgvLog.Columns(1).FillWeight = 50F
-			Me.dgvLog.Columns(3).FillWeight = 250F
-			Me.dgvLog.Columns(4).FillWeight = 250F
+			Me.dgHistoria.DataSource = dataTable
+			Me.dgHistoria.Columns(1).FillWeight = 50F
+			Me.dgHistoria.Columns(3).FillWeight = 250F
+			Me.dgHistoria.Columns(4).FillWeight = 250F
 			' The newest entries come first, sorted on column 0 descending.
-			Me.dgvLog.Sort(Me.dgvLog.Columns(0), ListSortDirection.Descending)
+			Me.dgHistoria.Sort(Me.dgHistoria.Columns(0), ListSortDirection.Descending)
 		End If
-		Me.lblLogCount.Text = String.Concat(Me.dgvLog.SelectedRows.Count, StringTable.Entries.CountSeparator(), Me.dgvLog.RowCount)
+		Me.lblHistoryCount.Text = String.Concat(Me.dgHistoria.SelectedRows.Count, StringTable.Entries.CountSeparator(), Me.dgHistoria.RowCount)
 	End Sub
 
 	Private Sub LogOptions_Changed(ByVal sender As Object, ByVal e As EventArgs)
@@ -65,9 +62,9 @@ Partial Public Class MainForm
 		Dim saveFileDialog As SaveFileDialog = New SaveFileDialog()
 		saveFileDialog.Filter = StringTable.Entries.ExportFilter()
 		saveFileDialog.Title = StringTable.Entries.ExportTitle()
-		saveFileDialog.FileName = Common.Translations(Common.TranslationKeys(StringTable.Entries.LogFileNameKey())) & StringTable.Entries.ExportExtension()
+		saveFileDialog.FileName = 쮏.쮤쮡(쮏.쮤쭈(StringTable.Entries.LogFileNameKey())) & StringTable.Entries.ExportExtension()
 		If saveFileDialog.ShowDialog() = DialogResult.OK And saveFileDialog.FileName <> StringTable.Entries.EmptyText() Then
-			Common.ExportGrid(Me.dgvLog, saveFileDialog.FileName, -1)
+			쮏.쬶(Me.dgHistoria, saveFileDialog.FileName, -1)
 			saveFileDialog.Dispose()
 			MsgBox(StringTable.Entries.ExportDoneMessage(), MsgBoxStyle.OkOnly + MsgBoxStyle.Information, Nothing)
 		End If
@@ -77,17 +74,17 @@ Partial Public Class MainForm
 		' The log is cleared on any answer other than No.
 		If MessageBox.Show(StringTable.Entries.ClearLogQuestion(), StringTable.Entries.ClearLogTitle(), MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.No Then
 			Common.MailLog.Clear()
-			Me.dgvLog.DataSource = Nothing
-			Me.lblLogCount.Text = StringTable.Entries.EmptyCountText()
+			Me.dgHistoria.DataSource = Nothing
+			Me.lblHistoryCount.Text = StringTable.Entries.EmptyCountText()
 		End If
 	End Sub
 
 	Private Sub btnAccounts_Click(ByVal sender As Object, ByVal e As EventArgs)
-        My.Forms.AccountsForm.ShowDialog()
+        Call New HyperText.MailSettings().ShowDialog()
 	End Sub
 
 	Private Sub btnTemplates_Click(ByVal sender As Object, ByVal e As EventArgs)
-        My.Forms.TemplatesForm.ShowDialog()
+        Call New TemplatesForm().ShowDialog()
 	End Sub
 
 	Private Sub bgwSendAll_DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs)
@@ -98,8 +95,8 @@ Partial Public Class MainForm
 		Dim parsedValue As Integer = 0
 		Dim senderProcess As Process = New Process()
 		Dim startInfo As ProcessStartInfo = New ProcessStartInfo()
-		startInfo.FileName = (New Uri(Common.CodeBase)).LocalPath & StringTable.Entries.SenderExeName()
-		startInfo.Arguments = StringTable.Entries.ConfigArgument() & Common.Profile.ConfigPath & StringTable.Entries.Quote()
+		startInfo.FileName = (New Uri(쮏.쮠쮣)).LocalPath & StringTable.Entries.SenderExeName()
+		startInfo.Arguments = StringTable.Entries.ConfigArgument() & 쮏.쮤쭚.ProfileName & StringTable.Entries.Quote()
 		startInfo.UseShellExecute = False
 		startInfo.RedirectStandardOutput = True
 		startInfo.CreateNoWindow = True
@@ -115,7 +112,7 @@ Partial Public Class MainForm
 			totalSteps = Integer.Parse(reader.ReadLine()) + 4
 			line = reader.ReadLine()
 			While line IsNot Nothing
-				If Me.bgwSendAll.CancellationPending Then
+				If Me.bgSendNow.CancellationPending Then
 					' Order matters here. This process must ignore Ctrl+C before the event is
 					' raised, because group 0 reaches every process on the attached console,
 					' including this one. Ctrl+C handling is switched back on only after the
@@ -123,12 +120,12 @@ Partial Public Class MainForm
 					ConsoleCtrlEx(Nothing, True)
 					AttachConsole(senderProcess.Id)
 					Try
-						GenerateConsoleCtrlEvent(ConsoleCtrlEvent.CtrlC, 0)
+						GenerateConsoleCtrlEvent(p.CTRL_C_EVENT, 0)
 						' The wait holds until the sender has exited. The Finally block below
 						' still disposes the reader after Exit Sub.
 						senderProcess.WaitForExit()
 					Finally
-						쮠()
+						FreeConsole()
 					End Try
 					ConsoleCtrlEx(Nothing, False)
 					Exit Sub
@@ -151,7 +148,7 @@ Partial Public Class MainForm
 				If itemTotal = 0 Then
 					itemTotal = 1
 				End If
-                Me.bgwSendAll.ReportProgress(CInt(Math.Round(doneSteps / totalSteps * 100.0)), New KeyValuePair(Of Integer, String)(CInt(Math.Round(Integer.Parse(line) / itemTotal * 100.0)), itemName))
+                Me.bgSendNow.ReportProgress(CInt(Math.Round(doneSteps / totalSteps * 100.0)), New KeyValuePair(Of Integer, String)(CInt(Math.Round(Integer.Parse(line) / itemTotal * 100.0)), itemName))
 				line = reader.ReadLine()
 			End While
 		Finally
@@ -162,29 +159,29 @@ Partial Public Class MainForm
 	End Sub
 
 	Private Sub bgwSendAll_ProgressChanged(ByVal sender As Object, ByVal e As ProgressChangedEventArgs)
-		Me.쬹쭴.pbTotal.Value = e.ProgressPercentage
+		Me.Docs.OverallProgress.Value = e.ProgressPercentage
 		' The member names from the string table must name the integer and string members of the
 		' KeyValuePair built in DoWork. CallByName resolves them at run time, so a mismatch fails
 		' only when the call runs.
-		Me.쬹쭴.pbCurrent.Value = CInt(CallByName(e.UserState, StringTable.Entries.KeyMemberName(), CallType.Get))
-		Me.쬹쭴.lblCurrent.Text = CStr(CallByName(e.UserState, StringTable.Entries.ValueMemberName(), CallType.Get))
+		Me.Docs.ProgressBar1.Value = CInt(CallByName(e.UserState, StringTable.Entries.KeyMemberName(), CallType.Get))
+		Me.Docs.lblDescription.Text = CStr(CallByName(e.UserState, StringTable.Entries.ValueMemberName(), CallType.Get))
 	End Sub
 
 	Private Sub bgwSendAll_RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
 		' This blocks the UI thread for half a second before the progress form is disposed.
 		Threading.Thread.Sleep(500)
-		Me.쬹쭴.Dispose()
+		Me.Docs.Dispose()
 		Me.TopMost = False
 		Me.Enabled = True
 		' Only the last 1000 lines of the log file are loaded into the text box.
-		Me.txtLog.Text = CStr(Common.ReadLastLines(Common.Profile.LogPath, 1000))
+		Me.txtLogFile.Text = CStr(쮏.쬶(쮏.쮤쭚.쬹쭑, 1000))
 		Me.btnLogFilter_Click(sender, e)
-		Me.RefreshTasks(sender, e)
+		Me.쭹(sender, e)
 	End Sub
 
 	Private Sub bgwSendSelected_DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs)
 		Dim ids As List(Of String) = New List(Of String)()
-		For Each id As Integer In Common.GetSelectedIds(CType(Me.dgvTasks, DataGridView), 0)
+		For Each id As Integer In 쮏.쬶(CType(Me.dgDokumenty, DataGridView), 0)
 			ids.Add(id.ToString())
 		Next
 		Dim arguments As String = String.Join(StringTable.Entries.IdSeparator(), ids)
@@ -209,8 +206,8 @@ Partial Public Class MainForm
 			If Me.쬹쮧 IsNot Nothing Then
 				arguments = arguments & StringTable.Entries.ToArgument() & Me.쬹쮧
 			End If
-			startInfo.FileName = (New Uri(Common.CodeBase)).LocalPath & StringTable.Entries.SenderExeName()
-			startInfo.Arguments = StringTable.Entries.ConfigArgument() & Common.Profile.ConfigPath & StringTable.Entries.IdsArgument() & arguments
+			startInfo.FileName = (New Uri(쮏.쮠쮣)).LocalPath & StringTable.Entries.SenderExeName()
+			startInfo.Arguments = StringTable.Entries.ConfigArgument() & 쮏.쮤쭚.ProfileName & StringTable.Entries.IdsArgument() & arguments
 			startInfo.UseShellExecute = False
 			startInfo.RedirectStandardOutput = True
 			startInfo.CreateNoWindow = True
@@ -225,14 +222,14 @@ Partial Public Class MainForm
 				totalSteps = Integer.Parse(reader.ReadLine()) + 4
 				line = reader.ReadLine()
 				While line IsNot Nothing
-					If Me.bgwSendSelected.CancellationPending Then
+					If Me.bgSendSelected.CancellationPending Then
 						ConsoleCtrlEx(Nothing, True)
 						AttachConsole(senderProcess.Id)
 						Try
-							GenerateConsoleCtrlEvent(ConsoleCtrlEvent.CtrlC, 0)
+							GenerateConsoleCtrlEvent(p.CTRL_C_EVENT, 0)
 							senderProcess.WaitForExit()
 						Finally
-							쮠()
+							FreeConsole()
 						End Try
 						ConsoleCtrlEx(Nothing, False)
 						Exit Sub
@@ -251,7 +248,7 @@ Partial Public Class MainForm
 					If itemTotal = 0 Then
 						itemTotal = 1
 					End If
-                    Me.bgwSendSelected.ReportProgress(CInt(Math.Round(doneSteps / totalSteps * 100.0)), New KeyValuePair(Of Integer, String)(CInt(Math.Round(Integer.Parse(line) / itemTotal * 100.0)), itemName))
+                    Me.bgSendSelected.ReportProgress(CInt(Math.Round(doneSteps / totalSteps * 100.0)), New KeyValuePair(Of Integer, String)(CInt(Math.Round(Integer.Parse(line) / itemTotal * 100.0)), itemName))
 					line = reader.ReadLine()
 				End While
 			Finally
@@ -263,31 +260,31 @@ Partial Public Class MainForm
 	End Sub
 
 	Private Sub bgwSendSelected_ProgressChanged(ByVal sender As Object, ByVal e As ProgressChangedEventArgs)
-		Me.쬹쭴.pbTotal.Value = e.ProgressPercentage
-		Me.쬹쭴.pbCurrent.Value = CInt(CallByName(e.UserState, StringTable.Entries.KeyMemberName(), CallType.Get))
-		Me.쬹쭴.lblCurrent.Text = CStr(CallByName(e.UserState, StringTable.Entries.ValueMemberName(), CallType.Get))
+		Me.Docs.OverallProgress.Value = e.ProgressPercentage
+		Me.Docs.ProgressBar1.Value = CInt(CallByName(e.UserState, StringTable.Entries.KeyMemberName(), CallType.Get))
+		Me.Docs.lblDescription.Text = CStr(CallByName(e.UserState, StringTable.Entries.ValueMemberName(), CallType.Get))
 	End Sub
 
 	Private Sub bgwSendSelected_RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
 		Threading.Thread.Sleep(500)
-		Me.쬹쭴.Dispose()
+		Me.Docs.Dispose()
 		Me.TopMost = False
 		Me.Enabled = True
-		Me.txtLog.Text = CStr(Common.ReadLastLines(Common.Profile.LogPath, 1000))
+		Me.txtLogFile.Text = CStr(쮏.쬶(쮏.쮤쭚.쬹쭑, 1000))
 		Me.btnLogFilter_Click(sender, e)
-		Me.RefreshTasks(sender, e)
+		Me.쭹(sender, e)
         쬹쭂 = Nothing
         쬹쮧 = Nothing
     End Sub
 
 	Private Sub HideProgress(ByVal sender As Object, ByVal e As EventArgs)
-		Me.쬹쭴.Dispose()
+		Me.Docs.Dispose()
 		Me.TopMost = False
 		Me.Enabled = True
 	End Sub
 
 	Private Sub btnOptions_Click(ByVal sender As Object, ByVal e As EventArgs)
-        My.Forms.OptionsForm.ShowDialog()
+        Call New OptionsForm().ShowDialog()
 	End Sub
 
 	Private Sub SetMode_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -303,13 +300,13 @@ Partial Public Class MainForm
 	End Sub
 
 	Private Sub dgvTasks_DataBindingComplete(ByVal sender As Object, ByVal e As DataGridViewBindingCompleteEventArgs)
-		Me.dgvTasks.Columns(2).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-		Me.dgvTasks.Columns(3).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-		Me.dgvTasks.Columns(17).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-		Me.dgvTasks.Columns(18).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-		Me.dgvTasks.Columns(19).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-		Me.dgvTasks.Columns(11).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
-		Dim lastRow As Integer = Me.dgvTasks.Rows.Count - 1
+		Me.dgDokumenty.Columns(2).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgDokumenty.Columns(3).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgDokumenty.Columns(17).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgDokumenty.Columns(18).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgDokumenty.Columns(19).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+		Me.dgDokumenty.Columns(11).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+		Dim lastRow As Integer = Me.dgDokumenty.Rows.Count - 1
 		Dim i As Integer = 0
 		Dim j As Integer
 		While i <= lastRow
@@ -317,13 +314,13 @@ Partial Public Class MainForm
 			' the default style.
 			j = 17
 			While j <= 19
-				If Me.dgvTasks.Rows(i).Cells(j).Value = StringTable.Entries.YesText() Then
-					Me.dgvTasks.Rows(i).Cells(j).Style.BackColor = Color.FromArgb(223, 242, 191)
-					Me.dgvTasks.Rows(i).Cells(j).Style.ForeColor = Color.FromArgb(79, 138, 16)
+				If Me.dgDokumenty.Rows(i).Cells(j).Value = StringTable.Entries.YesText() Then
+					Me.dgDokumenty.Rows(i).Cells(j).Style.BackColor = Color.FromArgb(223, 242, 191)
+					Me.dgDokumenty.Rows(i).Cells(j).Style.ForeColor = Color.FromArgb(79, 138, 16)
 				End If
-				If Me.dgvTasks.Rows(i).Cells(j).Value = StringTable.Entries.NoText() Then
-					Me.dgvTasks.Rows(i).Cells(j).Style.BackColor = Color.FromArgb(194, 194, 194)
-					Me.dgvTasks.Rows(i).Cells(j).Style.ForeColor = Color.FromArgb(100, 100, 100)
+				If Me.dgDokumenty.Rows(i).Cells(j).Value = StringTable.Entries.NoText() Then
+					Me.dgDokumenty.Rows(i).Cells(j).Style.BackColor = Color.FromArgb(194, 194, 194)
+					Me.dgDokumenty.Rows(i).Cells(j).Style.ForeColor = Color.FromArgb(100, 100, 100)
 				End If
 				j += 1
 			End While
@@ -340,18 +337,18 @@ Partial Public Class MainForm
 
 	Private Sub txtLog_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
 		' Moving the caret to the end keeps the newest log lines in view.
-		Me.txtLog.SelectionStart = Me.txtLog.Text.Length
-		Me.txtLog.ScrollToCaret()
-		Me.txtLog.Refresh()
+		Me.txtLogFile.SelectionStart = Me.txtLogFile.Text.Length
+		Me.txtLogFile.ScrollToCaret()
+		Me.txtLogFile.Refresh()
 	End Sub
 
 	Private Sub dgvTasks_CellContentClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
 		If e.RowIndex <> -1 Then
 			' A row with an empty column 5 only commits the edit, with no confirmation.
-			If Me.dgvTasks.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() = StringTable.Entries.EmptyText() Then
-				Me.dgvTasks.EndEdit()
+			If Me.dgDokumenty.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() = StringTable.Entries.EmptyText() Then
+				Me.dgDokumenty.EndEdit()
 			Else
-				Dim cellText As String = Me.dgvTasks.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue.ToString()
+				Dim cellText As String = Me.dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue.ToString()
 				' Only the check box in column 10 switches a task. EditedFormattedValue holds the
 				' new, uncommitted state.
 				If e.ColumnIndex <> 10 Then
@@ -360,30 +357,28 @@ Partial Public Class MainForm
 				' True means the user is switching the task on. If they decline, the cell is set
 				' back to its previous state.
 				If CBool(cellText) Then
-					If MessageBox.Show(StringTable.Entries.ActivateQuestion() & Me.dgvTasks.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() & StringTable.Entries.QuestionEnd(), StringTable.Entries.ConfirmTitle(), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+					If MessageBox.Show(StringTable.Entries.ActivateQuestion() & Me.dgDokumenty.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() & StringTable.Entries.QuestionEnd(), StringTable.Entries.ConfirmTitle(), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
 						' Tasks are identified by the value in column 1.
-						Common.Tasks.Activate(CInt(Me.dgvTasks.Rows(e.RowIndex).Cells(1).EditedFormattedValue.ToString()))
+						Common.Tasks.Activate(CInt(Me.dgDokumenty.Rows(e.RowIndex).Cells(1).EditedFormattedValue.ToString()))
 					Else
-						Me.dgvTasks.EndEdit()
-						Me.dgvTasks.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = False
+						Me.dgDokumenty.EndEdit()
+						Me.dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = False
 					End If
-				ElseIf MessageBox.Show(StringTable.Entries.DeactivateQuestion() & Me.dgvTasks.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() & StringTable.Entries.QuestionEnd(), StringTable.Entries.ConfirmTitle(), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-					Common.Tasks.Deactivate(CInt(Me.dgvTasks.Rows(e.RowIndex).Cells(1).EditedFormattedValue.ToString()))
+				ElseIf MessageBox.Show(StringTable.Entries.DeactivateQuestion() & Me.dgDokumenty.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() & StringTable.Entries.QuestionEnd(), StringTable.Entries.ConfirmTitle(), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+					Common.Tasks.Deactivate(CInt(Me.dgDokumenty.Rows(e.RowIndex).Cells(1).EditedFormattedValue.ToString()))
 				Else
-					Me.dgvTasks.EndEdit()
-					Me.dgvTasks.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = True
+					Me.dgDokumenty.EndEdit()
+					Me.dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = True
 				End If
 			End If
 		End If
 	End Sub
 
-    Private Declare Function GenerateConsoleCtrlEvent Lib "kernel32.dll" (ByVal dwCtrlEvent As ConsoleCtrlEvent, ByVal dwProcessGroupId As Integer) As Boolean
-    Private Declare Function AttachConsole Lib "kernel32.dll" (ByVal dwProcessId As Integer) As Boolean
     ''' <summary>
     ''' Passing Nothing with True makes this process ignore Ctrl+C, and passing False restores
     ''' normal handling.
     ''' </summary>
-    Private Declare Function ConsoleCtrlEx Lib "kernel32.dll" Alias "SetConsoleCtrlHandler" (ByVal HandlerRoutine As ConsoleCtrlDelegate, ByVal Add As Boolean) As Boolean
+    Private Declare Function ConsoleCtrlEx Lib "kernel32.dll" Alias "SetConsoleCtrlHandler" (ByVal HandlerRoutine As q, ByVal Add As Boolean) As Boolean
 
 End Class
 End Namespace

@@ -219,7 +219,7 @@ Partial Public Class o
         AddHandler UstawieniaFTPToolStripMenuItem.Click, Sub() Call New 쭊().ShowDialog()
         AddHandler menuListSettings.Click, Sub() Call New FastSearchSettingsForm().ShowDialog()
         AddHandler ManagerProfiliToolStripMenuItem.Click, Sub() Call New ProfileManagerForm().ShowDialog()
-        AddHandler AboutToolStripMenuItem.Click, Sub() Call New Okno_O_Programie().ShowDialog()
+        BindSliceHandlers()
     End Sub
 
     Private Function TextColumn(name As String) As DataGridViewTextBoxColumn
