@@ -1,5 +1,7 @@
 ' Stand-in for the desktop app's hidden strings and resources: the table a.u (u. in the files
-' that import a), the readable-named tables AppGlobals.Paths and AppGlobals.Texts, and the
+' that import a), the readable-named tables AppGlobals.Paths and AppGlobals.Texts (bare Texts
+' in the joined files), mailTyp, message, optionProv, optionEnable, StringTable.Entries,
+' SettingKeys, Rozrachunki, Konfiguracja, the ProgIds and path pieces of module a.Hidden, and the
 ' My.Resources entries. The real values are hidden and are not decoded here: every member returns
 ' its own name, and the hidden images are blank placeholders.
 Namespace a
@@ -122,7 +124,7 @@ Namespace a
         Public Shared ReadOnly Property 쭡쬸 As String = NameOf(쭡쬸)
         Public Shared ReadOnly Property 쭡쬺 As String = NameOf(쭡쬺)
         Public Shared ReadOnly Property 쭡쭀 As String = NameOf(쭡쭀)
-        Public Shared ReadOnly Property 쭡쭂 As String = NameOf(쭡쭂)
+        Public Shared ReadOnly Property 쭡쭂 As String = Global.찰.a.l.쯵챟
         Public Shared ReadOnly Property 쭡쭉 As String = NameOf(쭡쭉)
         Public Shared ReadOnly Property 쭡쭋 As String = NameOf(쭡쭋)
         Public Shared ReadOnly Property 쭡쭌 As String = NameOf(쭡쭌)
@@ -132,7 +134,7 @@ Namespace a
         Public Shared ReadOnly Property 쭡쭓 As String = NameOf(쭡쭓)
         Public Shared ReadOnly Property 쭡쭕 As String = NameOf(쭡쭕)
         Public Shared ReadOnly Property 쭡쭞 As String = NameOf(쭡쭞)
-        Public Shared ReadOnly Property 쭡쭠 As String = NameOf(쭡쭠)
+        Public Shared ReadOnly Property 쭡쭠 As String = Global.찰.a.l.쯵찠
         Public Shared ReadOnly Property 쭡쭤 As String = NameOf(쭡쭤)
         Public Shared ReadOnly Property 쭡쭧 As String = NameOf(쭡쭧)
         Public Shared ReadOnly Property 쭡쭩 As String = NameOf(쭡쭩)
@@ -141,7 +143,7 @@ Namespace a
         Public Shared ReadOnly Property 쭡쭽 As String = NameOf(쭡쭽)
         Public Shared ReadOnly Property 쭡쮃 As String = NameOf(쭡쮃)
         Public Shared ReadOnly Property 쭡쮄 As String = NameOf(쭡쮄)
-        Public Shared ReadOnly Property 쭡쮈 As String = NameOf(쭡쮈)
+        Public Shared ReadOnly Property 쭡쮈 As String = Global.찰.a.l.쯵챐
         Public Shared ReadOnly Property 쭡쮊 As String = NameOf(쭡쮊)
         Public Shared ReadOnly Property 쭡쮋 As String = NameOf(쭡쮋)
         Public Shared ReadOnly Property 쭡쮏 As String = NameOf(쭡쮏)
@@ -151,7 +153,7 @@ Namespace a
         Public Shared ReadOnly Property 쭡쮕 As String = NameOf(쭡쮕)
         Public Shared ReadOnly Property 쭡쮗 As String = NameOf(쭡쮗)
         Public Shared ReadOnly Property 쭡쮦 As String = NameOf(쭡쮦)
-        Public Shared ReadOnly Property 쭡쮧 As String = NameOf(쭡쮧)
+        Public Shared ReadOnly Property 쭡쮧 As String = Global.찰.a.l.쯵찄
         Public Shared ReadOnly Property 쭡쮬 As String = NameOf(쭡쮬)
         Public Shared ReadOnly Property 쭡쮲 As String = NameOf(쭡쮲)
         Public Shared ReadOnly Property 쭡쮳 As String = NameOf(쭡쮳)
@@ -889,6 +891,9 @@ Namespace AppGlobals
     Public NotInheritable Class Texts
             Public Shared ReadOnly Property AdminRequired As String = NameOf(AdminRequired)
             Public Shared ReadOnly Property AnyCodeText As String = NameOf(AnyCodeText)
+            Public Shared ReadOnly Property AttachmentFileName As String = NameOf(AttachmentFileName)
+            Public Shared ReadOnly Property Bits32Text As String = NameOf(Bits32Text)
+            Public Shared ReadOnly Property Bits64Text As String = NameOf(Bits64Text)
             Public Shared ReadOnly Property CategoryIdColumn As String = NameOf(CategoryIdColumn)
             Public Shared ReadOnly Property CategoryIdParameter As String = NameOf(CategoryIdParameter)
             Public Shared ReadOnly Property CategoryLabel As String = NameOf(CategoryLabel)
@@ -973,13 +978,15 @@ Namespace AppGlobals
             Public Shared ReadOnly Property ColFactor As String = NameOf(ColFactor)
             Public Shared ReadOnly Property ColId As String = NameOf(ColId)
             Public Shared ReadOnly Property ConditionsHeader As String = NameOf(ConditionsHeader)
+            Public Shared ReadOnly Property ConfigFileEntry As String = NameOf(ConfigFileEntry)
             Public Shared ReadOnly Property CreateConfigError As String = NameOf(CreateConfigError)
             Public Shared ReadOnly Property CreateConfigErrorLog As String = NameOf(CreateConfigErrorLog)
             Public Shared ReadOnly Property CreateLocalDataError As String = NameOf(CreateLocalDataError)
             Public Shared ReadOnly Property CreateLocalDataErrorLog As String = NameOf(CreateLocalDataErrorLog)
             Public Shared ReadOnly Property CreateProfileError As String = NameOf(CreateProfileError)
             Public Shared ReadOnly Property CreateProfileErrorLog As String = NameOf(CreateProfileErrorLog)
-            Public Shared ReadOnly Property DatabaseSettingKey As String = NameOf(DatabaseSettingKey)
+            Public Shared ReadOnly Property DatabaseSettingKey As String = a.u.쭡쭠
+            Public Shared ReadOnly Property DefaultResponse As String = NameOf(DefaultResponse)
             Public Shared ReadOnly Property DefaultText As String = NameOf(DefaultText)
             Public Shared ReadOnly Property DeleteProfileError As String = NameOf(DeleteProfileError)
             Public Shared ReadOnly Property DeleteProfileErrorLog As String = NameOf(DeleteProfileErrorLog)
@@ -1007,6 +1014,7 @@ Namespace AppGlobals
             Public Shared ReadOnly Property ElemItems As String = NameOf(ElemItems)
             Public Shared ReadOnly Property ElemRoot As String = NameOf(ElemRoot)
             Public Shared ReadOnly Property EmptyText As String = NameOf(EmptyText)
+            Public Shared ReadOnly Property ErrorMessage As String = NameOf(ErrorMessage)
             Public Shared ReadOnly Property ExportDone As String = NameOf(ExportDone)
             Public Shared ReadOnly Property ExportError As String = NameOf(ExportError)
             Public Shared ReadOnly Property ExportErrorLog As String = NameOf(ExportErrorLog)
@@ -1059,6 +1067,18 @@ Namespace AppGlobals
             Public Shared ReadOnly Property Field46 As String = NameOf(Field46)
             Public Shared ReadOnly Property Field47 As String = NameOf(Field47)
             Public Shared ReadOnly Property Field48 As String = NameOf(Field48)
+            Public Shared ReadOnly Property FieldAttachment As String = NameOf(FieldAttachment)
+            Public Shared ReadOnly Property FieldComputerName As String = NameOf(FieldComputerName)
+            Public Shared ReadOnly Property FieldConnection As String = NameOf(FieldConnection)
+            Public Shared ReadOnly Property FieldEmail As String = NameOf(FieldEmail)
+            Public Shared ReadOnly Property FieldLicenseEdition As String = NameOf(FieldLicenseEdition)
+            Public Shared ReadOnly Property FieldLicenseKey As String = NameOf(FieldLicenseKey)
+            Public Shared ReadOnly Property FieldLicenseOwner As String = NameOf(FieldLicenseOwner)
+            Public Shared ReadOnly Property FieldMessage As String = NameOf(FieldMessage)
+            Public Shared ReadOnly Property FieldName As String = NameOf(FieldName)
+            Public Shared ReadOnly Property FieldOperatingSystem As String = NameOf(FieldOperatingSystem)
+            Public Shared ReadOnly Property FieldPhone As String = NameOf(FieldPhone)
+            Public Shared ReadOnly Property FieldProduct As String = NameOf(FieldProduct)
             Public Shared ReadOnly Property FifthChannel As String = NameOf(FifthChannel)
             Public Shared ReadOnly Property FifthChannelContactColumn As String = NameOf(FifthChannelContactColumn)
             Public Shared ReadOnly Property FilterGroupA As String = NameOf(FilterGroupA)
@@ -1082,7 +1102,7 @@ Namespace AppGlobals
             Public Shared ReadOnly Property IdHeader As String = NameOf(IdHeader)
             Public Shared ReadOnly Property IdParameter As String = NameOf(IdParameter)
             Public Shared ReadOnly Property InsertRuleQuery As String = NameOf(InsertRuleQuery)
-            Public Shared ReadOnly Property IntegratedSecurityKey As String = NameOf(IntegratedSecurityKey)
+            Public Shared ReadOnly Property IntegratedSecurityKey As String = a.u.쭡쮧
             Public Shared ReadOnly Property ItemQueryHeadA As String = NameOf(ItemQueryHeadA)
             Public Shared ReadOnly Property ItemQueryHeadB As String = NameOf(ItemQueryHeadB)
             Public Shared ReadOnly Property ItemQueryTail As String = NameOf(ItemQueryTail)
@@ -1105,6 +1125,7 @@ Namespace AppGlobals
             Public Shared ReadOnly Property Kind188 As String = NameOf(Kind188)
             Public Shared ReadOnly Property LogError As String = NameOf(LogError)
             Public Shared ReadOnly Property LogFilterError As String = NameOf(LogFilterError)
+            Public Shared ReadOnly Property MissingFieldsMessage As String = NameOf(MissingFieldsMessage)
             Public Shared ReadOnly Property MsgError As String = NameOf(MsgError)
             Public Shared ReadOnly Property MsgNoSelection As String = NameOf(MsgNoSelection)
             Public Shared ReadOnly Property MsgSaved As String = NameOf(MsgSaved)
@@ -1128,12 +1149,15 @@ Namespace AppGlobals
             Public Shared ReadOnly Property PrepareStep2Query As String = NameOf(PrepareStep2Query)
             Public Shared ReadOnly Property PrepareStep3Query As String = NameOf(PrepareStep3Query)
             Public Shared ReadOnly Property PrepareStep4Query As String = NameOf(PrepareStep4Query)
+            Public Shared ReadOnly Property ProductName As String = NameOf(ProductName)
             Public Shared ReadOnly Property ProfileFileHeader As String = NameOf(ProfileFileHeader)
+            Public Shared ReadOnly Property ProfilesFileEntry As String = NameOf(ProfilesFileEntry)
             Public Shared ReadOnly Property QueryHead As String = NameOf(QueryHead)
             Public Shared ReadOnly Property QuerySeparator As String = NameOf(QuerySeparator)
             Public Shared ReadOnly Property QueryTail As String = NameOf(QueryTail)
             Public Shared ReadOnly Property RenameProfileError As String = NameOf(RenameProfileError)
             Public Shared ReadOnly Property RenameProfileErrorLog As String = NameOf(RenameProfileErrorLog)
+            Public Shared ReadOnly Property RequestUrl As String = NameOf(RequestUrl)
             Public Shared ReadOnly Property RulesListErrorText As String = NameOf(RulesListErrorText)
             Public Shared ReadOnly Property RulesListQuery As String = NameOf(RulesListQuery)
             Public Shared ReadOnly Property RulesQueryEnd As String = NameOf(RulesQueryEnd)
@@ -1143,8 +1167,11 @@ Namespace AppGlobals
             Public Shared ReadOnly Property SecondChannel As String = NameOf(SecondChannel)
             Public Shared ReadOnly Property SecondChannelContactColumn As String = NameOf(SecondChannelContactColumn)
             Public Shared ReadOnly Property SelectRuleQuery As String = NameOf(SelectRuleQuery)
+            Public Shared ReadOnly Property SendFailedMessage As String = NameOf(SendFailedMessage)
+            Public Shared ReadOnly Property SentMessage As String = NameOf(SentMessage)
             Public Shared ReadOnly Property Separator As String = NameOf(Separator)
-            Public Shared ReadOnly Property ServerSettingKey As String = NameOf(ServerSettingKey)
+            Public Shared ReadOnly Property ServerSettingKey As String = a.u.쭡쭂
+            Public Shared ReadOnly Property SettingsFileEntry As String = NameOf(SettingsFileEntry)
             Public Shared ReadOnly Property SixthChannel As String = NameOf(SixthChannel)
             Public Shared ReadOnly Property SixthChannelContactColumn As String = NameOf(SixthChannelContactColumn)
             Public Shared ReadOnly Property SqlErrorText As String = NameOf(SqlErrorText)
@@ -1152,6 +1179,7 @@ Namespace AppGlobals
             Public Shared ReadOnly Property StatusIdParameter As String = NameOf(StatusIdParameter)
             Public Shared ReadOnly Property StatusLabel As String = NameOf(StatusLabel)
             Public Shared ReadOnly Property StatusNameColumn As String = NameOf(StatusNameColumn)
+            Public Shared ReadOnly Property SuccessResponse As String = NameOf(SuccessResponse)
             Public Shared ReadOnly Property TemplateHeader As String = NameOf(TemplateHeader)
             Public Shared ReadOnly Property TemplateIdColumn As String = NameOf(TemplateIdColumn)
             Public Shared ReadOnly Property TemplateIdParameter As String = NameOf(TemplateIdParameter)
@@ -1168,7 +1196,7 @@ Namespace AppGlobals
             Public Shared ReadOnly Property TypeLabel As String = NameOf(TypeLabel)
             Public Shared ReadOnly Property TypeNameColumn As String = NameOf(TypeNameColumn)
             Public Shared ReadOnly Property UpdateRuleQuery As String = NameOf(UpdateRuleQuery)
-            Public Shared ReadOnly Property UserSettingKey As String = NameOf(UserSettingKey)
+            Public Shared ReadOnly Property UserSettingKey As String = a.u.쭡쮈
             Public Shared ReadOnly Property YesText As String = NameOf(YesText)
     End Class
 End Namespace

@@ -144,9 +144,10 @@ Public Class SliceJobs
                    Assert.StartsWith(Texts.MsgError, UI.Messages(1))
                    Assert.StartsWith(a.message.MailMsg, UI.Messages(2))
                    ' The template chooser reads the document type's templates from the database, whose
-                   ' connection settings are not here: the code ends there without handling it.
-                   Assert.Throws(Of InvalidCastException)(Sub() form.menuTemplatePDF.PerformClick())
-                   Assert.Throws(Of InvalidCastException)(Sub() form.menuTemplateSend.PerformClick())
+                   ' connection string is made of hidden pieces: it is refused before any connection,
+                   ' and the code ends there without handling it.
+                   Assert.Throws(Of ArgumentException)(Sub() form.menuTemplatePDF.PerformClick())
+                   Assert.Throws(Of ArgumentException)(Sub() form.menuTemplateSend.PerformClick())
                    form.dgDokumenty.Rows.Clear()
                End Sub)
     End Sub

@@ -15,6 +15,7 @@ Public Module UI
     Private ReadOnly boxAnswers As New Queue(Of DialogResult)
     Private ReadOnly formAnswers As New Queue(Of Action(Of Form))
     Private answerFailure As Exception
+    Private ReadOnly answering As New HashSet(Of Form)
     Public ReadOnly Messages As New List(Of String)
     Public ReadOnly DataFolder As String = Path.Combine(Path.GetTempPath(), "app-tests-" & Guid.NewGuid().ToString("N"))
 
@@ -37,7 +38,8 @@ Public Module UI
 
     Private Sub Answer(sender As Object, e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If Not f.Modal OrElse Not f.Visible Then Continue For
+            ' A dialog whose answer is running (and opened a box or dialog of its own) waits for it.
+            If Not f.Modal OrElse Not f.Visible OrElse answering.Contains(f) Then Continue For
             Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             Try
                 If text IsNot Nothing Then
@@ -49,7 +51,20 @@ Public Module UI
                         f.Close()
                     End If
                 ElseIf formAnswers.Count > 0 Then
-                    formAnswers.Dequeue()(f)
+                    ' Run outside this tick: a timer does not tick again while its tick runs, and the
+                    ' answer may open boxes or dialogs of its own.
+                    Dim given As Action(Of Form) = formAnswers.Dequeue()
+                    answering.Add(f)
+                    f.BeginInvoke(Sub()
+                                      Try
+                                          given(f)
+                                      Catch ex As Exception
+                                          If answerFailure Is Nothing Then answerFailure = ex
+                                          f.Close()
+                                      Finally
+                                          answering.Remove(f)
+                                      End Try
+                                  End Sub)
                 Else
                     f.Close()
                 End If

@@ -86,26 +86,26 @@ Public Class EditBankAccountForm
         cbDocType.Enabled = True
 
         If EditMode Then
-            Dim c As New BankAccount
+            Dim c As New Rules.MessageRule
             If (c.Load(EditID) <> False) Then
-                txtTitle.Text = c.Title
-                txtNameContains.Text = c.NameContains
-                cbCountry.SelectedValue = c.Country
-                cbCurrency.Text = c.Currency
+                txtTitle.Text = c.Name
+                txtNameContains.Text = c.Keyword
+                cbCountry.SelectedValue = c.Channel
+                cbCurrency.Text = c.Code
                 ' Setting the document type reloads the printing scheme list, so it must come
                 ' before the scheme is selected below.
-                cbDocType.Text = c.DocType
+                cbDocType.Text = c.Description
                 ' Changing the type in edit mode would rebind the scheme list and lose the saved
                 ' selection.
                 cbDocType.Enabled = False
-                cbGroup.SelectedValue = c.GroupID
-                cbTrait.SelectedValue = c.TraitID
-                cbStash.SelectedValue = c.StashID
-                cbCategory.SelectedValue = c.CategoryID
-                cbPayment.SelectedValue = c.PaymentMethod
-                cbPrintingScheme.SelectedValue = c.PrintingSchemeID
-                cbPriority.Text = CStr(c.Priority)
-                chkAssignment.Checked = c.Assignment
+                cbGroup.SelectedValue = c.GroupId
+                cbTrait.SelectedValue = c.TypeId
+                cbStash.SelectedValue = c.StatusId
+                cbCategory.SelectedValue = c.CategoryId
+                cbPayment.SelectedValue = c.OwnerId
+                cbPrintingScheme.SelectedValue = c.TemplateId
+                cbPriority.SelectedIndex = c.Position
+                chkAssignment.Checked = c.OnlyFlagged
                 btnSave.Text = "Edytuj"
                 Me.Text = "Edytuj konto"
             End If
@@ -116,24 +116,24 @@ Public Class EditBankAccountForm
     ''' Each change replaces the scheme list, so any scheme chosen before is dropped.
     ''' </summary>
     Private Sub cbDocType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbDocType.SelectedIndexChanged
-        cbPrintingScheme.DataSource = New BindingSource(BankAccount.GetPrintingSchemes(cbDocType.Text), Nothing)
+        cbPrintingScheme.DataSource = New BindingSource(Rules.MessageRule.GetOptions(cbDocType.Text), Nothing)
     End Sub
 
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
-        Dim z As New BankAccount
-        z.Title = txtTitle.Text
-        z.StashID = CInt(cbStash.SelectedValue)
-        z.TraitID = CInt(cbTrait.SelectedValue)
-        z.GroupID = CInt(cbGroup.SelectedValue)
-        z.CategoryID = CInt(cbCategory.SelectedValue)
-        z.Currency = cbCurrency.Text
-        z.Country = CStr(cbCountry.SelectedValue)
-        z.PaymentMethod = CStr(cbPayment.SelectedValue)
-        z.NameContains = txtNameContains.Text
-        z.DocType = cbDocType.Text
-        z.Assignment = chkAssignment.Checked
-        z.PrintingSchemeID = CInt(cbPrintingScheme.SelectedValue)
-        z.Priority = CInt(cbPriority.Text)
+        Dim z As New Rules.MessageRule
+        z.Name = txtTitle.Text
+        z.StatusId = CInt(cbStash.SelectedValue)
+        z.TypeId = CInt(cbTrait.SelectedValue)
+        z.GroupId = CInt(cbGroup.SelectedValue)
+        z.CategoryId = CInt(cbCategory.SelectedValue)
+        z.Code = cbCurrency.Text
+        z.Channel = CStr(cbCountry.SelectedValue)
+        z.OwnerId = CStr(cbPayment.SelectedValue)
+        z.Keyword = txtNameContains.Text
+        z.Description = cbDocType.Text
+        z.OnlyFlagged = chkAssignment.Checked
+        z.TemplateId = CInt(cbPrintingScheme.SelectedValue)
+        z.Position = cbPriority.SelectedIndex
 
         If EditMode Then
             z.Update(EditID)

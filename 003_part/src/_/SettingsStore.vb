@@ -19,15 +19,21 @@ Public Class 쮓
 
     ''' <summary>
     ''' Reads the default settings that ship beside the program, then the current profile's own
-    ''' into 쮏.쮤쭈, and the profile into the sender's settings for DBConnect.
+    ''' into 쮏.쮤쭈, and the profile into the sender's settings for DBConnect, defaults included.
     ''' </summary>
     Public Function 쭡() As Object
         쮏.쮤쭈.Clear()
         Read(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "defaults.ini"))
         Dim file As String = 찰.찐.SettingsFile(쮏.쮤쭚.ProfileName)
-        If Not IO.File.Exists(file) Then Return False
-        Read(file)
-        Return New 찰.찐().찰(쮏.쮤쭚.ProfileName)
+        Dim loaded As Boolean = IO.File.Exists(file)
+        If loaded Then
+            Read(file)
+            loaded = New 찰.찐().찰(쮏.쮤쭚.ProfileName)
+        End If
+        For Each setting As KeyValuePair(Of String, String) In 쮏.쮤쭈
+            찰.Glowny.Config.Item(setting.Key) = setting.Value
+        Next
+        Return loaded
     End Function
 
     Private Sub Read(ByVal file As String)

@@ -95,6 +95,10 @@ Partial Public Class o
         AddHandler SzablonyWiadomościToolStripMenuItem.Click, AddressOf PokazSzablony
         AddHandler UstawieniaEmailToolStripMenuItem.Click, AddressOf btnAccounts_Click
         AddHandler AboutToolStripMenuItem.Click, AddressOf PokazOProgramie
+        ' The dialogs of the settings and help menus: print-template rules, licence, issue report
+        AddHandler RegułyWzorcówWydrukówToolStripMenuItem.Click, Sub() Call New Rules.MessageRulesForm().ShowDialog()
+        AddHandler LicencjaToolStripMenuItem.Click, Sub() Call New VeltaZa_Config.Form_Licencja().ShowDialog()
+        AddHandler TematyPomocyToolStripMenuItem.Click, Sub() Call New VeltaZa_Config.WebsiteIssues().ShowDialog()
     End Sub
 End Class
 End Namespace

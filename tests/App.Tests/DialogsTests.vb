@@ -1,0 +1,113 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports Xunit
+Imports 쬶
+
+''' <summary>The dialogs of the main window's menus and actions: mail settings, licence, issue report, print-template rules, recipient prompt.</summary>
+Public Class DialogJobs
+    ''' <summary>Takes one SMTP session on 127.0.0.1, accepts the login and the message, and keeps the message's lines.</summary>
+    Private Shared Function OneMail(listener As TcpListener) As Threading.Tasks.Task(Of String)
+        Return Threading.Tasks.Task.Run(Function()
+                                             Using client As TcpClient = listener.AcceptTcpClient(), stream As NetworkStream = client.GetStream()
+                                                 Dim reader As New StreamReader(stream), writer As New StreamWriter(stream) With {.AutoFlush = True, .NewLine = vbCrLf}
+                                                 Dim mail As New Text.StringBuilder()
+                                                 writer.WriteLine("220 localhost")
+                                                 Do
+                                                     Dim line As String = reader.ReadLine()
+                                                     Select Case If(line, "QUIT").Split(" "c)(0).ToUpperInvariant()
+                                                         Case "EHLO" : writer.WriteLine("250-localhost" & vbCrLf & "250 AUTH PLAIN")
+                                                         Case "AUTH" : writer.WriteLine("235 ok")
+                                                         Case "DATA"
+                                                             writer.WriteLine("354 go on")
+                                                             Do
+                                                                 line = reader.ReadLine()
+                                                                 If line Is Nothing OrElse line = "." Then Exit Do
+                                                                 mail.AppendLine(line)
+                                                             Loop
+                                                             writer.WriteLine("250 ok")
+                                                         Case "QUIT" : writer.WriteLine("221 bye") : Return mail.ToString()
+                                                         Case Else : writer.WriteLine("250 ok")
+                                                     End Select
+                                                 Loop
+                                             End Using
+                                         End Function)
+    End Function
+
+    <Fact>
+    Public Sub MailSettingsShowSaveAndTheTestMailRefusesEmptyFieldsAndOtherwiseSends()
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        Dim received = OneMail(listener)
+        UI.Run(Sub(form)
+                   쮏.쮤쭈(a.SettingKeys.MailServer) = "127.0.0.1"
+                   form.UstawieniaEmailToolStripMenuItem.PerformClick()
+               End Sub, UI.Dialog(Sub(f)
+                                      Dim dialog As HyperText.MailSettings = CType(f, HyperText.MailSettings)
+                                      Assert.Equal("127.0.0.1", dialog.txtMailServer.Text)
+                                      dialog.btnMailTest.PerformClick()
+                                      dialog.txtMailPort.Text = CType(listener.LocalEndpoint, IPEndPoint).Port.ToString()
+                                      dialog.txtMailUsername.Text = "login@example.test"
+                                      dialog.txtMailPassword.Text = "secret"
+                                      dialog.txtMailAddress.Text = "office@example.test"
+                                      dialog.btnMailTest.PerformClick()
+                                      dialog.btnSave.PerformClick()
+                                  End Sub))
+        listener.Stop()
+        Assert.Equal({"Musisz określić serwer oraz dane do logowania w/w serwera.", "Email testowy został wysłany pomyślnie!"}, UI.Messages)
+        ' The address check's pattern is a hidden value that no address passes: the login is the sender and the recipient.
+        Assert.Contains("To: login@example.test", received.Result)
+        Assert.Contains(a.SettingKeys.MailUsername & "=login@example.test", File.ReadAllLines(찰.찐.SettingsFile(쮏.쮤쭚.ProfileName)))
+    End Sub
+
+    <Fact>
+    Public Sub LicenceShowsTheUnlicensedStateAndRefusesEveryKeyAndTheDeactivation()
+        UI.Run(Sub(form) form.LicencjaToolStripMenuItem.PerformClick(),
+               UI.Dialog(Sub(f)
+                             Dim dialog As VeltaZa_Config.Form_Licencja = CType(f, VeltaZa_Config.Form_Licencja)
+                             Assert.Equal(찰.a.l.찀, dialog.txtLicenseStatus.Text)
+                             Assert.Equal("Wersja GT: " & CStr(쮏.쬶()), dialog.lblVersion.Text)
+                             Assert.False(dialog.btnDeactivate.Enabled)
+                             dialog.txtLicenseKey.Text = ""
+                             dialog.btnActivate.PerformClick()
+                             dialog.txtLicenseKey.Text = "AAAA-BBBB-CCCC"
+                             dialog.btnActivate.PerformClick()
+                             ' The button stays disabled while unlicensed; its handler is run as it stands.
+                             UI.Press(dialog.btnDeactivate)
+                             f.Close()
+                         End Sub), DialogResult.OK, DialogResult.OK, DialogResult.Yes, DialogResult.OK)
+        Assert.Equal({"Proszę wprowadzić ciąg licencyjny.", "Podany ciąg był nieprawidłowy. Spróbuj ponownie.", "Czy na pewno dezaktywować licencję?",
+                      "Nie można dezaktywować licencji na tym komputerze. Jeżeli chcesz przenieść licencję na inny komputer, skontaktuj się z nami."}, UI.Messages)
+        Assert.False(CBool(쮏.쮤쭜.쯿()))
+    End Sub
+
+    <Fact>
+    Public Sub IssueReportRefusesEmptyFieldsAndPostsAFullFormToTheHiddenAddress()
+        UI.Run(Sub(form) form.TematyPomocyToolStripMenuItem.PerformClick(),
+               UI.Dialog(Sub(f)
+                             Dim dialog As VeltaZa_Config.WebsiteIssues = CType(f, VeltaZa_Config.WebsiteIssues)
+                             dialog.btnSendRequest.PerformClick()
+                             dialog.txtName.Text = "Jan"
+                             dialog.txtEmail.Text = "jan@example.test"
+                             dialog.txtPhone.Text = "123"
+                             dialog.txtMessage.Text = "Nie działa wysyłka."
+                             dialog.btnSendRequest.PerformClick()
+                             f.Close()
+                         End Sub))
+        Assert.Equal(2, UI.Messages.Count)
+        Assert.Equal(AppGlobals.Texts.MissingFieldsMessage, UI.Messages(0))
+        Assert.StartsWith(AppGlobals.Texts.ErrorMessage, UI.Messages(1))
+    End Sub
+
+    <Fact>
+    Public Sub PrintTemplateRulesListIsEmptyWithoutTheDatabaseAndEditAndDeleteNeedARule()
+        UI.Run(Sub(form) form.RegułyWzorcówWydrukówToolStripMenuItem.PerformClick(),
+               UI.Dialog(Sub(f)
+                             Dim list As Rules.MessageRulesForm = CType(f, Rules.MessageRulesForm)
+                             Assert.Equal(0, list.grid.Rows.Count)
+                             list.btnEdit.PerformClick()
+                             list.btnDelete.PerformClick()
+                             f.Close()
+                         End Sub))
+    End Sub
+End Class
