@@ -120,7 +120,7 @@ Partial Public Class o
 					ConsoleCtrlEx(Nothing, True)
 					AttachConsole(senderProcess.Id)
 					Try
-						GenerateConsoleCtrlEvent(p.CTRL_C_EVENT, 0)
+						GenerateConsoleCtrlEvent(CtrlTypes.CTRL_C_EVENT, 0)
 						' The wait holds until the sender has exited. The Finally block below
 						' still disposes the reader after Exit Sub.
 						senderProcess.WaitForExit()
@@ -226,7 +226,7 @@ Partial Public Class o
 						ConsoleCtrlEx(Nothing, True)
 						AttachConsole(senderProcess.Id)
 						Try
-							GenerateConsoleCtrlEvent(p.CTRL_C_EVENT, 0)
+							GenerateConsoleCtrlEvent(CtrlTypes.CTRL_C_EVENT, 0)
 							senderProcess.WaitForExit()
 						Finally
 							FreeConsole()
@@ -378,7 +378,7 @@ Partial Public Class o
     ''' Passing Nothing with True makes this process ignore Ctrl+C, and passing False restores
     ''' normal handling.
     ''' </summary>
-    Private Declare Function ConsoleCtrlEx Lib "kernel32.dll" Alias "SetConsoleCtrlHandler" (ByVal HandlerRoutine As q, ByVal Add As Boolean) As Boolean
+    Private Declare Function ConsoleCtrlEx Lib "kernel32.dll" Alias "SetConsoleCtrlHandler" (ByVal HandlerRoutine As HandlerRoutine, ByVal Add As Boolean) As Boolean
 
 End Class
 End Namespace

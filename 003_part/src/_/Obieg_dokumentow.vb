@@ -12,7 +12,7 @@ Partial Public Class o
     Public 쬹쮑 As Boolean
 
     <DllImport("kernel32.dll", EntryPoint:="GenerateConsoleCtrlEvent")>
-    Private Shared Function 쬶(ByVal ctrlEvent As p, ByVal processGroupId As Integer) As Boolean
+    Private Shared Function 쬶(ByVal ctrlEvent As CtrlTypes, ByVal processGroupId As Integer) As Boolean
     End Function
 
     <DllImport("kernel32.dll", EntryPoint:="AttachConsole")>
@@ -20,7 +20,7 @@ Partial Public Class o
     End Function
 
     <DllImport("kernel32.dll", EntryPoint:="SetConsoleCtrlHandler")>
-    Private Shared Function 쬶(ByVal handlerRoutine As q, ByVal add As Boolean) As Boolean
+    Private Shared Function 쬶(ByVal handlerRoutine As HandlerRoutine, ByVal add As Boolean) As Boolean
     End Function
 
     Private Sub 쮫(ByVal sender As Object, ByVal e As EventArgs)

@@ -203,7 +203,7 @@ Partial Public Class o
 
     'Console handles
     <DllImport("kernel32.dll")>
-    Private Shared Function GenerateConsoleCtrlEvent(sigevent As p, dwProcessGroupId As Integer) As Boolean
+    Private Shared Function GenerateConsoleCtrlEvent(sigevent As CtrlTypes, dwProcessGroupId As Integer) As Boolean
     End Function
     ''' <summary>
     ''' This detaches the process from its current console. Call it before AttachConsole and again
@@ -226,7 +226,7 @@ Partial Public Class o
     ''' one.
     ''' </summary>
     <DllImport("kernel32.dll")>
-    Private Shared Function SetConsoleCtrlHandler(ByVal HandlerRoutine As q, ByVal Add As Boolean) As Boolean
+    Private Shared Function SetConsoleCtrlHandler(ByVal HandlerRoutine As HandlerRoutine, ByVal Add As Boolean) As Boolean
     End Function
 #End Region
 
