@@ -36,11 +36,18 @@ Public Class 찐
         찠 = Path.GetDirectoryName(SettingsFile(profile)) & Path.DirectorySeparatorChar
         찟 = 찠 & "output"
         챔 = 찠 & "attachments"
-        For Each linia As String In File.ReadAllLines(SettingsFile(profile))
-            Dim znak As Integer = linia.IndexOf("="c)
-            If znak > 0 Then Config.Item(linia.Substring(0, znak).Trim()) = linia.Substring(znak + 1)
+        For Each ustawienie As KeyValuePair(Of String, String) In ReadSettings(SettingsFile(profile))
+            Config.Item(ustawienie.Key) = ustawienie.Value
         Next
         Return True
+    End Function
+
+    ''' <summary>The settings of a file of key=value lines; other lines are passed over.</summary>
+    Public Shared Iterator Function ReadSettings(file As String) As IEnumerable(Of KeyValuePair(Of String, String))
+        For Each linia As String In IO.File.ReadAllLines(file)
+            Dim znak As Integer = linia.IndexOf("="c)
+            If znak > 0 Then Yield New KeyValuePair(Of String, String)(linia.Substring(0, znak).Trim(), linia.Substring(znak + 1))
+        Next
     End Function
 
     ''' <summary>Opens the run: gives it its id and makes the output folder.</summary>

@@ -26,10 +26,7 @@ Public Class 쮓
         Read(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "defaults.ini"))
         Dim file As String = 찰.찐.SettingsFile(쮏.쮤쭚.ProfileName)
         Dim loaded As Boolean = IO.File.Exists(file)
-        If loaded Then
-            Read(file)
-            loaded = New 찰.찐().찰(쮏.쮤쭚.ProfileName)
-        End If
+        If loaded Then Read(file)
         For Each setting As KeyValuePair(Of String, String) In 쮏.쮤쭈
             찰.Glowny.Config.Item(setting.Key) = setting.Value
         Next
@@ -38,9 +35,8 @@ Public Class 쮓
 
     Private Sub Read(ByVal file As String)
         If Not IO.File.Exists(file) Then Return
-        For Each line As String In IO.File.ReadAllLines(file)
-            Dim sign As Integer = line.IndexOf("="c)
-            If sign > 0 Then 쮏.쮤쭈(line.Substring(0, sign).Trim()) = line.Substring(sign + 1)
+        For Each setting As KeyValuePair(Of String, String) In 찰.찐.ReadSettings(file)
+            쮏.쮤쭈(setting.Key) = setting.Value
         Next
     End Sub
 
