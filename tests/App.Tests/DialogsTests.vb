@@ -100,14 +100,35 @@ Public Class DialogJobs
     End Sub
 
     <Fact>
-    Public Sub PrintTemplateRulesListIsEmptyWithoutTheDatabaseAndEditAndDeleteNeedARule()
-        UI.Run(Sub(form) form.RegułyWzorcówWydrukówToolStripMenuItem.PerformClick(),
-               UI.Dialog(Sub(f)
-                             Dim list As Rules.MessageRulesForm = CType(f, Rules.MessageRulesForm)
-                             Assert.Equal(0, list.grid.Rows.Count)
-                             list.btnEdit.PerformClick()
-                             list.btnDelete.PerformClick()
-                             f.Close()
-                         End Sub))
+    Public Sub PrintTemplateRulesListEmptyEditAndDeleteNeedARuleAndAddOpensTheEditorWhoseSaveEndsAtTheHiddenConnectionString()
+        Dim failure As Exception = Assert.Throws(Of Exception)(
+            Sub() UI.Run(Sub(form) form.RegułyWzorcówWydrukówToolStripMenuItem.PerformClick(),
+                         UI.Dialog(Sub(f)
+                                       Dim list As Rules.MessageRulesForm = CType(f, Rules.MessageRulesForm)
+                                       Assert.Equal(0, list.grid.Rows.Count)
+                                       list.btnEdit.PerformClick()
+                                       list.btnDelete.PerformClick()
+                                       list.btnAdd.PerformClick()
+                                   End Sub),
+                         UI.Dialog(Sub(f)
+                                       Assert.IsType(Of VeltaZa_Config.EditBankAccountForm)(f)
+                                       Assert.Equal(1 + Rules.Contacts.ChannelNames.Count, CType(f.Controls.Find("cbCountry", True)(0), ComboBox).Items.Count)
+                                       Assert.Equal(3, CType(f.Controls.Find("cbDocType", True)(0), ComboBox).Items.Count)
+                                       CType(f.Controls.Find("btnSave", True)(0), Button).PerformClick()
+                                   End Sub)))
+        Assert.IsType(Of ArgumentException)(failure.InnerException)
+        Assert.Contains("MessageRule.Insert", failure.InnerException.StackTrace)
+    End Sub
+
+    <Fact>
+    Public Sub DesignatedAddressPromptEndsAtTheHiddenConnectionString()
+        Dim failure As Exception = Assert.Throws(Of Exception)(Sub() UI.Run(Sub(form)
+                                                                                  form.dgDokumenty.Rows.Clear()
+                                                                                  form.dgDokumenty.Rows.Add(False, "7")
+                                                                                  form.dgDokumenty.Rows(0).Selected = True
+                                                                                  form.menuSendToDesignetedEmail.PerformClick()
+                                                                              End Sub))
+        Assert.IsType(Of ArgumentException)(failure.InnerException)
+        Assert.Contains("ViewEmailPrompt", failure.InnerException.StackTrace)
     End Sub
 End Class
