@@ -31,12 +31,13 @@ Public Class 찐
 
     ''' <summary>Loads the profile's settings; False, with nothing loaded, for a profile that does not exist.</summary>
     Public Function 찰(profile As String) As Boolean
-        If profile.Trim().Length = 0 OrElse Not File.Exists(SettingsFile(profile)) Then Return False
+        Dim plik As String = SettingsFile(profile)
+        If profile.Trim().Length = 0 OrElse Not File.Exists(plik) Then Return False
         Me.Profile = profile
-        찠 = Path.GetDirectoryName(SettingsFile(profile)) & Path.DirectorySeparatorChar
+        찠 = Path.GetDirectoryName(plik) & Path.DirectorySeparatorChar
         찟 = 찠 & "output"
         챔 = 찠 & "attachments"
-        For Each ustawienie As KeyValuePair(Of String, String) In ReadSettings(SettingsFile(profile))
+        For Each ustawienie As KeyValuePair(Of String, String) In ReadSettings(plik)
             Config.Item(ustawienie.Key) = ustawienie.Value
         Next
         Return True
