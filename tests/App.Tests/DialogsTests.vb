@@ -101,34 +101,35 @@ Public Class DialogJobs
 
     <Fact>
     Public Sub PrintTemplateRulesListEmptyEditAndDeleteNeedARuleAndAddOpensTheEditorWhoseSaveEndsAtTheHiddenConnectionString()
-        Dim failure As Exception = Assert.Throws(Of Exception)(
-            Sub() UI.Run(Sub(form) form.RegułyWzorcówWydrukówToolStripMenuItem.PerformClick(),
-                         UI.Dialog(Sub(f)
-                                       Dim list As Rules.MessageRulesForm = CType(f, Rules.MessageRulesForm)
-                                       Assert.Equal(0, list.grid.Rows.Count)
-                                       list.btnEdit.PerformClick()
-                                       list.btnDelete.PerformClick()
-                                       list.btnAdd.PerformClick()
-                                   End Sub),
-                         UI.Dialog(Sub(f)
-                                       Assert.IsType(Of VeltaZa_Config.EditBankAccountForm)(f)
-                                       Assert.Equal(1 + Rules.Contacts.ChannelNames.Count, CType(f.Controls.Find("cbCountry", True)(0), ComboBox).Items.Count)
-                                       Assert.Equal(3, CType(f.Controls.Find("cbDocType", True)(0), ComboBox).Items.Count)
-                                       CType(f.Controls.Find("btnSave", True)(0), Button).PerformClick()
-                                   End Sub)))
-        Assert.IsType(Of ArgumentException)(failure.InnerException)
-        Assert.Contains("MessageRule.Insert", failure.InnerException.StackTrace)
+        UI.Run(Sub(form) form.RegułyWzorcówWydrukówToolStripMenuItem.PerformClick(),
+               UI.Dialog(Sub(f)
+                             Dim list As Rules.MessageRulesForm = CType(f, Rules.MessageRulesForm)
+                             Assert.Equal(0, list.grid.Rows.Count)
+                             list.btnEdit.PerformClick()
+                             list.btnDelete.PerformClick()
+                             list.btnAdd.PerformClick()
+                             f.Close()
+                         End Sub),
+               UI.Dialog(Sub(f)
+                             Assert.IsType(Of VeltaZa_Config.EditBankAccountForm)(f)
+                             Assert.Equal(1 + Rules.Contacts.ChannelNames.Count, CType(f.Controls.Find("cbCountry", True)(0), ComboBox).Items.Count)
+                             Assert.Equal(3, CType(f.Controls.Find("cbDocType", True)(0), ComboBox).Items.Count)
+                             ' The connection string is made of hidden pieces: it is refused before any connection.
+                             Dim failure = Assert.Throws(Of ArgumentException)(Sub() CType(f.Controls.Find("btnSave", True)(0), Button).PerformClick())
+                             Assert.Contains("MessageRule.Insert", failure.StackTrace)
+                             f.Close()
+                         End Sub))
     End Sub
 
     <Fact>
     Public Sub DesignatedAddressPromptEndsAtTheHiddenConnectionString()
-        Dim failure As Exception = Assert.Throws(Of Exception)(Sub() UI.Run(Sub(form)
-                                                                                  form.dgDokumenty.Rows.Clear()
-                                                                                  form.dgDokumenty.Rows.Add(False, "7")
-                                                                                  form.dgDokumenty.Rows(0).Selected = True
-                                                                                  form.menuSendToDesignetedEmail.PerformClick()
-                                                                              End Sub))
-        Assert.IsType(Of ArgumentException)(failure.InnerException)
-        Assert.Contains("ViewEmailPrompt", failure.InnerException.StackTrace)
+        UI.Run(Sub(form)
+                   form.dgDokumenty.Rows.Clear()
+                   form.dgDokumenty.Rows.Add(False, "7")
+                   form.dgDokumenty.Rows(0).Selected = True
+                   Dim failure = Assert.Throws(Of ArgumentException)(Sub() form.menuSendToDesignetedEmail.PerformClick())
+                   Assert.Contains("ViewEmailPrompt", failure.StackTrace)
+                   form.dgDokumenty.Rows.Clear()
+               End Sub)
     End Sub
 End Class
