@@ -125,6 +125,8 @@ Public Class DialogJobs
     Public Sub DesignatedAddressPromptEndsAtTheHiddenConnectionString()
         UI.Run(Sub(form)
                    form.dgDokumenty.Rows.Clear()
+                   ' With no row there is nothing to send: the menu item does nothing.
+                   form.menuSendToDesignetedEmail.PerformClick()
                    form.dgDokumenty.Rows.Add(False, "7")
                    form.dgDokumenty.Rows(0).Selected = True
                    Dim failure = Assert.Throws(Of ArgumentException)(Sub() form.menuSendToDesignetedEmail.PerformClick())

@@ -15,6 +15,9 @@ Public Class MainWindowJobs
                    Assert.True(form.txtLogFile.Multiline)
                    Assert.Equal(AppGlobals.Paths.DefaultProfileName, form.lblProfile.Text)
                    Assert.Equal(form.MenuStrip1, form.MainMenuStrip)
+                   ' The profile row lies under the banner and over o.2.vb's tabs, and the list under it.
+                   Assert.True(form.Panel2.Top >= form.Panel4.Bottom AndAlso form.TabControl1.Top >= form.Panel2.Bottom)
+                   Assert.True(form.Controls.GetChildIndex(form.Panel2) < form.Controls.GetChildIndex(form.MainTabCtrl))
                    form.Close()
                End Sub)
         Dim saved As String() = File.ReadAllLines(Profile(AppGlobals.Paths.DefaultProfileName))
@@ -106,21 +109,40 @@ Public Class MainWindowJobs
 
     <Fact>
     Public Sub FastSearchSettingsShowHideColumnsAndSwitchAutoSize()
+        Dim shown As Form = Nothing
         UI.Run(Sub(form) form.menuListSettings.PerformClick(),
                UI.Dialog(Sub(f)
+                   shown = f
                    Dim dialog As FastSearchSettingsForm = CType(f, FastSearchSettingsForm)
                    Dim grid As DataGridView = Global.My.MyProject.Forms.o.dgDokumenty
+                   ' The ticks start as the grid shows its columns.
+                   Assert.All(쮏.쮠쬶, Sub(c) Assert.Equal(grid.Columns(c.Id).Visible, dialog.cmbColumns.CheckBoxItems(쮏.쮠쬶.IndexOf(c)).Checked))
                    Dim box As CheckBox = dialog.cmbColumns.CheckBoxItems(0)
-                   box.Checked = True
-                   Assert.True(grid.Columns(쮏.쮠쬶(0).Id).Visible)
                    box.Checked = False
                    Assert.False(grid.Columns(쮏.쮠쬶(0).Id).Visible)
+                   Assert.True(grid.Columns(쮏.쮠쬶(1).Id).Visible)
+                   box.Checked = True
+                   Assert.True(grid.Columns(쮏.쮠쬶(0).Id).Visible)
                    dialog.cbColumnsAutoSize.Checked = True
                    Assert.Equal(DataGridViewAutoSizeColumnsMode.Fill, grid.AutoSizeColumnsMode)
                    dialog.cbColumnsAutoSize.Checked = False
                    Assert.Equal(DataGridViewAutoSizeColumnsMode.None, grid.AutoSizeColumnsMode)
                    dialog.btnSave.PerformClick()
                End Sub))
+        ' Disposed when it closes, so none of its controls is left to the finalizer.
+        Assert.True(shown.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub MessageTemplatesListTheDefinitionsOfTheDefaultKindAndReportTheFileThatCannotBeRestored()
+        UI.Run(Sub(form) form.SzablonyWiadomościToolStripMenuItem.PerformClick(),
+               UI.Dialog(Sub(f)
+                   Assert.Equal(9, CType(f, TemplatesForm).lstTemplates.Items.Count)
+                   f.Close()
+               End Sub))
+        ' The first template's file, a hidden name, is missing and its restore fails: reported once each.
+        Assert.StartsWith(a.u.쬼쮙, UI.Messages(0))
+        Assert.StartsWith(a.u.쬼쮑, UI.Messages(1))
     End Sub
 
     <Fact>

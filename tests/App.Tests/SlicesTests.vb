@@ -1,4 +1,3 @@
-Imports System.Globalization
 Imports System.IO
 Imports System.Reflection
 Imports Xunit
@@ -50,8 +49,6 @@ Public Class SliceJobs
     <Fact>
     Public Sub DocumentGridPresetsPickersSortPagingCountAndEditRules()
         UI.Run(Sub(form)
-                   Dim culture As CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-                   Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("pl-PL")
                    Dim today As Date = Date.Today, monday As Date = today.AddDays(-today.DayOfWeek)
                    Dim first As New Date(today.Year, today.Month, 1)
                    Dim expected As Date()() = {
@@ -63,7 +60,6 @@ Public Class SliceJobs
                        Assert.Equal(expected(i)(0), form.dtDokFilterFrom.Value.Date)
                        Assert.Equal(expected(i)(1), form.dtDokFilterTo.Value.Date)
                    Next
-                   Threading.Thread.CurrentThread.CurrentCulture = culture
                    Assert.Equal("5", 쮏.쮤쭈("DzisiajWtyg"))
                    ' A date the user picks clears the preset.
                    form.TabControl1.SelectedTab = form.TabPage5
@@ -72,8 +68,14 @@ Public Class SliceJobs
                    Assert.Equal(-1, form.cbPeriod.SelectedIndex)
 
                    TwoDocuments(form)
-                   Raise(form.dgDokumenty, "OnColumnHeaderMouseClick", New DataGridViewCellMouseEventArgs(4, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
-                   Assert.Equal(form.colNumer, form.dgDokumenty.SortColumn)
+                   ' The handler's own order: descending first, then ascending, as glyph and setting say.
+                   For Each direction As ComponentModel.ListSortDirection In {ComponentModel.ListSortDirection.Descending, ComponentModel.ListSortDirection.Ascending}
+                       Raise(form.dgDokumenty, "OnColumnHeaderMouseClick", New DataGridViewCellMouseEventArgs(4, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
+                       Assert.Equal(form.colNumer, form.dgDokumenty.SortColumn)
+                       Assert.Equal(direction, form.dgDokumenty.sortArrowDirection)
+                       Assert.Equal(direction.ToString(), form.colNumer.HeaderCell.SortGlyphDirection.ToString())
+                       Assert.Equal(CStr(CInt(direction)), 쮏.쮤쭈("SortowanieKoDir"))
+                   Next
                    Assert.Equal("4", CStr(쮏.쮤쭈("SortowanieKoIn")))
 
                    쮏.쮤쭯.DiskMessagesCount = 100
@@ -90,7 +92,8 @@ Public Class SliceJobs
                    Dim edit As New DataGridViewCellCancelEventArgs(9, 0)
                    Raise(form.dgDokumenty, "OnCellBeginEdit", edit)
                    Assert.True(edit.Cancel)
-                   쮏.쮤쭈("FLAGI") = "0"
+                   ' The default, read again from defaults.ini, leaves the e-mail cell open.
+                   쮏.쮤쭢.쭡()
                    edit = New DataGridViewCellCancelEventArgs(9, 0)
                    Raise(form.dgDokumenty, "OnCellBeginEdit", edit)
                    Assert.False(edit.Cancel)

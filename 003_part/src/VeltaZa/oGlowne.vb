@@ -142,11 +142,9 @@ Partial Class o
             Case 2
                 ' Previous full month. For example, on 15 March this gives 1 February to the last
                 ' day of February, because one month is added to the 1st and one day taken away.
-                ' CDate reads the string in the current culture, so it is taken as day-first only
-                ' where that culture orders the day first.
                 Dim poprzedniMiesiac As DateTime = DateTime.Now.AddMonths(-1)
-                Me.dtDokFilterFrom.Value = CDate("01-" & poprzedniMiesiac.Month & "-" & poprzedniMiesiac.Year)
-                Me.dtDokFilterTo.Value = CDate("01-" & poprzedniMiesiac.Month & "-" & poprzedniMiesiac.Year).AddMonths(+1).AddDays(-1)
+                Me.dtDokFilterFrom.Value = New DateTime(poprzedniMiesiac.Year, poprzedniMiesiac.Month, 1)
+                Me.dtDokFilterTo.Value = New DateTime(poprzedniMiesiac.Year, poprzedniMiesiac.Month, 1).AddMonths(+1).AddDays(-1)
             Case 3
                 ' DayOfWeek counts Sunday as 0, so weeks run Sunday to Saturday. On a Wednesday
                 ' (3) this steps back 3 days, and the previous week starts 7 days before that.
@@ -156,8 +154,8 @@ Partial Class o
                 Me.dtDokFilterTo.Value = poprzedniTydzien.AddDays(6)
             Case 4
                 Dim biezacyMiesiac As DateTime = DateTime.Now
-                Me.dtDokFilterFrom.Value = CDate("01-" & biezacyMiesiac.Month & "-" & biezacyMiesiac.Year)
-                Me.dtDokFilterTo.Value = CDate("01-" & biezacyMiesiac.Month & "-" & biezacyMiesiac.Year).AddMonths(+1).AddDays(-1)
+                Me.dtDokFilterFrom.Value = New DateTime(biezacyMiesiac.Year, biezacyMiesiac.Month, 1)
+                Me.dtDokFilterTo.Value = New DateTime(biezacyMiesiac.Year, biezacyMiesiac.Month, 1).AddMonths(+1).AddDays(-1)
             Case 5
                 Dim biezacyTydzien As DateTime = DateTime.Now.AddDays(-DateTime.Now.DayOfWeek)
                 Me.dtDokFilterFrom.Value = biezacyTydzien
@@ -176,6 +174,7 @@ Partial Class o
     Private Sub EdytujDokument(ByVal sender As Object, ByVal e As EventArgs)
         ' The first selected row supplies the document id from column 1. After an OK result the
         ' selection is turned into ticks so that ZastosujWynik works on those rows.
+        If dgDokumenty.SelectedRows.Count = 0 Then Exit Sub
         Dim BW_index As Integer = CInt(dgDokumenty.SelectedRows(0).Cells(1).Value)
         Dim okno As New Common.ViewEmailPrompt(BW_index)
         If okno.ShowDialog() = DialogResult.OK Then

@@ -29,14 +29,5 @@ Public Class 쭴
         sortArrowDirection = direction
         If DataSource IsNot Nothing AndAlso column IsNot Nothing Then Sort(column, direction)
     End Sub
-
-    ''' <summary>A header click sorts as the grid does, and the sort is kept.</summary>
-    Protected Overrides Sub OnColumnHeaderMouseClick(ByVal e As DataGridViewCellMouseEventArgs)
-        MyBase.OnColumnHeaderMouseClick(e)
-        If SortedColumn IsNot Nothing Then
-            SortColumn = SortedColumn
-            sortArrowDirection = If(SortOrder = SortOrder.Descending, ListSortDirection.Descending, ListSortDirection.Ascending)
-        End If
-    End Sub
 End Class
 End Namespace

@@ -119,10 +119,9 @@ Public Class Ustawienia
                 wynik.Add(a.u.쮤쭎(), IO.File.ReadAllText(쮏.쮤쭚.ProfileFolder & a.u.쬼쮱() & definicja(0)))
             Else
                 MsgBox(a.u.쬼쮙() & definicja(0) & a.u.쬼쮝(), MsgBoxStyle.Exclamation)
-                ' A missing template file is restored from the defaults, and then the read is
-                ' repeated.
-                Przywroc(klucz)
-                Return Pobierz(klucz)
+                ' A missing template file is restored from the defaults, and where that succeeds
+                ' the read is repeated.
+                If Przywroc(klucz) Then Return Pobierz(klucz)
             End If
         End If
 

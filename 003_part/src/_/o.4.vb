@@ -92,6 +92,9 @@ Partial Public Class o
             If column.Index >= 2 Then 쮏.쮠쬶.Add(New VeltaZa.Column(column.Index, column.HeaderText))
         Next
         쮠쭙 = New PresentationControls.ListSelectionWrapper(Of VeltaZa.IColumn)(쮏.쮠쬶, NameOf(VeltaZa.IColumn.Name))
+        For Each choice As PresentationControls.ObjectSelectionWrapper(Of VeltaZa.IColumn) In 쮠쭙
+            choice.Selected = dgDokumenty.Columns(choice.Item.Id).Visible
+        Next
 
         menuSendSelected = New ToolStripMenuItem(NameOf(menuSendSelected))
         menuSendToDesignetedEmail = New ToolStripMenuItem(NameOf(menuSendToDesignetedEmail))
@@ -198,8 +201,13 @@ Partial Public Class o
         Controls.Add(TabControl1)
         Controls.Add(Panel2)
         Controls.Add(MenuStrip1)
-        Panel2.SendToBack()
+        ' The banner of o.2.vb docks under the menu and above the profile row, which lies over
+        ' o.2.vb's own tabs. Its own menu, for which MenuStrip1 stands, stays out of sight.
+        Panel4.Dock = DockStyle.Top
+        MenuStrip2.Visible = False
+        Panel4.SendToBack()
         MenuStrip1.SendToBack()
+        Panel2.BringToFront()
         TabControl1.BringToFront()
         MainMenuStrip = MenuStrip1
 
@@ -217,13 +225,18 @@ Partial Public Class o
         AddHandler menuitemSaveAsCSV.Click, AddressOf 쮫
         ' The dialogs in the build
         AddHandler UstawieniaFTPToolStripMenuItem.Click, Sub() Call New 쭊().ShowDialog()
-        AddHandler menuListSettings.Click, Sub() Call New FastSearchSettingsForm().ShowDialog()
+        AddHandler menuListSettings.Click, Sub()
+                                               Using chooser As New FastSearchSettingsForm()
+                                                   chooser.ShowDialog()
+                                               End Using
+                                           End Sub
         AddHandler ManagerProfiliToolStripMenuItem.Click, Sub() Call New ProfileManagerForm().ShowDialog()
         BindSliceHandlers()
     End Sub
 
     Private Function TextColumn(name As String) As DataGridViewTextBoxColumn
-        Return New DataGridViewTextBoxColumn With {.Name = name, .DataPropertyName = name, .HeaderText = name, .ReadOnly = True}
+        Return New DataGridViewTextBoxColumn With {.Name = name, .DataPropertyName = name, .HeaderText = name, .ReadOnly = True,
+            .SortMode = DataGridViewColumnSortMode.Programmatic}
     End Function
 
     ''' <summary>The profiles on disk in the profile menu, the current one checked, and the window loaded for it.</summary>
