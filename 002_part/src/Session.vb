@@ -33,15 +33,20 @@ Public Class 찐
     Public Function 찰(profile As String) As Boolean
         Dim plik As String = SettingsFile(profile)
         If profile.Trim().Length = 0 OrElse Not File.Exists(plik) Then Return False
-        Me.Profile = profile
-        찠 = Path.GetDirectoryName(plik) & Path.DirectorySeparatorChar
-        찟 = 찠 & "output"
-        챔 = 찠 & "attachments"
+        SetProfileFolders(profile)
         For Each ustawienie As KeyValuePair(Of String, String) In ReadSettings(plik)
             Config.Item(ustawienie.Key) = ustawienie.Value
         Next
         Return True
     End Function
+
+    ''' <summary>Gives the session the profile's folders: its own (the log and the templates), the output and the attachments.</summary>
+    Public Sub SetProfileFolders(profile As String)
+        Me.Profile = profile
+        찠 = Path.GetDirectoryName(SettingsFile(profile)) & Path.DirectorySeparatorChar
+        찟 = 찠 & "output"
+        챔 = 찠 & "attachments"
+    End Sub
 
     ''' <summary>The settings of a file of key=value lines; other lines are passed over.</summary>
     Public Shared Iterator Function ReadSettings(file As String) As IEnumerable(Of KeyValuePair(Of String, String))

@@ -62,6 +62,7 @@ Public Class DialogJobs
 
     <Fact>
     Public Sub LicenceShowsTheUnlicensedStateAndRefusesEveryKeyAndTheDeactivation()
+        Dim before As Integer = If(File.Exists(쮏.쮤쭚.쬹쭑), File.ReadAllLines(쮏.쮤쭚.쬹쭑).Length, 0)
         UI.Run(Sub(form) form.LicencjaToolStripMenuItem.PerformClick(),
                UI.Dialog(Sub(f)
                              Dim dialog As VeltaZa_Config.Form_Licencja = CType(f, VeltaZa_Config.Form_Licencja)
@@ -78,6 +79,8 @@ Public Class DialogJobs
                          End Sub), DialogResult.OK, DialogResult.OK, DialogResult.Yes, DialogResult.OK)
         Assert.Equal({"Proszę wprowadzić ciąg licencyjny.", "Podany ciąg był nieprawidłowy. Spróbuj ponownie.", "Czy na pewno dezaktywować licencję?",
                       "Nie można dezaktywować licencji na tym komputerze. Jeżeli chcesz przenieść licencję na inny komputer, skontaktuj się z nami."}, UI.Messages)
+        ' The sender's licence class logs each failed request, activation and deactivation, into the profile's run log.
+        Assert.Equal(before + 2, File.ReadAllLines(쮏.쮤쭚.쬹쭑).Length)
         Assert.False(CBool(쮏.쮤쭜.쯿()))
     End Sub
 

@@ -42,6 +42,10 @@ Public Class MainWindowJobs
                    item.PerformClick()
                    Assert.Equal("second", 쮏.쮤쭚.ProfileName)
                    Assert.Equal("second", form.lblProfile.Text)
+                   ' A profile with no settings file yet: the sender's classes log into its run log.
+                   Assert.False(File.Exists(쮏.쮤쭚.쬹쭑))
+                   찰.Glowny.Log("second's run")
+                   Assert.Equal({찰.a.l.채찈}, File.ReadAllLines(쮏.쮤쭚.쬹쭑))
                    Assert.True(item.Checked)
                    Dim folder As String = 쮏.쮤쭚.ProfileFolder
                    Assert.True(Directory.Exists(folder))

@@ -19,7 +19,8 @@ Public Class 쮓
 
     ''' <summary>
     ''' Reads the default settings that ship beside the program, then the current profile's own
-    ''' into 쮏.쮤쭈, and the profile into the sender's settings for DBConnect, defaults included.
+    ''' into 쮏.쮤쭈, and the profile into the sender's settings for DBConnect, defaults included,
+    ''' and its folders into the sender's Session, so that the sender's classes log into its run log.
     ''' </summary>
     Public Function 쭡() As Object
         쮏.쮤쭈.Clear()
@@ -30,6 +31,8 @@ Public Class 쮓
         For Each setting As KeyValuePair(Of String, String) In 쮏.쮤쭈
             찰.Glowny.Config.Item(setting.Key) = setting.Value
         Next
+        찰.Glowny.Session.SetProfileFolders(쮏.쮤쭚.ProfileName)
+        Directory.CreateDirectory(찰.Glowny.Session.찠)
         Return loaded
     End Function
 
