@@ -62,8 +62,13 @@ Public Class DialogJobs
 
     <Fact>
     Public Sub LicenceShowsTheUnlicensedStateAndRefusesEveryKeyAndTheDeactivation()
-        Dim before As Integer = If(File.Exists(쮏.쮤쭚.쬹쭑), File.ReadAllLines(쮏.쮤쭚.쬹쭑).Length, 0)
-        UI.Run(Sub(form) form.LicencjaToolStripMenuItem.PerformClick(),
+        Dim log As String = Nothing, before As Integer
+        UI.Run(Sub(form)
+                   ' The run log is the profile's that the window has loaded.
+                   log = 쮏.쮤쭚.쬹쭑
+                   before = UI.LogEntries(log)
+                   form.LicencjaToolStripMenuItem.PerformClick()
+               End Sub,
                UI.Dialog(Sub(f)
                              Dim dialog As VeltaZa_Config.Form_Licencja = CType(f, VeltaZa_Config.Form_Licencja)
                              Assert.Equal(찰.a.l.찀, dialog.txtLicenseStatus.Text)
@@ -80,7 +85,7 @@ Public Class DialogJobs
         Assert.Equal({"Proszę wprowadzić ciąg licencyjny.", "Podany ciąg był nieprawidłowy. Spróbuj ponownie.", "Czy na pewno dezaktywować licencję?",
                       "Nie można dezaktywować licencji na tym komputerze. Jeżeli chcesz przenieść licencję na inny komputer, skontaktuj się z nami."}, UI.Messages)
         ' The sender's licence class logs each failed request, activation and deactivation, into the profile's run log.
-        Assert.Equal(before + 2, File.ReadAllLines(쮏.쮤쭚.쬹쭑).Length)
+        Assert.Equal(before + 2, UI.LogEntries(log))
         Assert.False(CBool(쮏.쮤쭜.쯿()))
     End Sub
 

@@ -111,7 +111,7 @@ Public Class SliceJobs
                    form.dgDokumenty.Rows(0).Selected = True
                    form.dgDokumenty.Rows(1).Selected = False
                    Dim log As String = 쮏.쮤쭚.쬹쭷 & a.u.쭹쭠
-                   Dim before As Integer = If(File.Exists(log), File.ReadAllLines(log).Length, 0)
+                   Dim before As Integer = UI.LogEntries(log)
                    form.menuClearSave.PerformClick()
                    Assert.Equal(0, form.dgDokumenty.Rows(0).Cells(19).Value)
                    Assert.Equal("TAK", form.dgDokumenty.Rows(1).Cells(19).Value)
@@ -124,7 +124,7 @@ Public Class SliceJobs
                    Assert.Equal("", form.dgDokumenty.Rows(1).Cells(17).Value)
                    Assert.Equal("TAK", form.dgDokumenty.Rows(0).Cells(17).Value)
                    ' The store needs the database: each call's failure is logged.
-                   Assert.Equal(before + 3, File.ReadAllLines(log).Length)
+                   Assert.Equal(before + 3, UI.LogEntries(log))
                    form.dgDokumenty.Rows.Clear()
                End Sub)
     End Sub

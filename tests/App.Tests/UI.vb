@@ -117,6 +117,14 @@ Public Module UI
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {EventArgs.Empty})
     End Sub
 
+    ''' <summary>
+    ''' The entries of a log: each ends with a line end, while what the log tab's clear leaves has
+    ''' none and the next entry joins its line.
+    ''' </summary>
+    Public Function LogEntries(file As String) As Integer
+        Return If(IO.File.Exists(file), IO.File.ReadAllText(file).Count(Function(c) c = vbLf), 0)
+    End Function
+
     Public Function Buttons(f As Control) As IEnumerable(Of Button)
         Return f.Controls.Cast(Of Control)().SelectMany(Function(c) If(TypeOf c Is Button, {CType(c, Button)}, Buttons(c)))
     End Function
