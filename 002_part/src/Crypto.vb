@@ -22,7 +22,7 @@ Public NotInheritable Class Crypto
         des.Key = MD5Hash(key)
         des.Mode = Security.Cryptography.CipherMode.ECB
 
-        Dim Buffer() As Byte = System.Text.Encoding.ASCII.GetBytes(plainText)
+        Dim Buffer() As Byte = System.Text.Encoding.UTF8.GetBytes(plainText)
 
         Return Convert.ToBase64String(des.CreateEncryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
     End Function
@@ -38,7 +38,7 @@ Public NotInheritable Class Crypto
 
             Dim Buffer() As Byte = Convert.FromBase64String(encryptedText)
 
-            Return System.Text.Encoding.ASCII.GetString(des.CreateDecryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
+            Return System.Text.Encoding.UTF8.GetString(des.CreateDecryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
 
         Catch ex As Exception
             MsgBox(a.l.쯵챀)

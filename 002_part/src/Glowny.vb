@@ -27,12 +27,12 @@ Public Module Glowny
     Public ConnectionGroup As String = Nothing
 
     ''' <summary>
-    ''' The process exits with code 0 here, the same as a normal end.
+    ''' The process exits with code 1 here, so that a caller can tell it from a normal end.
     ''' </summary>
     Public Sub OnUnhandledException(ByVal sender As Object, ByVal e As UnhandledExceptionEventArgs)
         Dim ex As Exception = CType(e.ExceptionObject, Exception)
         GtHelper.NotifyKlerk(ex.Message, ex.StackTrace)
-        Environment.Exit(0)
+        Environment.Exit(1)
     End Sub
 
     Public Sub OnCancelKeyPress(ByVal sender As Object, ByVal e As ConsoleCancelEventArgs)
@@ -194,7 +194,7 @@ Public Module Glowny
                                         sciezka_plikow = GtHelper.FillTemplate(Config.Item(a.l.챝찻).Trim(), wiersz, True)
                                     End If
                                     Try
-                                        GtHelper.UploadFtp(pozycja.Value, sciezka_plikow)
+                                        If Not GtHelper.UploadFtp(pozycja.Value, sciezka_plikow) Then Throw New WebException(a.l.찖챈())
                                         Documents.ClearLock(CInt(pozycja.Key), a.l.챝찃)
                                         Helpers.JobHelper.LogJob(wiersz, {a.l.쯵찦, a.l.찾}, (a.l.챝찃), Config.Item(a.l.챝찳))
                                         챂.찳.Add(Szablon.Wypelnij(a.l.챝찿, wiersz, Nothing))
@@ -484,10 +484,12 @@ Public Module Glowny
                                 End If
                                 챂.찳.Add(Szablon.Wypelnij(a.l.채쯥 & wynik(0).ToLower() & a.l.채쯣 & status & a.l.채찌, wiersz, tablicazmieniona))
                                 ' The path column is overwritten with all bundled paths before the
-                                ' record is written.
+                                ' record is written, and given back its own value after it.
+                                Dim numer As Object = wiersz(a.l.찅)
                                 wiersz(a.l.찅) = (String.Join(a.l.쯵, sciezki))
 
                                 Helpers.JobHelper.LogJob(wiersz, wynik, (a.l.챝찶), adresat.ToString())
+                                wiersz(a.l.찅) = numer
                             Else
                                 챂.찳.Add(Szablon.Wypelnij(a.l.채찐, wiersz, tablicazmieniona))
                                 Log(a.l.채챒 & nazwa.ToString())
@@ -627,6 +629,7 @@ Public Module Glowny
                         status = a.l.채찧
                     End If
                     Dim pozycja As Integer = 0
+                    Dim wartosci As Object() = grupa.Value.ItemArray
                     For Each sc As String In sciezki
                         If pozycja = 0
                             챂.찳.Add(Szablon.Wypelnij(a.l.채찎 & GtHelper.TranslateCode(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채챕 & sciezki.Count & a.l.채찷 & sciezki.Count & a.l.채챍 & wynik(0).ToLower() & a.l.채쯣 & status & a.l.채찌, grupa.Value, tablica))
@@ -634,8 +637,8 @@ Public Module Glowny
                             챂.찳.Add(Szablon.Wypelnij(a.l.채찎 & GtHelper.TranslateCode(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채찌, grupa.Value, tablica))
                         End If
                         ' The group's representative row is overwritten in place with each
-                        ' document's values before it is recorded. After the loop it holds the
-                        ' last document's values.
+                        ' document's values before it is recorded. After the loop it gets its
+                        ' own values back.
                         grupa.Value(a.l.챖) = idzbioru(pozycja)
                         grupa.Value(a.l.찅) = sc
                         ' Splitting on a single space must give back the two values joined at 489.
@@ -648,6 +651,7 @@ Public Module Glowny
                         Helpers.JobHelper.LogJob(grupa.Value, wynik, (a.l.챝찶), adresat.ToString())
                         pozycja += 1
                     Next
+                    grupa.Value.ItemArray = wartosci
                 Else
 
                     ' Without a recipient, only log entries are written. No record is written

@@ -181,9 +181,9 @@ End Module
         xml_t = False
         Dim xDef = a.l.찾()
 
-        ' The a.l.찹() property is read late-bound on whatever object is passed. Zero means nothing
-        ' was chosen, so the call counts as success and no file is written.
-        If CallByName(rozrywacz, a.l.찹(), CallType.Get) = 0 Then
+        ' The a.l.찹() property is read late-bound on a collection; a single id goes on to the type
+        ' checks. Zero means nothing was chosen, so the call counts as success and no file is written.
+        If TypeOf rozrywacz Is ICollection AndAlso CallByName(rozrywacz, a.l.찹(), CallType.Get) = 0 Then
             xml_t = True
             Exit Function
         End If

@@ -153,7 +153,9 @@ Module GtHelper
 
             Dim responseStream As Stream = DirectCast(http.GetResponse(), HttpWebResponse).GetResponseStream()
             ' The response is read only so the request completes; its content is ignored.
-            Call New StreamReader(responseStream).ReadToEnd()
+            Using reader As New StreamReader(responseStream)
+                reader.ReadToEnd()
+            End Using
         Catch
         End Try
         Return True
@@ -186,6 +188,8 @@ Module GtHelper
             Return list
         Catch ex As SqlException
             ShowMessage(a.l.쯵찙() & ex.ToString())
+        Finally
+            con?.Dispose()
         End Try
         Return list
     End Function
@@ -466,7 +470,7 @@ Module GtHelper
         Return result
     End Function
 
-    Public Sub UploadFtp(ByVal fileName As String, Optional ByVal folder As String = "")
+    Public Function UploadFtp(ByVal fileName As String, Optional ByVal folder As String = "") As Boolean
         ' An empty folder becomes a single separator, which both checks below then leave alone.
         If folder.Length = 0 Then
             folder = a.l.찖찰()
@@ -503,9 +507,11 @@ Module GtHelper
                 requestStream.Close()
             End Using
         Catch ex As Exception
-            ' Errors are shown and not rethrown; the caller cannot tell the upload failed.
+            ' Errors are shown and not rethrown; False tells the caller the upload failed.
             ShowMessage(a.l.찖챈() & ex.Message)
+            Return False
         End Try
-    End Sub
+        Return True
+    End Function
 
 End Module

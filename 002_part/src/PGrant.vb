@@ -49,6 +49,8 @@ Public Class PGrant
             Log(a.l.쯵찙 + ex.ToString())
             con.Close()
             Return PIDList
+        Finally
+            con.Dispose()
         End Try
     End Function
 
@@ -151,6 +153,8 @@ Public Class PGrant
 
         Catch ex As Data.SqlClient.SqlException
             Log(a.l.쯵찙 + ex.ToString())
+        Finally
+            con?.Dispose()
         End Try
 
         Return maxId
@@ -197,6 +201,8 @@ Public Class PGrant
 
         Catch ex As Exception
             Log(a.l.쯵쯳 + ex.Message)
+            con?.Dispose()
+            Return False
         End Try
 
         Return True

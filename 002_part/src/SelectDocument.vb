@@ -25,6 +25,7 @@ Public Class SelectDocument
         Catch ex As SqlClient.SqlException
             Log(a.l.쯵찙() & ex.ToString)
             connection.Dispose()
+            Return False
         End Try
         Return True
     End Function
@@ -182,7 +183,7 @@ Public Class SelectDocument
 
                 nazwa_pliku = CStr(GtHelper.FillTemplate(Config.Item(a.l.챙쯣()), row, False))
 
-                PrintToFile(row, nazwa_pliku, katalog, False)
+                If Not CBool(PrintToFile(row, nazwa_pliku, katalog, False)) Then Continue For
 
                 If CBool(Config.Item(a.l.챙챓())) And podpis_gotowy And Config.Item(a.l.챙찌()).Replace(a.l.찏(), a.l.찾()).Split(","c).Contains(CStr(GtHelper.TranslateCode(CStr(row.Item(a.l.챖())), a.l.찾()))) Then
                     Dim path As String = katalog &
@@ -191,24 +192,24 @@ Public Class SelectDocument
                         a.l.챙찐() &
                         nazwa_pliku
 
-                    Dim reader As New iTextSharp.text.pdf.PdfReader(path)
-                    Dim os As New System.IO.FileStream(katalog &
+                    Using reader As New iTextSharp.text.pdf.PdfReader(path), os As New System.IO.FileStream(katalog &
                         a.l.챙찐() &
                         Session.찔 &
                         a.l.챙챒() &
                         nazwa_pliku, System.IO.FileMode.Create)
 
-                    Dim stamper As iTextSharp.text.pdf.PdfStamper = iTextSharp.text.pdf.PdfStamper.CreateSignature(reader, os, "\"c, Nothing, False)
-                    Dim appearance As iTextSharp.text.pdf.PdfSignatureAppearance = stamper.SignatureAppearance
-                    appearance.Reason = Config.Item(a.l.챙찫())
-                    appearance.Location = Config.Item(a.l.챙찉())
-                    appearance.SignDate = Date.Now
+                        Dim stamper As iTextSharp.text.pdf.PdfStamper = iTextSharp.text.pdf.PdfStamper.CreateSignature(reader, os, ControlChars.NullChar, Nothing, False)
+                        Dim appearance As iTextSharp.text.pdf.PdfSignatureAppearance = stamper.SignatureAppearance
+                        appearance.Reason = Config.Item(a.l.챙찫())
+                        appearance.Location = Config.Item(a.l.챙찉())
+                        appearance.SignDate = Date.Now
 
-                    appearance.SetCrypto(privateKey, certChain.ToArray(), Nothing, iTextSharp.text.pdf.PdfSignatureAppearance.WincerSigned)
+                        appearance.SetCrypto(privateKey, certChain.ToArray(), Nothing, iTextSharp.text.pdf.PdfSignatureAppearance.WincerSigned)
 
-                    appearance.CertificationLevel = iTextSharp.text.pdf.PdfSignatureAppearance.CERTIFIED_NO_CHANGES_ALLOWED
+                        appearance.CertificationLevel = iTextSharp.text.pdf.PdfSignatureAppearance.CERTIFIED_NO_CHANGES_ALLOWED
 
-                    stamper.Close()
+                        stamper.Close()
+                    End Using
 
                     Microsoft.VisualBasic.FileIO.FileSystem.MoveFile(katalog & a.l.챙찐() & Session.찔 & a.l.챙챒() & nazwa_pliku, katalog & a.l.챙찐() & Session.찔 & a.l.챙찐() & nazwa_pliku, True)
                 End If
@@ -261,8 +262,7 @@ Public Class SelectDocument
                 Log(a.l.챙찂())
                 GtHelper.Disconnect()
                 If (CBool(GtHelper.Connect())) Then
-                    PrintToFile(row, nazwa_pliku, katalog, True)
-                    Return True
+                    Return PrintToFile(row, nazwa_pliku, katalog, True)
                 End If
             End If
             Return False

@@ -177,7 +177,7 @@ Friend NotInheritable Class Fnv1aHash
                 ' XOR comes before the multiply, which makes this FNV-1a rather than FNV-1. Each
                 ' UTF-16 code unit (0 to 65535) is mixed in as one value, not byte by byte, so
                 ' non-ASCII text hashes differently than a byte-wise FNV-1a over its UTF-8 bytes.
-                hash = (Convert.ToUInt32(text(index)) Xor hash) * 16777619UI
+                hash = CUInt(((Convert.ToUInt32(text(index)) Xor hash) * 16777619UL) And &HFFFFFFFFUL)
             Next
 
         End If

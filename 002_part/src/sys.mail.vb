@@ -26,6 +26,7 @@ Public Class 챂
         End If
 
         Dim message As New MimeMessage
+        Dim client As SmtpClient
         Try
             message.From.Add(New MailboxAddress(Config.Item(쯥.챝찆), arElse))
             ' In this branch toAddress is ignored and the configured list is used instead. If that
@@ -100,8 +101,6 @@ Public Class 챂
             End If
 
             ' Send
-            Dim client As SmtpClient
-
             If Config.Item(쯥.챝찪) Then
                 client = New 창()
             Else
@@ -131,6 +130,8 @@ Public Class 챂
         Catch ex As Exception
             Log(쯥.챝찷 & ex.Message)
             at = {쯥.챂, 쯥.찾}
+        Finally
+            client?.Dispose()
         End Try
         Return at
     End Function
@@ -160,6 +161,7 @@ Public Class 챂
         ' returning False.
         templatecontents = My.Computer.FileSystem.OpenTextFileReader(New Uri(Session.찠 & 쯥.챝챖).LocalPath).ReadToEnd
         templatecontents = templatecontents.Replace(쯥.챝찾, String.Join(쯥.찾, 찳))
+        Dim client As SmtpClient
         Try
             Dim message As New MimeMessage
             message.From.Add(New MailboxAddress(Config.Item(쯥.챝찆), fromAddress))
@@ -180,8 +182,6 @@ Public Class 챂
             message.Subject = 쯥.챝챘
 
             ' Send
-            Dim client As SmtpClient
-
             If Config.Item(쯥.챝찪) Then
                 client = New 창()
             Else
@@ -204,6 +204,8 @@ Public Class 챂
             Log(쯥.챝찣)
         Catch ex As Exception
             Log(쯥.챝쯧 & ex.Message)
+        Finally
+            client?.Dispose()
         End Try
         Return False
     End Function

@@ -125,7 +125,8 @@ Public Class MailStage
     <Fact>
     Public Sub GroupedSendMailsEachGroupToItsFirstRowWithAllItsDocuments()
         Using smtp As New SmtpListener()
-            Glowny.SendGrouped(Prepare(smtp.Port, Nothing))
+            Dim table As DataTable = Prepare(smtp.Port, Nothing)
+            Glowny.SendGrouped(table)
             Assert.Equal(2, smtp.Messages.Count)
             Assert.Equal({"alfa@example.test"}, smtp.Messages(0).Key)
             Assert.Contains("doc1.pdf", smtp.Messages(0).Value)
@@ -133,6 +134,8 @@ Public Class MailStage
             Assert.DoesNotContain("doc2.pdf", smtp.Messages(0).Value)
             Assert.Equal({"beta@example.test"}, smtp.Messages(1).Key)
             Assert.Contains("doc2.pdf", smtp.Messages(1).Value)
+            ' The group's first row keeps its own values for the stages after the mail.
+            Assert.Equal({"FV 1", "2026-12-01 x"}, {table.Rows(0)(a.l.찅), table.Rows(0)(a.l.챎)})
         End Using
     End Sub
 
@@ -173,6 +176,37 @@ Public Class SenderRules
         Assert.Equal("251", lines(0))
         Glowny.TrimLog()
         Assert.Equal(10000, File.ReadAllLines(log).Length)
+    End Sub
+
+    <Fact>
+    Public Sub AFailedPrintLeavesTheDocumentOutOfTheFilesToSend()
+        Glowny.Config.Clear()
+        Assert.True(Glowny.Session.찰(NewProfile(New Dictionary(Of String, String) From {{a.l.챙쯣, "doc.pdf"}, {a.l.챙챓, "False"}, {a.l.챙찌, ""}})))
+        Glowny.Documents = New SelectDocument()
+        Dim table As New DataTable()
+        For Each column As String In {a.l.찅, a.l.채찔, a.l.채쯵, a.l.쯵챇, a.l.채찹, a.l.찝, a.l.채찡, a.l.찈, a.l.찄, a.l.챖, a.l.쯵찤, a.l.쯵쯱}
+            table.Columns.Add(column).DefaultValue = "1"
+        Next
+        table.Columns.Add(a.l.찘).DefaultValue = "2026-12-01"
+        table.Columns.Add(a.l.챙찆)
+        table.Columns.Add(a.l.챙찱)
+        table.Rows.Add()
+        ' No ERP is reached here, so the print fails and so does the reconnection.
+        Glowny.Documents.GenerateFiles(table)
+        Assert.Empty(Glowny.Documents.FilePaths)
+        Assert.Empty(Glowny.Documents.UnsentFilePaths)
+    End Sub
+
+    <Fact>
+    Public Sub TheXmlExportTakesASingleIdAndEndsAtTheErp()
+        Assert.True(Glowny.Session.찰(NewProfile(New Dictionary(Of String, String))))
+        Assert.False(Eksport_XML.xml_t(Path.Combine(Glowny.Session.찠, "list.xml"), 5))
+        Assert.Equal(1, File.ReadAllLines(Glowny.Session.찠 & a.l.채찓).Length)
+    End Sub
+
+    <Fact>
+    Public Sub Fnv1aHashKeepsTheLowThirtyTwoBits()
+        Assert.Equal(&HE40C292CUI, Fnv1aHash.Compute("a"))
     End Sub
 
     <Fact>

@@ -64,6 +64,7 @@ Public Class SenderJobs
         Dim encoded As String = RunMain(a.l.챝쯲, "tajne haslo").Trim()
         Assert.NotEqual("tajne haslo", encoded)
         Assert.Equal("tajne haslo", New Crypto().Decrypt(encoded))
+        Assert.Equal("zażółć gęślą", New Crypto().Decrypt(RunMain(a.l.챝쯲, "zażółć gęślą").Trim()))
         Assert.Equal("", RunMain(a.l.챝쯲, ""))
     End Sub
 

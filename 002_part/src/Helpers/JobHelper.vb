@@ -16,11 +16,11 @@ Public Class JobHelper
         If values(0) = Literals.Text.KindA() Then text = Literals.Text.KindA() Else text = Literals.Text.KindB()
         text = text + Literals.Text.Separator() + kind + Literals.Text.Suffix()
 
+        Dim connection As SqlConnection
         Try
             Dim connectionString As String = DBConnect.GetConnectString()
 
             Dim table As DataTable = New DataTable()
-            Dim connection As SqlConnection
 
             connection = New SqlConnection(connectionString)
             connection.Open()
@@ -40,9 +40,9 @@ Public Class JobHelper
             parameters.Add(New SqlParameter(Literals.Text.Param4(), text))
             parameters.Add(New SqlParameter(Literals.Text.Param5(), row(Literals.Text.Column2())))
             parameters.Add(New SqlParameter(Literals.Text.Param6(), row(Literals.Text.Column3()).ToString()))
-            ' Or evaluates both sides, so the setting always goes through CBool; a value it cannot
-            ' convert is caught and logged below.
-            parameters.Add(New SqlParameter(Literals.Text.Param7(), If(Glowny.DemoMode Or CBool(Glowny.Config.Item(Literals.Text.SettingFlag())), Literals.Text.AltValue(), note)))
+            ' In demo mode the setting is not read; otherwise a value CBool cannot convert is caught
+            ' and logged below.
+            parameters.Add(New SqlParameter(Literals.Text.Param7(), If(Glowny.DemoMode OrElse CBool(Glowny.Config.Item(Literals.Text.SettingFlag())), Literals.Text.AltValue(), note)))
             parameters.Add(New SqlParameter(Literals.Text.Param8(), row(Literals.Text.Column4())))
             parameters.Add(New SqlParameter(Literals.Text.Param9(), Glowny.ComputerName))
 
@@ -50,6 +50,8 @@ Public Class JobHelper
             connection.Close()
         Catch ex As Exception
             Glowny.Log(Literals.Text.ErrorPrefixLog() + ex.Message)
+        Finally
+            connection?.Dispose()
         End Try
 
         ' True even when the insert failed and was only logged; False means only that row was
@@ -62,11 +64,11 @@ Public Class JobHelper
         ' success.
         If (Glowny.Config.Item(Literals.Text.SettingKey1()).Length = 0 Or Glowny.Config.Item(Literals.Text.SettingKey2()).Length = 0 Or Glowny.Config.Item(Literals.Text.SettingKey3()).Length = 0) Then Return True
 
+        Dim connection As SqlConnection
         Try
             Dim connectionString As String = DBConnect.GetConnectString()
 
             Dim table As DataTable = New DataTable()
-            Dim connection As SqlConnection
 
             connection = New SqlConnection(connectionString)
 
@@ -78,6 +80,8 @@ Public Class JobHelper
         Catch ex As Exception
             Glowny.Log(Literals.Text.ErrorPrefixCleanup() + ex.Message)
             Return False
+        Finally
+            connection?.Dispose()
         End Try
 
         Return True
