@@ -39,8 +39,15 @@ Public Class MainWindowJobs
                    Dim item As New ToolStripMenuItem("second")
                    form.ProfileToolStripMenuItem.DropDownItems.Add(item)
                    AddHandler item.Click, CType([Delegate].CreateDelegate(GetType(EventHandler), form, "UserMapMenuItem_Click"), EventHandler)
+                   Dim gameFolderFile As String = 쮏.쮤쭚.ProfileFolder & AppGlobals.Paths.GameFolderFile
+                   File.WriteAllText(gameFolderFile, "folder")
+                   쮏.쮤쭚.SetProfile(쮏.쮤쭚.ProfileName)
+                   Assert.Equal("folder", 쮏.쮤쭚.GameFolder)
                    item.PerformClick()
+                   File.Delete(gameFolderFile)
                    Assert.Equal("second", 쮏.쮤쭚.ProfileName)
+                   ' A profile without the folder file has no folder of its own.
+                   Assert.Null(쮏.쮤쭚.GameFolder)
                    Assert.Equal("second", form.lblProfile.Text)
                    ' A profile with no settings file yet: the sender's classes log into its run log.
                    Assert.False(File.Exists(쮏.쮤쭚.쬹쭑))

@@ -77,8 +77,8 @@ Public Class MessageRule
                                             ' lands here as a match.
                                             If If((Not rule(Texts.CodeColumn()) = Texts.EmptyText()) AndAlso (Not rule(Texts.CodeColumn()) = document(Texts.DocCodeColumn())), False, True) Then
                                                 ' An owner id above zero must equal the document's
-                                                ' owner. Zero, which Insert writes for a missing
-                                                ' owner, matches anyone.
+                                                ' owner. Zero, which Insert and Update write for a
+                                                ' missing owner, matches anyone.
                                                 If If((rule(Texts.OwnerIdColumn()) > 0) AndAlso (Not rule(Texts.OwnerIdColumn()) = document(Texts.DocOwnerIdColumn())), False, True) Then
                                                     ' A flagged-only rule rejects unflagged documents,
                                                     ' while an unflagged rule accepts both.
@@ -367,6 +367,7 @@ Public Class MessageRule
                 With command
                     .Parameters.AddWithValue(Texts.IdParameter(), ruleId)
                     .Parameters.AddWithValue(Texts.NameParameter(), Name)
+                    .Parameters.AddWithValue(Texts.DescriptionParameter(), Description)
                     .Parameters.AddWithValue(Texts.StatusIdParameter(), StatusId)
                     .Parameters.AddWithValue(Texts.GroupIdParameter(), GroupId)
                     .Parameters.AddWithValue(Texts.TypeIdParameter(), TypeId)
@@ -375,9 +376,8 @@ Public Class MessageRule
                     .Parameters.AddWithValue(Texts.CodeParameter(), If((Code = Texts.AnyCodeText() Or Code = Texts.NoChannelValue()), Texts.EmptyText(), Code))
                     .Parameters.AddWithValue(Texts.KeywordParameter(), Keyword)
                     .Parameters.AddWithValue(Texts.FlagParameter(), OnlyFlagged)
-                    ' Here a missing or empty owner is written as a database null rather than the
-                    ' 0 that Insert writes.
-                    .Parameters.AddWithValue(Texts.OwnerIdParameter(), If(OwnerId <> Nothing, OwnerId, DBNull.Value))
+                    ' A missing or empty owner is written as 0, as Insert writes it.
+                    .Parameters.AddWithValue(Texts.OwnerIdParameter(), If(OwnerId = Nothing, 0, OwnerId))
                     .Parameters.AddWithValue(Texts.TemplateIdParameter(), TemplateId)
                     .Parameters.AddWithValue(Texts.PositionParameter(), Position)
                 End With

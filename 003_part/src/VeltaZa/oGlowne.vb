@@ -83,6 +83,7 @@ Partial Class o
             Me.Cursor = Cursors.Default
             MsgBox("", MsgBoxStyle.Information)
         Catch ex As Exception
+            If aplikacja IsNot Nothing Then aplikacja.Zakoncz()
             Me.Cursor = Cursors.Default
             MsgBox("" & ex.Message, MsgBoxStyle.Exclamation)
             쮏.쮣("" & ex.Message)

@@ -64,9 +64,10 @@ Public Class ProfileFolders
             ProfileName = name
 
             '📃 Folder stored in the profile
+            GameFolder = Nothing
             If System.IO.File.Exists(쬶.쮏.쮤쭚.ProfileFolder & AppGlobals.Paths.GameFolderFile) Then
-                ' This reads the path from 쮏.쮤쭚, not from this instance, and if the
-                ' file is missing GameFolder keeps the value from the previous profile.
+                ' This reads the path from 쮏.쮤쭚, not from this instance; if the file is
+                ' missing GameFolder stays empty.
                 GameFolder = System.IO.File.ReadAllText(쬶.쮏.쮤쭚.ProfileFolder & AppGlobals.Paths.GameFolderFile).Trim
 
             End If
@@ -277,15 +278,17 @@ Public Class ProfileFolders
 
     'Delete Profile Folder
     '----------------------------------------------------------------------------------------------------------
-    Public Sub DeleteProfile(name As String)
+    Public Function DeleteProfile(name As String) As Boolean
         Try
             ' Deletion is recursive, so the data and keys folders and all files go with it.
             System.IO.Directory.Delete(profilesFolder & AppGlobals.Paths.PathSeparator & name, True)
         Catch
             MsgBox(AppGlobals.Texts.DeleteProfileError, MsgBoxStyle.Critical)
             쬶.쮏.쮣(AppGlobals.Texts.DeleteProfileErrorLog & name)
+            Return False
         End Try
-    End Sub
+        Return True
+    End Function
 
 #End Region
 
@@ -293,7 +296,7 @@ Public Class ProfileFolders
 
     'Rename Profile Directory
     '----------------------------------------------------------------------------------------------------------
-    Public Sub RenameProfile(oldName As String, newName As String)
+    Public Function RenameProfile(oldName As String, newName As String) As Boolean
 
         Try
             ' Move throws if newName already exists or oldName is missing, and that lands in the
@@ -302,9 +305,11 @@ Public Class ProfileFolders
         Catch
             MsgBox(AppGlobals.Texts.RenameProfileError, MsgBoxStyle.Critical)
             쬶.쮏.쮣(AppGlobals.Texts.RenameProfileErrorLog & oldName)
+            Return False
         End Try
 
-    End Sub
+        Return True
+    End Function
 
 #End Region
 

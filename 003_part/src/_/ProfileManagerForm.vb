@@ -39,7 +39,7 @@ Public Class ProfileManagerForm
 
         Dim dlgResult = MessageBox.Show(My.Resources.Resources.gxS & sProfile & My.Resources.Resources.gvH, My.Resources.Resources.gxI, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
         If dlgResult = Windows.Forms.DialogResult.Yes Then
-            쮏.쮤쭚.DeleteProfile(sProfile)
+            If Not 쮏.쮤쭚.DeleteProfile(sProfile) Then Exit Sub
             ' The schedule cell text is converted to Boolean, so only scheduled profiles reach
             ' 쮦.쬶.
             If Me.dgProfiles.SelectedRows(0).Cells(3).Value.ToString() <> My.Resources.Resources.ftB Then
@@ -93,7 +93,7 @@ Public Class ProfileManagerForm
             Exit Sub
         End If
 
-        쮏.쮤쭚.RenameProfile(sProfile, sNewProfile)
+        If Not 쮏.쮤쭚.RenameProfile(sProfile, sNewProfile) Then Exit Sub
 
         If Me.dgProfiles.SelectedRows(0).Cells(3).Value.ToString() <> My.Resources.Resources.ftB Then
             If Me.dgProfiles.SelectedRows(0).Cells(3).Value.ToString() Then

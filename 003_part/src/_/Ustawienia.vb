@@ -120,8 +120,8 @@ Public Class Ustawienia
             Else
                 MsgBox(a.u.쬼쮙() & definicja(0) & a.u.쬼쮝(), MsgBoxStyle.Exclamation)
                 ' A missing template file is restored from the defaults, and where that succeeds
-                ' the read is repeated.
-                If Przywroc(klucz) Then Return Pobierz(klucz)
+                ' and the file is there the read is repeated.
+                If Przywroc(klucz) AndAlso IO.File.Exists(쮏.쮤쭚.ProfileFolder & a.u.쬼쮱() & definicja(0)) Then Return Pobierz(klucz)
             End If
         End If
 

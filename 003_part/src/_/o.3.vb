@@ -77,7 +77,7 @@ Partial Public Class o
     '
     Private Sub 쭙(ByVal sender As Object, ByVal e As EventArgs)
         If MessageBox.Show(a.u.쭇쭎() + Global.쬶.쮏.쮤쭚.ProfileName, a.u.쭇쭑(), MessageBoxButtons.YesNo) = DialogResult.No Then Exit Sub
-        Global.쬶.쮏.쮤쭚.DeleteProfile(Global.쬶.쮏.쮤쭚.ProfileName)
+        If Not Global.쬶.쮏.쮤쭚.DeleteProfile(Global.쬶.쮏.쮤쭚.ProfileName) Then Exit Sub
         ' The For bound is fixed when the loop starts, but removing an item shrinks the list. The
         ' exit check at the bottom stops the loop once i reaches the current last index, so
         ' DropDownItems(i) never reads past the end.
@@ -186,10 +186,10 @@ Partial Public Class o
         If value = a.u.쮯() Then Exit Sub
         If e.ColumnIndex = 9 Then
             ' If the text contains one of these markers, it is split on space, semicolon and
-            ' comma, and every piece must pass the check. The first piece that fails blanks the
-            ' cell and ends the handler.
+            ' comma, and every non-empty piece must pass the check. The first piece that fails
+            ' blanks the cell and ends the handler.
             If value.Contains(a.u.쮤쮕()) OrElse value.Contains(a.u.쮣쭚()) OrElse value.Contains(a.u.쮣쭐()) Then
-                Dim parts As String() = value.Split(New Char() {" "c, ";"c, ","c})
+                Dim parts As String() = value.Split(New Char() {" "c, ";"c, ","c}, StringSplitOptions.RemoveEmptyEntries)
                 For i As Integer = 0 To parts.Length - 1
                     If Global.쬶.쮏.쮤쮪.찰(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
                 Next
@@ -219,7 +219,7 @@ Partial Public Class o
         If value = a.u.쮯() Then Exit Sub
         If e.ColumnIndex = 9 Then
             If value.Contains(a.u.쮤쮕()) OrElse value.Contains(a.u.쮣쭚()) OrElse value.Contains(a.u.쮣쭐()) Then
-                Dim parts As String() = value.Split(New Char() {" "c, ";"c, ","c})
+                Dim parts As String() = value.Split(New Char() {" "c, ";"c, ","c}, StringSplitOptions.RemoveEmptyEntries)
                 For i As Integer = 0 To parts.Length - 1
                     If Global.쬶.쮏.쮤쮪.찰(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
                 Next
