@@ -203,8 +203,8 @@ Partial Class o
         s.DataDo = Me.dtDokFilterTo.Value.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
         s.Status = CType(cbDokFilterType, ComboBox).Text
         s.Magazyn = 쮏.쬶(cbFilterStash)
-        s.Kategoria = CType(cbFilterTrait, ListControl).SelectedValue
-        s.Kontrahent = CType(cbFilterGroup, ListControl).SelectedValue
+        s.Kategoria = 쮏.쬶(cbFilterTrait)
+        s.Kontrahent = 쮏.쬶(cbFilterGroup)
         s.Szukaj = Me.txtFilterDocument.Text
         s.LiczbaWierszy = dgDokumenty.Rows.Count
 

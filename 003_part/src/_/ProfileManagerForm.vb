@@ -48,9 +48,9 @@ Public Class ProfileManagerForm
                 End If
             End If
             ProfileManagerForm_Load(Nothing, Nothing)
-            ' The search starts at index 3, so the first three drop-down items are never matched.
+            ' The search starts at index 2, after the menu's two fixed entries (new and delete).
             ' It stops after the first match, so removing an item inside the loop never skips one.
-            For iCounter As Integer = 3 To My.Forms.o.ProfileToolStripMenuItem.DropDownItems.Count - 1
+            For iCounter As Integer = 2 To My.Forms.o.ProfileToolStripMenuItem.DropDownItems.Count - 1
                 Dim oMenuItem As ToolStripMenuItem = CType(My.Forms.o.ProfileToolStripMenuItem.DropDownItems(iCounter), ToolStripMenuItem)
                 If oMenuItem.Text = sProfile Then
                     My.Forms.o.ProfileToolStripMenuItem.DropDownItems.RemoveAt(iCounter)
@@ -114,7 +114,7 @@ Public Class ProfileManagerForm
         End If
 
         ProfileManagerForm_Load(Nothing, Nothing)
-        For iCounter As Integer = 3 To My.Forms.o.ProfileToolStripMenuItem.DropDownItems.Count - 1
+        For iCounter As Integer = 2 To My.Forms.o.ProfileToolStripMenuItem.DropDownItems.Count - 1
             Dim oMenuItem As ToolStripMenuItem = CType(My.Forms.o.ProfileToolStripMenuItem.DropDownItems(iCounter), ToolStripMenuItem)
             If oMenuItem.Text = sProfile Then
                 CType(My.Forms.o.ProfileToolStripMenuItem.DropDownItems(iCounter), ToolStripMenuItem).Text = sNewProfile
