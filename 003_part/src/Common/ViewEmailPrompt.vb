@@ -63,6 +63,8 @@ Public Class ViewEmailPrompt
             ' Only SQL errors are caught, and the dialog still opens with whatever entries were
             ' read before the error.
             쬶.쮏.쮣("Error occurred building view email addresses control: " & ex.ToString())
+        Finally
+            oConnection?.Dispose()
         End Try
 
         ' The dictionary is bound through a BindingSource, so each item is a KeyValuePair and Key

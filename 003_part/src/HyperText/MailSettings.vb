@@ -30,10 +30,11 @@ Public Class MailSettings
         Else
             recipients.Add(txtMailUsername.Text)
         End If
-        If recipients.Count = 0 And 쬶.쮏.쮤쭈(SettingKeys.ReportEmail).Length = 0 Then
+        If recipients.Count = 0 Then
             MsgBox("Musisz podać email dodatkowego adresata!", MsgBoxStyle.Exclamation)
             Exit Sub
         End If
+        Dim client As SmtpClient
         Try
             Dim app As New MimeMessage
             ' If the address field does not validate, the username is used as the sender. The
@@ -61,7 +62,6 @@ Public Class MailSettings
                 app.XPriority = IIf(cmbMailPriority.SelectedIndex = 1, XMessagePriority.Lowest, XMessagePriority.Highest)
             End If
 
-            Dim client As SmtpClient
             If chkRequireDSN.Checked Then
                 client = New 찰.창
             Else
@@ -90,6 +90,8 @@ Public Class MailSettings
         Catch ex As Exception
             MsgBox("Wystąpił wyjątek w procesie wysyłania emailu, szczegóły: " & ex.Message, MsgBoxStyle.Critical)
             쬶.쮏.쮣("Błąd wysyłania testowego emaila: " & ex.ToString)
+        Finally
+            client?.Dispose()
         End Try
     End Sub
 

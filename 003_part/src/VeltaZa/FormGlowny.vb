@@ -258,7 +258,7 @@ Partial Public Class o
                     Dim reader As New PdfReader(existingFile)
                     Dim outputStream As New FileStream(newFile, FileMode.Create)
 
-                    Dim stamper As PdfStamper = PdfStamper.CreateSignature(reader, outputStream, "\"c, Nothing, False)
+                    Dim stamper As PdfStamper = PdfStamper.CreateSignature(reader, outputStream, ControlChars.NullChar, Nothing, False)
 
                     Dim appearance As PdfSignatureAppearance = stamper.SignatureAppearance
 

@@ -177,6 +177,7 @@ Partial Public Class o
 		Me.txtLogFile.Text = CStr(쮏.쬶(쮏.쮤쭚.쬹쭑, 1000))
 		Me.btnLogFilter_Click(sender, e)
 		Me.쭹(sender, e)
+		If e.Error IsNot Nothing Then MsgBox(e.Error.Message, MsgBoxStyle.Exclamation)
 	End Sub
 
 	Private Sub bgwSendSelected_DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs)
@@ -275,6 +276,7 @@ Partial Public Class o
 		Me.쭹(sender, e)
         쬹쭂 = Nothing
         쬹쮧 = Nothing
+        If e.Error IsNot Nothing Then MsgBox(e.Error.Message, MsgBoxStyle.Exclamation)
     End Sub
 
 	Private Sub HideProgress(ByVal sender As Object, ByVal e As EventArgs)

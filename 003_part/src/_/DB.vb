@@ -489,6 +489,7 @@ Public Class DB
         Dim reader As SqlClient.SqlDataReader = command.ExecuteReader
         If reader.HasRows And reader.Read Then
             Dim msgUID As Object = reader(u.쮠쬿())
+            connection.Dispose()
             connection = New SqlClient.SqlConnection(adoConnectionString)
             command = connection.CreateCommand()
             command.CommandText = u.쮨쮮() & msgUID
@@ -515,6 +516,7 @@ Public Class DB
         Dim reader As SqlClient.SqlDataReader = command.ExecuteReader
         If reader.HasRows And reader.Read Then
             Dim msgUID As Object = reader(u.쮠쬿())
+            connection.Dispose()
             connection = New SqlClient.SqlConnection(adoConnectionString)
             command = connection.CreateCommand()
             command.CommandText = u.쮨쮨() & msgUID
@@ -548,6 +550,7 @@ Public Class DB
         Dim reader As SqlClient.SqlDataReader = command.ExecuteReader
 
         If reader.HasRows = False Then
+            connection.Dispose()
             connection = New SqlClient.SqlConnection(adoConnectionString)
             command = connection.CreateCommand()
             command.CommandText = u.쮨쮘() & kind_of_marker & u.쮨쮱() & markerValue & u.쮨쭾() & mailId & u.쮨쮑() & kind_of_marker & u.쮨쮍() & mailId & u.쭹쭙() & markerValue & u.쭇쮛()

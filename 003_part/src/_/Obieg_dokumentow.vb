@@ -69,6 +69,7 @@ Partial Public Class o
             If saveDialog.ShowDialog = DialogResult.OK And saveDialog.FileName <> a.u.쮯() Then
                 filePath = saveDialog.FileName
             Else
+                If m.Length > 0 Then 찰.NetworkShare.DisconnectRemote(sharePath, True)
                 Exit Sub
             End If
             Me.Cursor = Cursors.WaitCursor

@@ -136,8 +136,9 @@ Public Class Scheduler
 
         Try
 
-            Dim td = New TaskService()
-            td.RootFolder.DeleteTask(a.u.쮨쭏() & nazwa, True)
+            Using td = New TaskService()
+                td.RootFolder.DeleteTask(a.u.쮨쭏() & nazwa, True)
+            End Using
 
         Catch
             Return False

@@ -86,6 +86,8 @@ Partial Public Class o
             If TypeOf item Is System.Windows.Forms.ToolStripMenuItem Then
                 If CType(item, ToolStripMenuItem).Text = Global.쬶.쮏.쮤쭚.ProfileName Then
                     ProfileToolStripMenuItem.DropDownItems.Remove(CType(item, ToolStripMenuItem))
+                    ' The entry after it moved up into this index, so it is read next.
+                    i -= 1
                 End If
                 If CType(item, ToolStripMenuItem).Text = a.u.쭡쭰() Then
                     CType(item, ToolStripMenuItem).Checked = True
