@@ -64,9 +64,9 @@ Partial Public Class o
 		saveFileDialog.Title = StringTable.Entries.ExportTitle()
 		saveFileDialog.FileName = 쮏.쮤쮡(쮏.쮤쭈(StringTable.Entries.LogFileNameKey())) & StringTable.Entries.ExportExtension()
 		If saveFileDialog.ShowDialog() = DialogResult.OK And saveFileDialog.FileName <> StringTable.Entries.EmptyText() Then
-			쮏.쬶(Me.dgHistoria, saveFileDialog.FileName, -1)
+			Dim exported As Boolean = 쮏.쬶(Me.dgHistoria, saveFileDialog.FileName, -1)
 			saveFileDialog.Dispose()
-			MsgBox(StringTable.Entries.ExportDoneMessage(), MsgBoxStyle.OkOnly + MsgBoxStyle.Information, Nothing)
+			If exported Then MsgBox(StringTable.Entries.ExportDoneMessage(), MsgBoxStyle.OkOnly + MsgBoxStyle.Information, Nothing)
 		End If
 	End Sub
 

@@ -1280,13 +1280,14 @@ Module 쮏
         Return result
     End Function
 
-    Public Sub 쬶(ByVal sourceGrid As DataGridView,
+    Public Function 쬶(ByVal sourceGrid As DataGridView,
                  ByVal filePath As String,
-                Optional skipColumn As Integer = -1)
+                Optional skipColumn As Integer = -1) As Boolean
         Dim path As String = filePath
-        Dim Smula As IO.StreamWriter = New IO.StreamWriter(path, False)
+        Dim Smula As IO.StreamWriter = Nothing
 
         Try
+            Smula = New IO.StreamWriter(path, False)
             Smula.WriteLine(a.u.쭹쮪())
             Smula.WriteLine(a.u.쭹쭜())
             Smula.WriteLine(a.u.쭹쮖())
@@ -1350,11 +1351,12 @@ Module 쮏
             Smula.Close()
         Catch ex As Exception
             MsgBox(a.u.쮭쮑(), MsgBoxStyle.Exclamation)
-            Smula.Dispose()
+            Smula?.Dispose()
+            Return False
         End Try
 
-
-    End Sub
+        Return True
+    End Function
 
 #End Region
 End Module

@@ -164,9 +164,9 @@ Partial Public Class o
         dialog.Title = a.u.쭇쭓()
         dialog.FileName = Format(DateTime.Now, a.u.쭇쭩()) + a.u.쭹쭨() + Global.쬶.쮏.쮤쮡(Global.쬶.쮏.쮤쭈(a.u.쭡쭠())) + a.u.쭇쮓()
         If dialog.ShowDialog() = DialogResult.OK And dialog.FileName <> a.u.쮯() Then
-            Global.쬶.쮏.쬶(dgDokumenty, dialog.FileName, 0)
+            Dim zapisano As Boolean = Global.쬶.쮏.쬶(dgDokumenty, dialog.FileName, 0)
             dialog.Dispose()
-            MsgBox(a.u.쭇쬺(), MsgBoxStyle.Information)
+            If zapisano Then MsgBox(a.u.쭇쬺(), MsgBoxStyle.Information)
         End If
     End Sub
     '
