@@ -91,9 +91,9 @@ Public Class ViewEmailPrompt
             Dim emails As String() = Me.EmailRecipient.Split(";")
 
             For Each email As String In emails
-                ' The first invalid part shows a message and leaves the dialog open with no result
-                ' set.
-                If (Not 쬶.쮏.쮤쮪.찰(email.Trim)) Then MsgBox("One of the email addresses is invalid.", MsgBoxStyle.Exclamation) : Exit Sub
+                ' Empty parts are passed over. The first invalid part shows a message and leaves the
+                ' dialog open with no result set.
+                If (email.Trim.Length > 0 AndAlso Not 쬶.쮏.쮤쮪.찰(email.Trim)) Then MsgBox("One of the email addresses is invalid.", MsgBoxStyle.Exclamation) : Exit Sub
             Next
         Else
             If (Not 쬶.쮏.쮤쮪.찰(Me.EmailRecipient)) Then MsgBox("Email address is invalid", MsgBoxStyle.Exclamation) : Exit Sub

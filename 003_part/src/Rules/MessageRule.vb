@@ -38,6 +38,8 @@ Public Class MessageRule
             Return groupIds
         Catch ex As SqlClient.SqlException
             쬶.쮏.쮣(Texts.SqlErrorText() & ex.ToString)
+        Finally
+            connection?.Dispose()
         End Try
         Return groupIds
     End Function
@@ -170,6 +172,8 @@ Public Class MessageRule
             Return options
         Catch ex As SqlClient.SqlException
             쬶.쮏.쮣(Texts.SqlErrorText() & ex.ToString)
+        Finally
+            connection?.Dispose()
         End Try
         Return options
     End Function
@@ -189,8 +193,9 @@ Public Class MessageRule
             ' listing.
             PrepareTables()
             query = Texts.RulesListQuery()
+            Dim connection As SqlClient.SqlConnection = Nothing
             Try
-                Dim connection As SqlClient.SqlConnection = New SqlClient.SqlConnection(connectionString)
+                connection = New SqlClient.SqlConnection(connectionString)
                 Dim command As SqlClient.SqlCommand = connection.CreateCommand()
                 command.CommandText = query
                 connection.Open()
@@ -254,6 +259,8 @@ Public Class MessageRule
                 MsgBox(ex.ToString, MsgBoxStyle.Critical)
                 쬶.쮏.쮣(Texts.RulesListErrorText() & ex.ToString())
                 Return rulesTable
+            Finally
+                connection?.Dispose()
             End Try
         End If
     End Function
@@ -421,9 +428,10 @@ Public Class MessageRule
     ''' remaining steps, is logged and shown, and True is returned either way.
     ''' </summary>
     Public Shared Function PrepareTables()
+        Dim sqlConnection As SqlClient.SqlConnection = Nothing
         Try
             Dim SqlString As String = 찰.DBConnect.GetConnectString()
-            Dim sqlConnection As New SqlClient.SqlConnection(SqlString)
+            sqlConnection = New SqlClient.SqlConnection(SqlString)
             Dim dbCommand As SqlClient.SqlCommand = sqlConnection.CreateCommand
             sqlConnection.Open()
             dbCommand.CommandText = Texts.PrepareStep1Query()
@@ -445,6 +453,8 @@ Public Class MessageRule
         Catch ex As Exception
             쬶.쮏.쮣(ex.Message)
             MsgBox(Texts.PrepareErrorText(), MsgBoxStyle.Critical)
+        Finally
+            sqlConnection?.Dispose()
         End Try
         Return True
     End Function

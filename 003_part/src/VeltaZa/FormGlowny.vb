@@ -100,6 +100,7 @@ Partial Public Class o
 
         ' This flag stays True when signing is not configured. The condition before signing
         ' re-checks the settings, so a Nothing privateKey is never used.
+        Dim sqlcon As SqlConnection = Nothing
         Dim signPDFenabled As Boolean = True
         Dim privateKey As RsaPrivateCrtKeyParameters = Nothing
         Dim cCert As ICollection(Of X509Certificate) = New List(Of X509Certificate)
@@ -179,6 +180,7 @@ Partial Public Class o
             Else
                 If GT Is Nothing Then
                     쮏.쮣(mailTyp.no_insert)
+                    Me.Cursor = Cursors.Default
                     Exit Sub
                 End If
                 GT.Produkt = InsERT.ProduktEnum.gtaProduktSubiekt
@@ -194,12 +196,13 @@ Partial Public Class o
 
             If GetInsert Is Nothing Then
                 쮏.쮣(mailTyp.error_conn)
+                Me.Cursor = Cursors.Default
                 Exit Sub
             End If
 
             GetInsert.Okno.Widoczne = False
 
-            Dim sqlcon As New SqlConnection(connectionString)
+            sqlcon = New SqlConnection(connectionString)
             Dim sqlcmd As SqlCommand = sqlcon.CreateCommand()
             sqlcmd.CommandText = Query
             sqlcon.Open()
@@ -255,25 +258,25 @@ Partial Public Class o
                     ' saved file. It is moved over the original only after the stamper is closed.
                     Dim newFile As String = startupPath & mailTyp.sufix & filename
 
-                    Dim reader As New PdfReader(existingFile)
-                    Dim outputStream As New FileStream(newFile, FileMode.Create)
+                    Using reader As New PdfReader(existingFile), outputStream As New FileStream(newFile, FileMode.Create)
 
-                    Dim stamper As PdfStamper = PdfStamper.CreateSignature(reader, outputStream, ControlChars.NullChar, Nothing, False)
+                        Dim stamper As PdfStamper = PdfStamper.CreateSignature(reader, outputStream, ControlChars.NullChar, Nothing, False)
 
-                    Dim appearance As PdfSignatureAppearance = stamper.SignatureAppearance
+                        Dim appearance As PdfSignatureAppearance = stamper.SignatureAppearance
 
-                    appearance.Reason = 쮏.쮤쭈(optionProv.PodpisPowod)
-                    appearance.Location = 쮏.쮤쭈(optionProv.PodpisMiejsce)
-                    appearance.SignDate = DateTime.Now
-                    appearance.SetCrypto(privateKey, cCert.ToArray(), Nothing, PdfSignatureAppearance.WincerSigned)
+                        appearance.Reason = 쮏.쮤쭈(optionProv.PodpisPowod)
+                        appearance.Location = 쮏.쮤쭈(optionProv.PodpisMiejsce)
+                        appearance.SignDate = DateTime.Now
+                        appearance.SetCrypto(privateKey, cCert.ToArray(), Nothing, PdfSignatureAppearance.WincerSigned)
 
-                    ' This certification level forbids later changes, so any edit after this step
-                    ' invalidates the signature.
-                    appearance.CertificationLevel = PdfSignatureAppearance.CERTIFIED_NO_CHANGES_ALLOWED
+                        ' This certification level forbids later changes, so any edit after this step
+                        ' invalidates the signature.
+                        appearance.CertificationLevel = PdfSignatureAppearance.CERTIFIED_NO_CHANGES_ALLOWED
 
-                    ' Close writes the signature. The move below must come after it, or a partial
-                    ' file would replace the saved PDF.
-                    stamper.Close()
+                        ' Close writes the signature. The move below must come after it, or a partial
+                        ' file would replace the saved PDF.
+                        stamper.Close()
+                    End Using
                     FileIO.FileSystem.MoveFile(
                         newFile,
                         existingFile,
@@ -305,6 +308,8 @@ Partial Public Class o
             GetInsert.Zakoncz()
             Me.Cursor = Cursors.Default
         Catch ex As Exception
+            sqlcon?.Dispose()
+            If GetInsert IsNot Nothing Then GetInsert.Zakoncz()
             Me.Cursor = Cursors.Default
             MsgBox(a.message.MailMsg & ex.Message, MsgBoxStyle.Exclamation)
             쮏.쮣(mailTyp.send_error & ex.Message)

@@ -54,6 +54,7 @@ Partial Class o
             Else
                 If gt Is Nothing Then
                     MsgBox("", MsgBoxStyle.Exclamation)
+                    Me.Cursor = Cursors.Default
                     Exit Sub
                 End If
                 gt.Produkt = InsERT.ProduktEnum.gtaProduktSubiekt
@@ -287,12 +288,14 @@ Partial Class o
     Private Sub PokazParametry(ByVal sender As Object, ByVal e As EventArgs)
         Dim okno As New OptionsForm()
         okno.ShowDialog()
+        okno.Dispose()
     End Sub
 
 
     Private Sub PokazSzablony(ByVal sender As Object, ByVal e As EventArgs)
         Dim okno As New TemplatesForm()
         okno.ShowDialog()
+        okno.Dispose()
     End Sub
 
     Private Sub PokazHistorie(ByVal sender As Object, ByVal e As EventArgs)
@@ -304,11 +307,13 @@ Partial Class o
     Private Sub PokazKontakty(ByVal sender As Object, ByVal e As EventArgs)
         Dim okno As New oKontakty()
         okno.ShowDialog()
+        okno.Dispose()
     End Sub
 
     Private Sub PokazGrupy(ByVal sender As Object, ByVal e As EventArgs)
         Dim okno As New oGrupy()
         okno.ShowDialog()
+        okno.Dispose()
     End Sub
 
     Private Sub PokazLogi(ByVal sender As Object, ByVal e As EventArgs)
@@ -320,6 +325,7 @@ Partial Class o
     Private Sub PokazOProgramie(ByVal sender As Object, ByVal e As EventArgs)
         Dim okno As New Okno_O_Programie()
         okno.ShowDialog()
+        okno.Dispose()
     End Sub
 
     Private Sub PokazMenu(ByVal sender As Object, ByVal e As EventArgs)

@@ -64,10 +64,9 @@ Partial Public Class o
 		saveFileDialog.Title = StringTable.Entries.ExportTitle()
 		saveFileDialog.FileName = 쮏.쮤쮡(쮏.쮤쭈(StringTable.Entries.LogFileNameKey())) & StringTable.Entries.ExportExtension()
 		If saveFileDialog.ShowDialog() = DialogResult.OK And saveFileDialog.FileName <> StringTable.Entries.EmptyText() Then
-			Dim exported As Boolean = 쮏.쬶(Me.dgHistoria, saveFileDialog.FileName, -1)
-			saveFileDialog.Dispose()
-			If exported Then MsgBox(StringTable.Entries.ExportDoneMessage(), MsgBoxStyle.OkOnly + MsgBoxStyle.Information, Nothing)
+			If 쮏.쬶(Me.dgHistoria, saveFileDialog.FileName, -1) Then MsgBox(StringTable.Entries.ExportDoneMessage(), MsgBoxStyle.OkOnly + MsgBoxStyle.Information, Nothing)
 		End If
+		saveFileDialog.Dispose()
 	End Sub
 
 	Private Sub btnLogClear_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -155,6 +154,7 @@ Partial Public Class o
 			If reader IsNot Nothing Then
 				DirectCast(reader, IDisposable).Dispose()
 			End If
+			senderProcess.Dispose()
 		End Try
 	End Sub
 
@@ -256,6 +256,7 @@ Partial Public Class o
 				If reader IsNot Nothing Then
 					DirectCast(reader, IDisposable).Dispose()
 				End If
+				senderProcess.Dispose()
 			End Try
 		End If
 	End Sub

@@ -156,11 +156,12 @@ Public Class Scheduler
 
         Try
 
-            Dim td = New TaskService()
+            Using td = New TaskService()
 
-            If td.GetTask(a.u.쮨쭏() & nazwa).Definition.Triggers.Count > 0 Then
-                Return True
-            End If
+                If td.GetTask(a.u.쮨쭏() & nazwa).Definition.Triggers.Count > 0 Then
+                    Return True
+                End If
+            End Using
 
         Catch ex As Exception
 

@@ -1333,8 +1333,8 @@ Module 쮏
                     Smula.WriteLine(String.Format(a.u.쮭쬼(), sourceGrid.Rows(i).Height))
                     For ii As Integer = 0 To sourceGrid.Columns.Count - 1
                         If ii <> skipColumn Then
-                            If sourceGrid.Columns.Item(ii).Visible = True AndAlso sourceGrid.Item(ii, i).Value IsNot Nothing Then
-                                Dim nul As String = sourceGrid.Item(ii, i).Value.ToString
+                            If sourceGrid.Columns.Item(ii).Visible = True Then
+                                Dim nul As String = Convert.ToString(sourceGrid.Item(ii, i).Value)
                                 If nul = Nothing Then nul = a.u.쮯()
                                 Smula.WriteLine(String.Format(a.u.쮭쭴(), nul.ToString))
                             End If

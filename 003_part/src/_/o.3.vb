@@ -107,7 +107,7 @@ Partial Public Class o
         ' row. For example, 400 / 22 = 18.18 is returned as 18. At least one row must be
         ' displayed, or the row lookup fails.
         Dim myRowHiehht As Integer = dgDokumenty.Rows(dgDokumenty.FirstDisplayedScrollingRowIndex).Height
-        myRowHiehht = CInt(dgDokumenty.Height / myRowHiehht)
+        myRowHiehht = dgDokumenty.Height \ myRowHiehht
         Return myRowHiehht
     End Function
     '
@@ -164,10 +164,9 @@ Partial Public Class o
         dialog.Title = a.u.쭇쭓()
         dialog.FileName = Format(DateTime.Now, a.u.쭇쭩()) + a.u.쭹쭨() + Global.쬶.쮏.쮤쮡(Global.쬶.쮏.쮤쭈(a.u.쭡쭠())) + a.u.쭇쮓()
         If dialog.ShowDialog() = DialogResult.OK And dialog.FileName <> a.u.쮯() Then
-            Dim zapisano As Boolean = Global.쬶.쮏.쬶(dgDokumenty, dialog.FileName, 0)
-            dialog.Dispose()
-            If zapisano Then MsgBox(a.u.쭇쬺(), MsgBoxStyle.Information)
+            If Global.쬶.쮏.쬶(dgDokumenty, dialog.FileName, 0) Then MsgBox(a.u.쭇쬺(), MsgBoxStyle.Information)
         End If
+        dialog.Dispose()
     End Sub
     '
     Private Sub 쭪(ByVal sender As Object, ByVal e As EventArgs)
