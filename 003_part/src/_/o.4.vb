@@ -224,13 +224,21 @@ Partial Public Class o
         AddHandler dgDokumenty.CellValidated, AddressOf 쭡
         AddHandler menuitemSaveAsCSV.Click, AddressOf 쮫
         ' The dialogs in the build
-        AddHandler UstawieniaFTPToolStripMenuItem.Click, Sub() Call New 쭊().ShowDialog()
+        AddHandler UstawieniaFTPToolStripMenuItem.Click, Sub()
+                                                             Using settings As New 쭊()
+                                                                 settings.ShowDialog()
+                                                             End Using
+                                                         End Sub
         AddHandler menuListSettings.Click, Sub()
                                                Using chooser As New FastSearchSettingsForm()
                                                    chooser.ShowDialog()
                                                End Using
                                            End Sub
-        AddHandler ManagerProfiliToolStripMenuItem.Click, Sub() Call New ProfileManagerForm().ShowDialog()
+        AddHandler ManagerProfiliToolStripMenuItem.Click, Sub()
+                                                              Using manager As New ProfileManagerForm()
+                                                                  manager.ShowDialog()
+                                                              End Using
+                                                          End Sub
         BindSliceHandlers()
     End Sub
 
