@@ -9,7 +9,7 @@ Public Module Glowny
     Public Config As New KolejkaSlownikow(Of String, String)
     Public Variables As Dictionary(Of String, String)
     Public Encoder As New Crypto
-    Public Session As New 찐
+    Public Session As New RunSession
     Public License As New 쯾
     Public DemoMode As Boolean = False
     Public Documents As New SelectDocument
@@ -38,7 +38,7 @@ Public Module Glowny
     Public Sub OnCancelKeyPress(ByVal sender As Object, ByVal e As ConsoleCancelEventArgs)
         Log(a.l.챝찚())
         GtHelper.Disconnect()
-        Session.찰()
+        Session.Close()
         Log(a.l.챝찍())
         Environment.Exit(0)
         End
@@ -77,11 +77,11 @@ Public Module Glowny
                     Return
                 Else
                     Try
-                        ' The run goes on only when Session.찰 accepts the second argument. Any
+                        ' The run goes on only when Session.Load accepts the second argument. Any
                         ' other first argument does nothing but reach GtHelper.Disconnect().
-                        If args(0) = a.l.챝쯭 AndAlso CBool(Session.찰(args(1).ToString()))
-                            Session.챙()
-                            Log(a.l.챝쯱 & Session.찔)
+                        If args(0) = a.l.챝쯭 AndAlso Session.Load(args(1))
+                            Session.Open()
+                            Log(a.l.챝쯱 & Session.Id)
                             Variables = GtHelper.GetCompanyData()
                             Dim wersja As String = GtHelper.LoadXmlSettings()
                             ' Only the part before the first dot is compared, so "10.5" gives 10
@@ -99,10 +99,10 @@ Public Module Glowny
                                 ' The third argument is read as a file name only if it exists and
                                 ' does not contain the a.l.쯵() text. Otherwise the argument itself
                                 ' is the list.
-                                If args(2).Contains(a.l.쯵()) = False AndAlso File.Exists(args(2).ToString()) = True
-                                    tabela = Documents.SearchDocuments(File.ReadAllText(args(2).ToString()))
+                                If args(2).Contains(a.l.쯵()) = False AndAlso File.Exists(args(2)) = True
+                                    tabela = Documents.SearchDocuments(File.ReadAllText(args(2)))
                                 Else
-                                    tabela = Documents.SearchDocuments(args(2).ToString())
+                                    tabela = Documents.SearchDocuments(args(2))
                                 End If
                                 ListProvided = True
                             Else
@@ -149,13 +149,14 @@ Public Module Glowny
                             If CBool(Config.Item(a.l.챝찱)) Or DemoMode
                                 Log(a.l.챝쯯)
                             End If
-                            ' When no action is enabled, the preparation through Session.쯵 and
-                            ' Documents.GenerateFiles(tabela) is skipped as well.
+                            ' When no action is enabled, the preparation through
+                            ' Session.MakeRunFolder and Documents.GenerateFiles(tabela) is skipped
+                            ' as well.
                             If Not CBool(Config.Item(a.l.챙챕)) And Not CBool(Config.Item(a.l.챙챍)) And Not CBool(Config.Item(a.l.챙찓)) And Not CBool(Config.Item(a.l.챝쯷))
                                 Log(a.l.챝찮)
                             Else
                                 Log(a.l.챝쯰)
-                                Session.쯵()
+                                Session.MakeRunFolder()
                                 Log(a.l.챝쯦 & tabela.Rows.Count & a.l.챝챇)
                                 Console.WriteLine(a.l.챝챃)
                                 PGrant.ExecuteMaintenance()
@@ -164,7 +165,7 @@ Public Module Glowny
 
                             If CBool(Config.Item(a.l.챙챕))
                                 Log(a.l.챝챋 & Config.Item(a.l.챝찥))
-                                챂.찰(a.l.챝찞)
+                                Mailer.BeginSection(a.l.챝찞)
                                 Console.WriteLine(a.l.챝쯤)
                                 If Config.Item(a.l.챝찥) = a.l.챝챎
                                     SendIndividually(tabela)
@@ -174,11 +175,11 @@ Public Module Glowny
                                     SendGrouped(tabela)
                                 End If
 
-                                챂.찰()
+                                Mailer.EndSection()
                             End If
                             If CBool(Config.Item(a.l.챙챍)) And Not DemoMode And Not CBool(Config.Item(a.l.챝찱))
                                 Log(a.l.챝쯺 & Config.Item(a.l.챝찳) & a.l.찟)
-                                챂.찰(a.l.챝챡)
+                                Mailer.BeginSection(a.l.챝챡)
                                 Console.WriteLine(a.l.챝찊())
                                 Console.WriteLine(Documents.UnsentFilePaths.Count)
                                 Dim licznik As Integer = 1
@@ -197,28 +198,28 @@ Public Module Glowny
                                         If Not GtHelper.UploadFtp(pozycja.Value, sciezka_plikow) Then Throw New WebException(a.l.찖챈())
                                         Documents.ClearLock(CInt(pozycja.Key), a.l.챝찃)
                                         Helpers.JobHelper.LogJob(wiersz, {a.l.쯵찦, a.l.찾}, (a.l.챝찃), Config.Item(a.l.챝찳))
-                                        챂.찳.Add(Szablon.Wypelnij(a.l.챝찿, wiersz, Nothing))
+                                        Mailer.Report.Add(Szablon.Wypelnij(a.l.챝찿, wiersz, Nothing))
                                         zaznaczone.Add(wiersz(a.l.찈))
                                     Catch ex As Exception
                                         Log(a.l.챝챛 & pozycja.Value & a.l.쯵찻 & ex.Message)
                                         Helpers.JobHelper.LogJob(wiersz, {a.l.쯵챂, a.l.찾}, (a.l.챝찃), (a.l.찾))
-                                        챂.찳.Add(Szablon.Wypelnij(a.l.챝찑, wiersz, Nothing))
+                                        Mailer.Report.Add(Szablon.Wypelnij(a.l.챝찑, wiersz, Nothing))
 
                                     End Try
                                     Console.WriteLine(licznik)
 
                                     licznik += 1
                                 Next
-                                챂.찰()
+                                Mailer.EndSection()
                                 If CBool(Config.Item(a.l.챝쯫))
                                     Dim metoda As String = Config.Item(a.l.챝책)
-                                    Dim sciezka_listy As String = (Session.찟 & a.l.챙찐 & Session.찔 & a.l.챝쯹 & DateTime.Now.ToString(a.l.챝찒) & a.l.찞 & metoda.ToLower())
+                                    Dim sciezka_listy As String = (Session.OutputFolder & a.l.챙찐 & Session.Id & a.l.챝쯹 & DateTime.Now.ToString(a.l.챝찒) & a.l.찞 & metoda.ToLower())
                                     Log(a.l.챝쯳 & metoda)
                                     Select Case metoda
                                         Case (a.l.챝챟)
                                             ' The exported file is passed on only when the
                                             ' exporter reports success. Any method name not
-                                            ' matched above falls to 채.찰.
+                                            ' matched above falls to Eksport_CSV.
                                             If Eksport_XML.xml_t(sciezka_listy, zaznaczone) Then
                                                 GtHelper.UploadFtp(sciezka_listy, a.l.찾)
                                             End If
@@ -236,7 +237,7 @@ Public Module Glowny
                             If CBool(Config.Item(a.l.챙찓)) And Not DemoMode And Not CBool(Config.Item(a.l.챝찱))
 
                                 Log(a.l.챝챐 & Config.Item(a.l.챝찝))
-                                챂.찰(a.l.챝찠)
+                                Mailer.BeginSection(a.l.챝찠)
                                 Console.WriteLine(a.l.챝찹)
                                 Console.WriteLine(Documents.UnsentFileNames.Count)
                                 Dim licznik As Integer = 1
@@ -245,9 +246,9 @@ Public Module Glowny
 
                                 Try
                                     If match.Length > 0 Then
-                                        ' sciezka is reassigned before the 찼 calls, so if they
-                                        ' fail, the rewritten path is still used for the copies
-                                        ' below.
+                                        ' sciezka is reassigned before the NetworkShare calls, so
+                                        ' if they fail, the rewritten path is still used for the
+                                        ' copies below.
                                         sciezka = a.l.챝챔 & match.Groups(a.l.챝찔).Value
                                         NetworkShare.DisconnectRemote(sciezka, True)
                                         NetworkShare.ConnectToRemote(sciezka, match.Groups(a.l.챝챁).Value, match.Groups(a.l.챝찟).Value)
@@ -266,25 +267,25 @@ Public Module Glowny
                                         End If
                                         ' The copy overwrites an existing file of the same name in
                                         ' the target folder.
-                                        FileIO.FileSystem.CopyFile(Session.찟 & a.l.챙찐 & Session.찔 & a.l.챙찐 & pozycja.Value, katalog & a.l.챙찐 & pozycja.Value, True)
+                                        FileIO.FileSystem.CopyFile(Session.OutputFolder & a.l.챙찐 & Session.Id & a.l.챙찐 & pozycja.Value, katalog & a.l.챙찐 & pozycja.Value, True)
                                         Documents.ClearLock(CInt(pozycja.Key), a.l.챝챀)
                                         Helpers.JobHelper.LogJob(wiersz, {a.l.쯵찦, a.l.찾}, (a.l.챝찢), (katalog & a.l.챙찐 & pozycja.Value))
-                                        챂.찳.Add(Szablon.Wypelnij(a.l.챝찿, wiersz, Nothing))
+                                        Mailer.Report.Add(Szablon.Wypelnij(a.l.챝찿, wiersz, Nothing))
                                     Catch ex As Exception
                                         Log(a.l.챝쯮 & pozycja.Value & a.l.쯵찻 & ex.Message)
                                         Helpers.JobHelper.LogJob(wiersz, {a.l.쯵챂, a.l.찾}, (a.l.챝찢), (a.l.찾))
-                                        챂.찳.Add(Szablon.Wypelnij(a.l.챝찀, wiersz, Nothing))
+                                        Mailer.Report.Add(Szablon.Wypelnij(a.l.챝찀, wiersz, Nothing))
                                     End Try
                                     Console.WriteLine(licznik)
 
                                     licznik += 1
                                 Next
-                                ' The same path used before the loop is passed to 찼.쯵 again once
-                                ' copying ends.
+                                ' The same path used before the loop is passed to DisconnectRemote
+                                ' again once copying ends.
                                 If match.Length > 0 Then
                                     NetworkShare.DisconnectRemote(sciezka, True)
                                 End If
-                                챂.찰()
+                                Mailer.EndSection()
 
                             End If
 
@@ -299,7 +300,7 @@ Public Module Glowny
                                     Dim sciezka_jso As String = a.l.찾
                                     If CBool(Config.Item(a.l.챝챞))
                                         Dim metoda As String = Config.Item(a.l.챝찡)
-                                        sciezka_jso = (Session.찟 & a.l.챙찐 & Session.찔 & a.l.챝챌 & DateTime.Now.ToString(a.l.챝찒) & a.l.찞 & metoda.ToLower())
+                                        sciezka_jso = (Session.OutputFolder & a.l.챙찐 & Session.Id & a.l.챝챌 & DateTime.Now.ToString(a.l.챝찒) & a.l.찞 & metoda.ToLower())
 
                                         Log(a.l.챝쯬 & metoda)
                                         ' Unlike the saved-file list, this list holds every row of
@@ -346,17 +347,16 @@ Public Module Glowny
 
                             End If
                             Console.WriteLine(a.l.챝쯻)
-                            챂.쯵()
+                            Mailer.SendReport()
                             Console.WriteLine(a.l.챝찭)
                             Threading.Thread.Sleep(1000)
                             Console.WriteLine(a.l.챝찇)
                             Log(a.l.챝찵)
-                            Session.찰()
+                            Session.Close()
                             TrimLog()
                             ' The list file is deleted only on a run that reaches this point. Any
-                            ' exception jumps to the catch below and skips the shutdown steps from
-                            ' 296 onward.
-                            If args.Length >= 3 AndAlso File.Exists(args(2).ToString()) = True
+                            ' exception jumps to the catch below and skips these shutdown steps.
+                            If args.Length >= 3 AndAlso File.Exists(args(2)) = True
                                 File.Delete(args(2))
                             End If
                             Log(a.l.챝찍)
@@ -444,7 +444,7 @@ Public Module Glowny
                             If CBool(Config.Item(a.l.채찼))
                                 Dim rodzaj As String = Config.Item(a.l.채찬)
 
-                                Dim sciezka_jso As String = Session.찟 & a.l.챙찐 & Session.찔 & a.l.챙찐 & GtHelper.FillTemplate(a.l.채찦 & rodzaj.ToLower, wiersz, False)
+                                Dim sciezka_jso As String = Session.OutputFolder & a.l.챙찐 & Session.Id & a.l.챙찐 & GtHelper.FillTemplate(a.l.채찦 & rodzaj.ToLower, wiersz, False)
 
 
                                 Select Case rodzaj
@@ -457,10 +457,10 @@ Public Module Glowny
                                 End Select
 
                             End If
-                            ' Every file in Session.챔 is attached to every mail. The folder is not
-                            ' emptied here.
-                            If CBool(Config.Item(a.l.채쯢)) AndAlso Directory.Exists(Session.챔) Then
-                                For Each plik As String In Directory.GetFiles(Session.챔)
+                            ' Every file in Session.AttachmentsFolder is attached to every mail.
+                            ' The folder is not emptied here.
+                            If CBool(Config.Item(a.l.채쯢)) AndAlso Directory.Exists(Session.AttachmentsFolder) Then
+                                For Each plik As String In Directory.GetFiles(Session.AttachmentsFolder)
                                     If File.Exists(plik) Then
                                         zalaczniki.Add(plik)
                                     End If
@@ -468,8 +468,8 @@ Public Module Glowny
                             End If
                             tablicazmieniona.Add(a.l.채챓, String.Join(a.l.쯵, sciezki))
 
-                            If adresat.ToString().Length > 0
-                                wynik = 챂.찰(adresat.ToString(), nazwa.ToString(), temat, tresc, zalaczniki)
+                            If adresat.Length > 0
+                                wynik = Mailer.Send(adresat, nazwa.ToString(), temat, tresc, zalaczniki)
                                 wyslane += 1
                                 Dim status As String
                                 ' Only a successful send changes the status, and it does so for
@@ -482,16 +482,16 @@ Public Module Glowny
                                 Else
                                     status = a.l.채찧
                                 End If
-                                챂.찳.Add(Szablon.Wypelnij(a.l.채쯥 & wynik(0).ToLower() & a.l.채쯣 & status & a.l.채찌, wiersz, tablicazmieniona))
+                                Mailer.Report.Add(Szablon.Wypelnij(a.l.채쯥 & wynik(0).ToLower() & a.l.채쯣 & status & a.l.채찌, wiersz, tablicazmieniona))
                                 ' The path column is overwritten with all bundled paths before the
                                 ' record is written, and given back its own value after it.
                                 Dim numer As Object = wiersz(a.l.찅)
                                 wiersz(a.l.찅) = (String.Join(a.l.쯵, sciezki))
 
-                                Helpers.JobHelper.LogJob(wiersz, wynik, (a.l.챝찶), adresat.ToString())
+                                Helpers.JobHelper.LogJob(wiersz, wynik, (a.l.챝찶), adresat)
                                 wiersz(a.l.찅) = numer
                             Else
-                                챂.찳.Add(Szablon.Wypelnij(a.l.채찐, wiersz, tablicazmieniona))
+                                Mailer.Report.Add(Szablon.Wypelnij(a.l.채찐, wiersz, tablicazmieniona))
                                 Log(a.l.채챒 & nazwa.ToString())
                             End If
                             ' The row is marked processed even when it had no recipient, so it is
@@ -564,7 +564,7 @@ Public Module Glowny
             For Each wiersz As DataRow In tabela.Rows
                 If IsDBNull(wiersz(a.l.챝쯥))
                     If Not (CBool(Config.Item(a.l.챙찙)) AndAlso Not (wiersz(a.l.채챝) = True))
-                        ' The attachment check comes before the group test at 485. A row without
+                        ' The attachment check comes before the group test. A row without
                         ' an attachment is therefore logged once for every group, not once
                         ' overall.
                         If Documents.FilePaths.ContainsKey(wiersz(a.l.찈)) = False
@@ -585,7 +585,7 @@ Public Module Glowny
             Next
             If CBool(Config.Item(a.l.채찼))
                 Dim rodzaj As String = Config.Item(a.l.채찬)
-                Dim sciezka_jso As String = (Session.찟 & a.l.챙찐 & Session.찔 & a.l.챙찐 & DateTime.Now.ToString(a.l.채찂) & GtHelper.CleanText(CStr(nazwa & a.l.찞 & rodzaj.ToLower)))
+                Dim sciezka_jso As String = (Session.OutputFolder & a.l.챙찐 & Session.Id & a.l.챙찐 & DateTime.Now.ToString(a.l.채찂) & GtHelper.CleanText(CStr(nazwa & a.l.찞 & rodzaj.ToLower)))
                 Select Case rodzaj
                     Case (a.l.챝챟)
                         If Eksport_XML.xml_t(sciezka_jso, idlaczad) Then zalaczniki.Add(sciezka_jso)
@@ -596,8 +596,8 @@ Public Module Glowny
                 End Select
 
             End If
-            If CBool(Config.Item(a.l.채쯢)) And Directory.Exists(Session.챔) Then
-                For Each plik As String In Directory.GetFiles(Session.챔)
+            If CBool(Config.Item(a.l.채쯢)) And Directory.Exists(Session.AttachmentsFolder) Then
+                For Each plik As String In Directory.GetFiles(Session.AttachmentsFolder)
                     If File.Exists(plik) Then
                         zalaczniki.Add(plik)
                     End If
@@ -613,8 +613,8 @@ Public Module Glowny
 
             ' A group where no row qualified sends nothing and does not count toward the limit.
             If sciezki.Count <> 0 Then
-                If adresat.ToString().Length > 0
-                    wynik = 챂.찰(adresat.ToString(), nazwa.ToString(), temat, tresc, zalaczniki)
+                If adresat.Length > 0
+                    wynik = Mailer.Send(adresat, nazwa.ToString(), temat, tresc, zalaczniki)
                     wyslane += 1
                     Dim status As String = a.l.찾
 
@@ -632,36 +632,36 @@ Public Module Glowny
                     Dim wartosci As Object() = grupa.Value.ItemArray
                     For Each sc As String In sciezki
                         If pozycja = 0
-                            챂.찳.Add(Szablon.Wypelnij(a.l.채찎 & GtHelper.TranslateCode(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채챕 & sciezki.Count & a.l.채찷 & sciezki.Count & a.l.채챍 & wynik(0).ToLower() & a.l.채쯣 & status & a.l.채찌, grupa.Value, tablica))
+                            Mailer.Report.Add(Szablon.Wypelnij(a.l.채찎 & GtHelper.TranslateCode(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채챕 & sciezki.Count & a.l.채찷 & sciezki.Count & a.l.채챍 & wynik(0).ToLower() & a.l.채쯣 & status & a.l.채찌, grupa.Value, tablica))
                         Else
-                            챂.찳.Add(Szablon.Wypelnij(a.l.채찎 & GtHelper.TranslateCode(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채찌, grupa.Value, tablica))
+                            Mailer.Report.Add(Szablon.Wypelnij(a.l.채찎 & GtHelper.TranslateCode(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채찌, grupa.Value, tablica))
                         End If
                         ' The group's representative row is overwritten in place with each
                         ' document's values before it is recorded. After the loop it gets its
                         ' own values back.
                         grupa.Value(a.l.챖) = idzbioru(pozycja)
                         grupa.Value(a.l.찅) = sc
-                        ' Splitting on a single space must give back the two values joined at 489.
+                        ' Splitting on a single space must give back the two values joined above.
                         ' The first value must therefore contain no space, or czesci(1) picks up
                         ' the wrong part.
                         Dim czesci() As String = data(pozycja).Split(" "c)
                         grupa.Value(a.l.챎) = czesci(0)
                         grupa.Value(a.l.찴) = czesci(1)
 
-                        Helpers.JobHelper.LogJob(grupa.Value, wynik, (a.l.챝찶), adresat.ToString())
+                        Helpers.JobHelper.LogJob(grupa.Value, wynik, (a.l.챝찶), adresat)
                         pozycja += 1
                     Next
                     grupa.Value.ItemArray = wartosci
                 Else
 
                     ' Without a recipient, only log entries are written. No record is written
-                    ' through 쯣 and no status changes.
+                    ' through JobHelper and no status changes.
                     Dim pozycja As Integer = 0
                     For Each sc As String In sciezki
                         If pozycja = 0
-                            챂.찳.Add(Szablon.Wypelnij(a.l.채찎 & GtHelper.TranslateCode(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채챕 & sciezki.Count & a.l.채찷 & sciezki.Count & a.l.채찁, grupa.Value, tablica))
+                            Mailer.Report.Add(Szablon.Wypelnij(a.l.채찎 & GtHelper.TranslateCode(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채챕 & sciezki.Count & a.l.채찷 & sciezki.Count & a.l.채찁, grupa.Value, tablica))
                         Else
-                            챂.찳.Add(Szablon.Wypelnij(a.l.채찎 & GtHelper.TranslateCode(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채찌, grupa.Value, tablica))
+                            Mailer.Report.Add(Szablon.Wypelnij(a.l.채찎 & GtHelper.TranslateCode(CStr(idzbioru(pozycja)), a.l.찾) & a.l.채쯨 & sc & a.l.채찲 & data(pozycja) & a.l.채찌, grupa.Value, tablica))
                         End If
                         pozycja += 1
                     Next
@@ -694,7 +694,7 @@ Public Module Glowny
     Public Sub Log(ByVal tekst As String)
         ' The file is opened and closed on each call, so every entry is on disk before the next
         ' step runs.
-        Using writer As StreamWriter = File.AppendText(Session.찠 & a.l.채찓)
+        Using writer As StreamWriter = File.AppendText(Session.ProfileFolder & a.l.채찓)
             writer.WriteLine(a.l.채찈, DateTime.Now.ToLongTimeString(), DateTime.Now.ToLongDateString(), tekst)
         End Using
 
@@ -703,7 +703,7 @@ Public Module Glowny
     ''' Keeps only the newest 10000 lines. For example, 10250 lines lose the first 250.
     ''' </summary>
     Public Sub TrimLog()
-        Dim sciezkaLogu As String = Session.찠 & a.l.채찓
+        Dim sciezkaLogu As String = Session.ProfileFolder & a.l.채찓
         Dim lines As Integer = File.ReadAllLines(sciezkaLogu).Length
         If lines > 10000
             Dim toRemove As Integer = lines - 10000

@@ -1,7 +1,7 @@
 Public Class Eksport_CSV
 
 
-    Public Shared Function CSV_Tabele_towar(WALIDACJEZAPIN As String, kolumnywysyłane As List(Of Integer))
+    Public Shared Function CSV_Tabele_towar(plik As String, identyfikatory As List(Of Integer))
         CSV_Tabele_towar = False
 
 
@@ -9,134 +9,134 @@ Public Class Eksport_CSV
         Dim Sq As String
 
 
-        ' With no columns chosen, the export succeeds without creating or emptying the file.
-        If kolumnywysyłane.Count = 0 Then
+        ' With no documents chosen, the export succeeds without creating or emptying the file.
+        If identyfikatory.Count = 0 Then
 
 
             CSV_Tabele_towar = True
             Exit Function
         End If
         Sq = a.l.찰()
-        Sq = Sq & String.Join(a.l.쯵(), kolumnywysyłane)
+        Sq = Sq & String.Join(a.l.쯵(), identyfikatory)
         Sq = Sq & a.l.챙()
 
         ' The file is opened before the query runs. A failed query or read throws rather than
         ' returning False and can leave the file empty or partial.
-        Using sw As New IO.StreamWriter(WALIDACJEZAPIN)
+        Using sw As New IO.StreamWriter(plik)
 
 
             Using connection As New SqlClient.SqlConnection(connectionString_tw)
                 connection.Open()
-                Dim bazatp As DataTable = Nothing
+                Dim dokumenty As DataTable = Nothing
                 Using adapter As New SqlClient.SqlDataAdapter(Sq, connection)
-                    bazatp = New DataTable
-                    adapter.Fill(bazatp)
+                    dokumenty = New DataTable
+                    adapter.Fill(dokumenty)
                 End Using
 
 
                 'naglowki
-                Dim wysyłanko As New List(Of String)
+                Dim pola As New List(Of String)
 
                 ' The 42 headers must stay in the same order as the 42 values added per row below,
                 ' or the columns shift under the wrong headers.
-                wysyłanko.Add(a.l.챝())
-                wysyłanko.Add(a.l.채())
-                wysyłanko.Add(a.l.찖())
-                wysyłanko.Add(a.l.쯿())
-                wysyłanko.Add(a.l.찶())
-                wysyłanko.Add(a.l.쯾())
-                wysyłanko.Add(a.l.찼())
-                wysyłanko.Add(a.l.찬())
-                wysyłanko.Add(a.l.찦())
-                wysyłanko.Add(a.l.쯢())
-                wysyłanko.Add(a.l.챓())
-                wysyłanko.Add(a.l.챂())
-                wysyłanko.Add(a.l.창())
-                wysyłanko.Add(a.l.찧())
-                wysyłanko.Add(a.l.쯥())
-                wysyłanko.Add(a.l.쯣())
-                wysyłanko.Add(a.l.찌())
-                wysyłanko.Add(a.l.찐())
-                wysyłanko.Add(a.l.챒())
-                wysyłanko.Add(a.l.찫())
-                wysyłanko.Add(a.l.찉())
-                wysyłanko.Add(a.l.찆())
-                wysyłanko.Add(a.l.찱())
-                wysyłanko.Add(a.l.쯶())
-                wysyłanko.Add(a.l.찛())
-                wysyłanko.Add(a.l.쯸())
-                wysyłanko.Add(a.l.차())
-                wysyłanko.Add(a.l.챆())
-                wysyłanko.Add(a.l.찂())
-                wysyłanko.Add(a.l.찪())
-                wysyłanko.Add(a.l.찯())
-                wysyłanko.Add(a.l.챑())
-                wysyłanko.Add(a.l.쯩())
-                wysyłanko.Add(a.l.쯪())
-                wysyłanko.Add(a.l.찎())
-                wysyłanko.Add(a.l.쯨())
-                wysyłanko.Add(a.l.찲())
-                wysyłanko.Add(a.l.챕())
-                wysyłanko.Add(a.l.찷())
-                wysyłanko.Add(a.l.챍())
-                wysyłanko.Add(a.l.찁())
-                wysyłanko.Add(a.l.찓())
-                sw.WriteLine(String.Join(a.l.쯵(), wysyłanko.ToArray))
+                pola.Add(a.l.챝())
+                pola.Add(a.l.채())
+                pola.Add(a.l.찖())
+                pola.Add(a.l.쯿())
+                pola.Add(a.l.찶())
+                pola.Add(a.l.쯾())
+                pola.Add(a.l.찼())
+                pola.Add(a.l.찬())
+                pola.Add(a.l.찦())
+                pola.Add(a.l.쯢())
+                pola.Add(a.l.챓())
+                pola.Add(a.l.챂())
+                pola.Add(a.l.창())
+                pola.Add(a.l.찧())
+                pola.Add(a.l.쯥())
+                pola.Add(a.l.쯣())
+                pola.Add(a.l.찌())
+                pola.Add(a.l.찐())
+                pola.Add(a.l.챒())
+                pola.Add(a.l.찫())
+                pola.Add(a.l.찉())
+                pola.Add(a.l.찆())
+                pola.Add(a.l.찱())
+                pola.Add(a.l.쯶())
+                pola.Add(a.l.찛())
+                pola.Add(a.l.쯸())
+                pola.Add(a.l.차())
+                pola.Add(a.l.챆())
+                pola.Add(a.l.찂())
+                pola.Add(a.l.찪())
+                pola.Add(a.l.찯())
+                pola.Add(a.l.챑())
+                pola.Add(a.l.쯩())
+                pola.Add(a.l.쯪())
+                pola.Add(a.l.찎())
+                pola.Add(a.l.쯨())
+                pola.Add(a.l.찲())
+                pola.Add(a.l.챕())
+                pola.Add(a.l.찷())
+                pola.Add(a.l.챍())
+                pola.Add(a.l.찁())
+                pola.Add(a.l.찓())
+                sw.WriteLine(String.Join(a.l.쯵(), pola.ToArray))
 
 
-                For Each poz As DataRow In bazatp.Rows
-                    wysyłanko = New List(Of String)
+                For Each poz As DataRow In dokumenty.Rows
+                    pola = New List(Of String)
 
-                    wysyłanko.Add(poz.Item(a.l.찈()))
-                    wysyłanko.Add(GtHelper.TranslateCode(poz.Item(a.l.챖()), a.l.찾()))
+                    pola.Add(poz.Item(a.l.찈()))
+                    pola.Add(GtHelper.TranslateCode(poz.Item(a.l.챖()), a.l.찾()))
 
 
-                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.찅()) & a.l.챘())
-                    wysyłanko.Add(poz.Item(a.l.찘()))
-                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.찣()) & a.l.챘())
-                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.쯧()) & a.l.챘())
-                    wysyłanko.Add(poz.Item(a.l.참).ToString.Replace(a.l.챜(), a.l.찾()))
-                    wysyłanko.Add(poz.Item(a.l.챚).ToString.Replace(a.l.챜(), a.l.찾()))
-                    wysyłanko.Add(poz.Item(a.l.찚()))
-                    wysyłanko.Add(poz.Item(a.l.찍()))
-                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.챏()) & a.l.챉() & poz.Item(a.l.찙()) & a.l.찏() & poz.Item(a.l.찤()) & a.l.챉() & poz.Item(a.l.쯲()) & a.l.챘())
-                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.쯭()) & a.l.챘())
-                    wysyłanko.Add(poz.Item(a.l.쯱).ToString.Replace(a.l.챜(), a.l.찾()))
-                    wysyłanko.Add(poz.Item(a.l.찺).ToString.Replace(a.l.챜(), a.l.찾()))
-                    wysyłanko.Add(poz.Item(a.l.찋()))
-                    wysyłanko.Add(poz.Item(a.l.챗()))
-                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.챈()) & a.l.챉() & poz.Item(a.l.쯷()) & a.l.찏() & poz.Item(a.l.쯯()) & a.l.챉() & poz.Item(a.l.찮()) & a.l.챘())
-                    wysyłanko.Add(poz.Item(a.l.쯰).ToString)
+                    pola.Add(a.l.챘() & poz.Item(a.l.찅()) & a.l.챘())
+                    pola.Add(poz.Item(a.l.찘()))
+                    pola.Add(a.l.챘() & poz.Item(a.l.찣()) & a.l.챘())
+                    pola.Add(a.l.챘() & poz.Item(a.l.쯧()) & a.l.챘())
+                    pola.Add(poz.Item(a.l.참).ToString.Replace(a.l.챜(), a.l.찾()))
+                    pola.Add(poz.Item(a.l.챚).ToString.Replace(a.l.챜(), a.l.찾()))
+                    pola.Add(poz.Item(a.l.찚()))
+                    pola.Add(poz.Item(a.l.찍()))
+                    pola.Add(a.l.챘() & poz.Item(a.l.챏()) & a.l.챉() & poz.Item(a.l.찙()) & a.l.찏() & poz.Item(a.l.찤()) & a.l.챉() & poz.Item(a.l.쯲()) & a.l.챘())
+                    pola.Add(a.l.챘() & poz.Item(a.l.쯭()) & a.l.챘())
+                    pola.Add(poz.Item(a.l.쯱).ToString.Replace(a.l.챜(), a.l.찾()))
+                    pola.Add(poz.Item(a.l.찺).ToString.Replace(a.l.챜(), a.l.찾()))
+                    pola.Add(poz.Item(a.l.찋()))
+                    pola.Add(poz.Item(a.l.챗()))
+                    pola.Add(a.l.챘() & poz.Item(a.l.챈()) & a.l.챉() & poz.Item(a.l.쯷()) & a.l.찏() & poz.Item(a.l.쯯()) & a.l.챉() & poz.Item(a.l.찮()) & a.l.챘())
+                    pola.Add(poz.Item(a.l.쯰).ToString)
                     ' IIf evaluates both branches, so the joined text is built even when 쯰 is
                     ' DBNull. ToString keeps the null fields in that text from failing.
-                    wysyłanko.Add(IIf(IsDBNull(poz.Item(a.l.쯰)), a.l.찾(), a.l.챘() & poz.Item(a.l.쯦).ToString & a.l.챉() & poz.Item(a.l.챇).ToString & a.l.찏() & poz.Item(a.l.챃).ToString & a.l.챉() & poz.Item(a.l.챋).ToString & a.l.챘()))
-                    ' Fields are joined with a.l.쯵(), the same separator used at 81. Replacing it
+                    pola.Add(IIf(IsDBNull(poz.Item(a.l.쯰)), a.l.찾(), a.l.챘() & poz.Item(a.l.쯦).ToString & a.l.챉() & poz.Item(a.l.챇).ToString & a.l.찏() & poz.Item(a.l.챃).ToString & a.l.챉() & poz.Item(a.l.챋).ToString & a.l.챘()))
+                    ' Fields are joined with a.l.쯵(), the same separator as the headers. Replacing it
                     ' inside the text keeps one field from splitting into extra columns.
-                    wysyłanko.Add(poz.Item(a.l.찥).ToString.Replace(a.l.쯵(), a.l.찞()))
-                    wysyłanko.Add(poz.Item(a.l.쯤).ToString.Replace(a.l.쯵(), a.l.찞()))
-                    wysyłanko.Add(poz.Item(a.l.챎).ToString.Replace(a.l.쯵(), a.l.찞()))
-                    wysyłanko.Add(poz.Item(a.l.찴()))
-                    wysyłanko.Add(poz.Item(a.l.쯺).ToString.Replace(a.l.쯵(), a.l.찞()))
-                    wysyłanko.Add(poz.Item(a.l.찳).ToString.Replace(a.l.쯵(), a.l.찞()))
-                    wysyłanko.Add(a.l.챘() & IIf(IsDBNull(poz.Item(a.l.챡())), a.l.찾(), poz.Item(a.l.챡())) & a.l.챘())
-                    wysyłanko.Add(poz.Item(a.l.찊).ToString.Replace(a.l.쯵(), a.l.찞()))
-                    wysyłanko.Add(poz.Item(a.l.찻).ToString.Replace(a.l.쯵(), a.l.찞()))
-                    wysyłanko.Add(poz.Item(a.l.찃).ToString.Replace(a.l.쯵(), a.l.찞()))
-                    wysyłanko.Add(poz.Item(a.l.찿).ToString.Replace(a.l.쯵(), a.l.찞()))
-                    wysyłanko.Add(poz.Item(a.l.챛).ToString.Replace(a.l.쯵(), a.l.찞()))
-                    wysyłanko.Add(poz.Item(a.l.찑).ToString.Replace(a.l.쯵(), a.l.찞()))
-                    wysyłanko.Add(poz.Item(a.l.쯫).ToString.Replace(a.l.쯵(), a.l.찞()))
-                    wysyłanko.Add(IIf(IsDBNull(poz.Item(a.l.책())), a.l.찾(), poz.Item(a.l.책())))
-                    wysyłanko.Add(IIf(IsDBNull(poz.Item(a.l.쯹())), a.l.찾(), poz.Item(a.l.쯹())))
-                    wysyłanko.Add(poz.Item(a.l.찒()))
-                    wysyłanko.Add(IIf(IsDBNull(poz.Item(a.l.쯳())), a.l.찾(), poz.Item(a.l.쯳())))
-                    wysyłanko.Add(poz.Item(a.l.챟()))
-                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.찄()) & a.l.챘())
-                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.챐()) & a.l.챘())
-                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.찝()) & a.l.챘())
-                    wysyłanko.Add(a.l.챘() & poz.Item(a.l.찠()) & a.l.챘())
+                    pola.Add(poz.Item(a.l.찥).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    pola.Add(poz.Item(a.l.쯤).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    pola.Add(poz.Item(a.l.챎).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    pola.Add(poz.Item(a.l.찴()))
+                    pola.Add(poz.Item(a.l.쯺).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    pola.Add(poz.Item(a.l.찳).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    pola.Add(a.l.챘() & IIf(IsDBNull(poz.Item(a.l.챡())), a.l.찾(), poz.Item(a.l.챡())) & a.l.챘())
+                    pola.Add(poz.Item(a.l.찊).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    pola.Add(poz.Item(a.l.찻).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    pola.Add(poz.Item(a.l.찃).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    pola.Add(poz.Item(a.l.찿).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    pola.Add(poz.Item(a.l.챛).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    pola.Add(poz.Item(a.l.찑).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    pola.Add(poz.Item(a.l.쯫).ToString.Replace(a.l.쯵(), a.l.찞()))
+                    pola.Add(IIf(IsDBNull(poz.Item(a.l.책())), a.l.찾(), poz.Item(a.l.책())))
+                    pola.Add(IIf(IsDBNull(poz.Item(a.l.쯹())), a.l.찾(), poz.Item(a.l.쯹())))
+                    pola.Add(poz.Item(a.l.찒()))
+                    pola.Add(IIf(IsDBNull(poz.Item(a.l.쯳())), a.l.찾(), poz.Item(a.l.쯳())))
+                    pola.Add(poz.Item(a.l.챟()))
+                    pola.Add(a.l.챘() & poz.Item(a.l.찄()) & a.l.챘())
+                    pola.Add(a.l.챘() & poz.Item(a.l.챐()) & a.l.챘())
+                    pola.Add(a.l.챘() & poz.Item(a.l.찝()) & a.l.챘())
+                    pola.Add(a.l.챘() & poz.Item(a.l.찠()) & a.l.챘())
 
-                    sw.WriteLine(String.Join(a.l.쯵(), wysyłanko.ToArray))
+                    sw.WriteLine(String.Join(a.l.쯵(), pola.ToArray))
 
                 Next
 
@@ -177,27 +177,27 @@ End Module
     Public Class Eksport_XML
     Private Shared Docs As InsERT.SuDokumentyKolekcja
 
-    Public Shared Function xml_t(PLIKDOCELOWY As String, rozrywacz As Object) As Object
+    Public Shared Function xml_t(PLIKDOCELOWY As String, identyfikatory As Object) As Object
         xml_t = False
         Dim xDef = a.l.찾()
 
         ' The a.l.찹() property is read late-bound on a collection; a single id goes on to the type
         ' checks. Zero means nothing was chosen, so the call counts as success and no file is written.
-        If TypeOf rozrywacz Is ICollection AndAlso CallByName(rozrywacz, a.l.찹(), CallType.Get) = 0 Then
+        If TypeOf identyfikatory Is ICollection AndAlso CallByName(identyfikatory, a.l.찹(), CallType.Get) = 0 Then
             xml_t = True
             Exit Function
         End If
 
 
-        If rozrywacz.GetType() Is GetType(String) Then xDef = rozrywacz
-        If rozrywacz.GetType() Is GetType(Integer) Then xDef = rozrywacz.ToString
+        If identyfikatory.GetType() Is GetType(String) Then xDef = identyfikatory
+        If identyfikatory.GetType() Is GetType(Integer) Then xDef = identyfikatory.ToString
         ' The type checks are exact matches, so subclasses, arrays or other list types leave xDef
         ' at its default.
-        If rozrywacz.GetType() Is GetType(List(Of String)) Then xDef = String.Join(a.l.쯵(), CType(rozrywacz, List(Of String)))
-        If rozrywacz.GetType() Is GetType(List(Of Integer)) Then
+        If identyfikatory.GetType() Is GetType(List(Of String)) Then xDef = String.Join(a.l.쯵(), CType(identyfikatory, List(Of String)))
+        If identyfikatory.GetType() Is GetType(List(Of Integer)) Then
             Dim collector As New List(Of String)
 
-            For Each s As Integer In rozrywacz
+            For Each s As Integer In identyfikatory
                 collector.Add(s.ToString)
             Next
             xDef = String.Join(a.l.쯵(), collector)

@@ -135,7 +135,7 @@ Public Class SelectDocument
     End Function
 
     Public Function GenerateFiles(ByVal dokumenty As DataTable) As Object
-        Dim katalog As String = CStr(Session.찟)
+        Dim katalog As String = CStr(Session.OutputFolder)
         Dim nazwa_pliku As String
         Dim podpis_gotowy As Boolean = False
         Dim privateKey As Org.BouncyCastle.Crypto.Parameters.RsaPrivateCrtKeyParameters = Nothing
@@ -188,13 +188,13 @@ Public Class SelectDocument
                 If CBool(Config.Item(a.l.챙챓())) And podpis_gotowy And Config.Item(a.l.챙찌()).Replace(a.l.찏(), a.l.찾()).Split(","c).Contains(CStr(GtHelper.TranslateCode(CStr(row.Item(a.l.챖())), a.l.찾()))) Then
                     Dim path As String = katalog &
                         a.l.챙찐() &
-                        Session.찔 &
+                        Session.Id &
                         a.l.챙찐() &
                         nazwa_pliku
 
                     Using reader As New iTextSharp.text.pdf.PdfReader(path), os As New System.IO.FileStream(katalog &
                         a.l.챙찐() &
-                        Session.찔 &
+                        Session.Id &
                         a.l.챙챒() &
                         nazwa_pliku, System.IO.FileMode.Create)
 
@@ -211,12 +211,12 @@ Public Class SelectDocument
                         stamper.Close()
                     End Using
 
-                    Microsoft.VisualBasic.FileIO.FileSystem.MoveFile(katalog & a.l.챙찐() & Session.찔 & a.l.챙챒() & nazwa_pliku, katalog & a.l.챙찐() & Session.찔 & a.l.챙찐() & nazwa_pliku, True)
+                    Microsoft.VisualBasic.FileIO.FileSystem.MoveFile(katalog & a.l.챙찐() & Session.Id & a.l.챙챒() & nazwa_pliku, katalog & a.l.챙찐() & Session.Id & a.l.챙찐() & nazwa_pliku, True)
                 End If
 
-                FilePaths.Add(CStr(row.Item(a.l.찈())), katalog & a.l.챙찐() & Session.찔 & a.l.챙찐() & nazwa_pliku)
+                FilePaths.Add(CStr(row.Item(a.l.찈())), katalog & a.l.챙찐() & Session.Id & a.l.챙찐() & nazwa_pliku)
                 If IsDBNull(row.Item(a.l.챙찆())) Then
-                    UnsentFilePaths.Add(CStr(row.Item(a.l.찈())), katalog & a.l.챙찐() & Session.찔 & a.l.챙찐() & nazwa_pliku)
+                    UnsentFilePaths.Add(CStr(row.Item(a.l.찈())), katalog & a.l.챙찐() & Session.Id & a.l.챙찐() & nazwa_pliku)
                 End If
                 If IsDBNull(row.Item(a.l.챙찱())) Then
                     UnsentFileNames.Add(CStr(row.Item(a.l.찈())), nazwa_pliku)
@@ -248,9 +248,9 @@ Public Class SelectDocument
             End If
 
             If Not CBool(wzorzec_dokumentu) Then
-                dokument.DrukujDoPliku(katalog & a.l.챙찐() & Session.찔 & a.l.챙찐() & nazwa_pliku, InsERT.TypPlikuEnum.gtaTypPlikuPDF)
+                dokument.DrukujDoPliku(katalog & a.l.챙찐() & Session.Id & a.l.챙찐() & nazwa_pliku, InsERT.TypPlikuEnum.gtaTypPlikuPDF)
             Else
-                dokument.DrukujDoPlikuWgWzorca(CInt(wzorzec_dokumentu), katalog & a.l.챙찐() & Session.찔 & a.l.챙찐() & nazwa_pliku, InsERT.TypPlikuEnum.gtaTypPlikuPDF)
+                dokument.DrukujDoPlikuWgWzorca(CInt(wzorzec_dokumentu), katalog & a.l.챙찐() & Session.Id & a.l.챙찐() & nazwa_pliku, InsERT.TypPlikuEnum.gtaTypPlikuPDF)
             End If
 
             dokument.Zamknij()

@@ -5,19 +5,19 @@ Imports System.IO
 ''' folders of the run. A profile is a folder under the profiles folder with a settings file of
 ''' key=value lines; the desktop app reads and writes the same file.
 ''' </summary>
-Public Class 찐
+Public Class RunSession
     ' The program's data folder: the licence file and the profiles folder.
-    Public Shared Root As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), GetType(찐).Assembly.GetName().Name)
+    Public Shared Root As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), GetType(RunSession).Assembly.GetName().Name)
 
     Public Profile As String
     ' The run's id, which also names the run's output folder.
-    Public 찔 As String
+    Public Id As String
     ' The profile's folder, ending in a separator: the log file and the templates.
-    Public 찠 As String
+    Public ProfileFolder As String
     ' The output folder, which holds one folder a run.
-    Public 찟 As String
+    Public OutputFolder As String
     ' The extra attachments added to every mail.
-    Public 챔 As String
+    Public AttachmentsFolder As String
     ' The licence folder, ending in a separator.
     Public 찢 As String = Root & Path.DirectorySeparatorChar
 
@@ -30,7 +30,7 @@ Public Class 찐
     End Function
 
     ''' <summary>Loads the profile's settings; False, with nothing loaded, for a profile that does not exist.</summary>
-    Public Function 찰(profile As String) As Boolean
+    Public Function Load(profile As String) As Boolean
         Dim plik As String = SettingsFile(profile)
         If profile.Trim().Length = 0 OrElse Not File.Exists(plik) Then Return False
         SetProfileFolders(profile)
@@ -43,9 +43,9 @@ Public Class 찐
     ''' <summary>Gives the session the profile's folders: its own (the log and the templates), the output and the attachments.</summary>
     Public Sub SetProfileFolders(profile As String)
         Me.Profile = profile
-        찠 = Path.GetDirectoryName(SettingsFile(profile)) & Path.DirectorySeparatorChar
-        찟 = 찠 & "output"
-        챔 = 찠 & "attachments"
+        ProfileFolder = Path.GetDirectoryName(SettingsFile(profile)) & Path.DirectorySeparatorChar
+        OutputFolder = ProfileFolder & "output"
+        AttachmentsFolder = ProfileFolder & "attachments"
     End Sub
 
     ''' <summary>The settings of a file of key=value lines; other lines are passed over.</summary>
@@ -57,18 +57,18 @@ Public Class 찐
     End Function
 
     ''' <summary>Opens the run: gives it its id and makes the output folder.</summary>
-    Public Sub 챙()
-        찔 = DateTime.Now.ToString("yyyyMMddHHmmss")
-        Directory.CreateDirectory(찟)
+    Public Sub Open()
+        Id = DateTime.Now.ToString("yyyyMMddHHmmss")
+        Directory.CreateDirectory(OutputFolder)
     End Sub
 
     ''' <summary>Makes the run's own output folder, where the documents are printed.</summary>
-    Public Sub 쯵()
-        Directory.CreateDirectory(찟 & a.l.챙찐 & 찔)
+    Public Sub MakeRunFolder()
+        Directory.CreateDirectory(OutputFolder & a.l.챙찐 & Id)
     End Sub
 
     ''' <summary>Closes the run: its output folder goes once its files have been sent, saved and copied.</summary>
-    Public Sub 찰()
-        If 찟 IsNot Nothing AndAlso Directory.Exists(찟 & a.l.챙찐 & 찔) Then Directory.Delete(찟 & a.l.챙찐 & 찔, True)
+    Public Sub Close()
+        If OutputFolder IsNot Nothing AndAlso Directory.Exists(OutputFolder & a.l.챙찐 & Id) Then Directory.Delete(OutputFolder & a.l.챙찐 & Id, True)
     End Sub
 End Class

@@ -132,8 +132,8 @@ Public Class Szablon
     Public Shared Function WypelnijZPliku(plik As String, wiersz As System.Data.DataRow, Optional slownik As System.Collections.Generic.Dictionary(Of String, String) = Nothing) As Object
         Dim wynik As String = String.Empty
         ' A missing file is reported through Log and an empty string is returned.
-        If System.IO.File.Exists(New Uri(Session.찠 & a.l.쯿찄() & plik).LocalPath) = True Then
-            wynik = Szablon.Wypelnij(My.Computer.FileSystem.OpenTextFileReader(New Uri(Session.찠 & a.l.쯿찄() & plik).LocalPath).ReadToEnd(), wiersz, slownik)
+        If System.IO.File.Exists(New Uri(Session.ProfileFolder & a.l.쯿찄() & plik).LocalPath) = True Then
+            wynik = Szablon.Wypelnij(My.Computer.FileSystem.OpenTextFileReader(New Uri(Session.ProfileFolder & a.l.쯿찄() & plik).LocalPath).ReadToEnd(), wiersz, slownik)
         Else : Log(a.l.쯿챐() & plik)
         End If
         Return wynik

@@ -5,9 +5,9 @@ Imports System.Text.RegularExpressions
 Imports MailKit
 Imports MimeKit
 
-Public Class 챂
-    Public Shared 찳 As New List(Of String)
-    Public Shared Function 찰(toAddress As String,
+Public Class Mailer
+    Public Shared Report As New List(Of String)
+    Public Shared Function Send(toAddress As String,
                               unused As String,
                               subject As String,
                               body As String,
@@ -16,10 +16,10 @@ Public Class 챂
         ' replaces it.
         Dim at = {쯥.챂, 쯥.찾}
         Dim arElse As String
-        Dim travalidat As New 찧
+        Dim validator As New MailValidator
         ' Uses the configured sender address if it is valid, otherwise the name that is also
         ' passed to Authenticate.
-        If travalidat.찰(Config.Item(쯥.챝찫)) Then
+        If validator.IsEmail(Config.Item(쯥.챝찫)) Then
             arElse = Config.Item(쯥.챝찫)
         Else
             arElse = Config.Item(쯥.챝찉)
@@ -37,7 +37,7 @@ Public Class 챂
                     ' so To can end up empty.
                     For Each address As String In Config.Item(쯥.챝쯶).Split({" "c, ";"c,
                                                                     ","c})
-                        If travalidat.찰(address.Trim) Then
+                        If validator.IsEmail(address.Trim) Then
                             message.To.Add(MailboxAddress.Parse(address.Trim))
                         End If
 
@@ -53,7 +53,7 @@ Public Class 챂
                 If Teksty.Contains(toAddress, {쯥.챝찛, 쯥.찏, 쯥.영}) Then
                     For Each address As String In toAddress.Split({" "c, ";"c,
                                                     ","c})
-                        If travalidat.찰(address.Trim) Then
+                        If validator.IsEmail(address.Trim) Then
                             message.To.Add(MailboxAddress.Parse(address.Trim))
                         End If
                     Next
@@ -64,7 +64,7 @@ Public Class 챂
             End If
 
             If Config.Item(쯥.챝쯸).Length > 0 Then
-                If travalidat.찰(Config.Item(쯥.챝쯸)) Then
+                If validator.IsEmail(Config.Item(쯥.챝쯸)) Then
                     message.ReplyTo.Add(MailboxAddress.Parse(Config.Item(쯥.챝쯸)))
                 End If
             End If
@@ -72,7 +72,7 @@ Public Class 챂
                 If Config.Item(쯥.챝차).Length > 0 Then
                     For Each address As String In Config.Item(쯥.챝차).Split({" "c, ";"c,
                                                                     ","c})
-                        If travalidat.찰(address.Trim) Then
+                        If validator.IsEmail(address.Trim) Then
                             message.Cc.Add(MailboxAddress.Parse(address.Trim))
                         End If
 
@@ -102,7 +102,7 @@ Public Class 챂
 
             ' Send
             If Config.Item(쯥.챝찪) Then
-                client = New 창()
+                client = New DsnSmtpClient()
             Else
                 client = New SmtpClient()
             End If
@@ -138,20 +138,20 @@ Public Class 챂
     ''' <summary>
     ''' The shared log is never cleared in this class, so every report includes all earlier entries.
     ''' </summary>
-    Public Shared Sub 찰(text As String)
-        찳.Add(쯥.챝챍 & text & 쯥.챝찁)
+    Public Shared Sub BeginSection(text As String)
+        Report.Add(쯥.챝챍 & text & 쯥.챝찁)
     End Sub
-    Public Shared Sub 찰()
-        찳.Add(쯥.챝찓)
+    Public Shared Sub EndSection()
+        Report.Add(쯥.챝찓)
     End Sub
-    Public Shared Function 쯵() As Object
-        Dim validator = New 찧
+    Public Shared Function SendReport() As Object
+        Dim validator = New MailValidator
         If Config.Item(쯥.챝쯶).Length = 0 Then
             Log(쯥.챝찈)
             Return False
         End If
         Dim fromAddress As String
-        If validator.찰(Config.Item(쯥.챝찫)) Then
+        If validator.IsEmail(Config.Item(쯥.챝찫)) Then
             fromAddress = Config.Item(쯥.챝찫)
         Else
             fromAddress = Config.Item(쯥.챝찉)
@@ -159,8 +159,8 @@ Public Class 챂
         Dim templatecontents As String = String.Empty
         ' This runs outside the Try, so a missing template throws to the caller instead of
         ' returning False.
-        templatecontents = My.Computer.FileSystem.OpenTextFileReader(New Uri(Session.찠 & 쯥.챝챖).LocalPath).ReadToEnd
-        templatecontents = templatecontents.Replace(쯥.챝찾, String.Join(쯥.찾, 찳))
+        templatecontents = My.Computer.FileSystem.OpenTextFileReader(New Uri(Session.ProfileFolder & 쯥.챝챖).LocalPath).ReadToEnd
+        templatecontents = templatecontents.Replace(쯥.챝찾, String.Join(쯥.찾, Report))
         Dim client As SmtpClient
         Try
             Dim message As New MimeMessage
@@ -169,7 +169,7 @@ Public Class 챂
 
             For Each address As String In Config.Item(쯥.챝쯶).Split({" "c, ";"c,
                                                                     ","c})
-                If validator.찰(address.Trim) Then
+                If validator.IsEmail(address.Trim) Then
                     message.To.Add(MailboxAddress.Parse(address.Trim))
                 End If
 
@@ -183,7 +183,7 @@ Public Class 챂
 
             ' Send
             If Config.Item(쯥.챝찪) Then
-                client = New 창()
+                client = New DsnSmtpClient()
             Else
                 client = New SmtpClient()
             End If
@@ -211,7 +211,7 @@ Public Class 챂
     End Function
 End Class
 
-Public Class 창
+Public Class DsnSmtpClient
     Inherits SmtpClient
 
     ''' <summary>
@@ -227,9 +227,9 @@ End Class
 ''' <summary>
 ''' Keeps state in an instance field, so concurrent calls on one instance would share that field.
 ''' </summary>
-Public Class 찧
+Public Class MailValidator
     Dim invalidDomain As Boolean = False
-    Public Function 찰(address As String) As Boolean
+    Public Function IsEmail(address As String) As Boolean
         ' The flag is reset on every call because one instance checks many addresses in turn.
         ' Without the reset, one bad domain would reject every later address.
         invalidDomain = False

@@ -57,7 +57,7 @@ Public Class DialogJobs
         Assert.Equal({"Musisz określić serwer oraz dane do logowania w/w serwera.", "Email testowy został wysłany pomyślnie!"}, UI.Messages)
         ' The address check's pattern is a hidden value that no address passes: the login is the sender and the recipient.
         Assert.Contains("To: login@example.test", received.Result)
-        Assert.Contains(a.SettingKeys.MailUsername & "=login@example.test", File.ReadAllLines(찰.찐.SettingsFile(쮏.쮤쭚.ProfileName)))
+        Assert.Contains(a.SettingKeys.MailUsername & "=login@example.test", File.ReadAllLines(찰.RunSession.SettingsFile(쮏.쮤쭚.ProfileName)))
     End Sub
 
     <Fact>

@@ -4,7 +4,7 @@ Imports 쬶
 
 Public Class MainWindowJobs
     Private Shared Function Profile(name As String) As String
-        Return 찰.찐.SettingsFile(name)
+        Return 찰.RunSession.SettingsFile(name)
     End Function
 
     <Fact>
@@ -101,7 +101,7 @@ Public Class MainWindowJobs
                             dialog.txtFTPPort.Text = "2121"
                             dialog.btnSaveSchedule.PerformClick()
                         End Sub))
-        Dim file As String = 찰.찐.SettingsFile(쮏.쮤쭚.ProfileName)
+        Dim file As String = 찰.RunSession.SettingsFile(쮏.쮤쭚.ProfileName)
         Assert.Contains(a.u.쮥쭲 & "=other.example.test", IO.File.ReadAllLines(file))
         Assert.Contains(a.u.쮥쮴 & "=2121", IO.File.ReadAllLines(file))
         UI.Run(Sub(form) form.UstawieniaFTPToolStripMenuItem.PerformClick(),

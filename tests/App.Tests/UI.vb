@@ -21,7 +21,7 @@ Public Module UI
 
     Sub New()
         Directory.CreateDirectory(DataFolder)
-        찰.찐.Root = DataFolder
+        찰.RunSession.Root = DataFolder
         Dim t As New Thread(AddressOf Pump) With {.IsBackground = True}
         t.SetApartmentState(ApartmentState.STA)
         t.Start()

@@ -99,7 +99,7 @@ Public Class MailStage
             {a.l.채찫, If(limit Is Nothing, "False", "True")}, {a.l.채찉, If(limit, "0")}, {a.l.채찱, "False"},
             {Literals.Text.SettingKey1, ""}, {Literals.Text.SettingKey2, ""}, {Literals.Text.SettingKey3, ""}, {Literals.Text.SettingFlag, "False"}})
         Glowny.Config.Clear()
-        Assert.True(Glowny.Session.찰(name))
+        Assert.True(Glowny.Session.Load(name))
         Glowny.Variables = New Dictionary(Of String, String)
         Glowny.EmailOverride = ""
         Glowny.DemoMode = False
@@ -115,7 +115,7 @@ Public Class MailStage
         table.Rows.Add(2, 20, "Beta", "beta@example.test", DBNull.Value, "FV 2", "2026-12-02 x", "200", 2)
         table.Rows.Add(3, 10, "Alfa", "other@example.test", DBNull.Value, "FV 3", "2026-12-03 x", "300", 2)
         For Each row As DataRow In table.Rows
-            Dim file As String = Path.Combine(Glowny.Session.찠, "doc" & row(a.l.찈) & ".pdf")
+            Dim file As String = Path.Combine(Glowny.Session.ProfileFolder, "doc" & row(a.l.찈) & ".pdf")
             IO.File.WriteAllText(file, "document " & row(a.l.찈))
             Glowny.Documents.FilePaths.Add(CStr(row(a.l.찈)), file)
         Next
@@ -167,8 +167,8 @@ Public Class SenderRules
     <Fact>
     Public Sub TrimLogKeepsTheNewestTenThousandLines()
         Dim name As String = NewProfile(New Dictionary(Of String, String))
-        Assert.True(Glowny.Session.찰(name))
-        Dim log As String = Glowny.Session.찠 & a.l.채찓
+        Assert.True(Glowny.Session.Load(name))
+        Dim log As String = Glowny.Session.ProfileFolder & a.l.채찓
         File.WriteAllLines(log, Enumerable.Range(1, 10250).Select(Function(i) i.ToString()))
         Glowny.TrimLog()
         Dim lines As String() = File.ReadAllLines(log)
@@ -181,7 +181,7 @@ Public Class SenderRules
     <Fact>
     Public Sub AFailedPrintLeavesTheDocumentOutOfTheFilesToSend()
         Glowny.Config.Clear()
-        Assert.True(Glowny.Session.찰(NewProfile(New Dictionary(Of String, String) From {{a.l.챙쯣, "doc.pdf"}, {a.l.챙챓, "False"}, {a.l.챙찌, ""}})))
+        Assert.True(Glowny.Session.Load(NewProfile(New Dictionary(Of String, String) From {{a.l.챙쯣, "doc.pdf"}, {a.l.챙챓, "False"}, {a.l.챙찌, ""}})))
         Glowny.Documents = New SelectDocument()
         Dim table As New DataTable()
         For Each column As String In {a.l.찅, a.l.채찔, a.l.채쯵, a.l.쯵챇, a.l.채찹, a.l.찝, a.l.채찡, a.l.찈, a.l.찄, a.l.챖, a.l.쯵찤, a.l.쯵쯱}
@@ -199,9 +199,9 @@ Public Class SenderRules
 
     <Fact>
     Public Sub TheXmlExportTakesASingleIdAndEndsAtTheErp()
-        Assert.True(Glowny.Session.찰(NewProfile(New Dictionary(Of String, String))))
-        Assert.False(Eksport_XML.xml_t(Path.Combine(Glowny.Session.찠, "list.xml"), 5))
-        Assert.Equal(1, File.ReadAllLines(Glowny.Session.찠 & a.l.채찓).Length)
+        Assert.True(Glowny.Session.Load(NewProfile(New Dictionary(Of String, String))))
+        Assert.False(Eksport_XML.xml_t(Path.Combine(Glowny.Session.ProfileFolder, "list.xml"), 5))
+        Assert.Equal(1, File.ReadAllLines(Glowny.Session.ProfileFolder & a.l.채찓).Length)
     End Sub
 
     <Fact>

@@ -14,13 +14,13 @@ Module Sandbox
     Private Function MakeRoot() As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), "sender-tests-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
-        찐.Root = folder
+        RunSession.Root = folder
         Return folder
     End Function
 
     Public Function NewProfile(settings As Dictionary(Of String, String)) As String
         Dim name As String = "p" & Guid.NewGuid().ToString("N").Substring(0, 8)
-        Dim file As String = 찐.SettingsFile(name)
+        Dim file As String = RunSession.SettingsFile(name)
         Directory.CreateDirectory(Path.GetDirectoryName(file))
         IO.File.WriteAllLines(file, settings.Select(Function(p) p.Key & "=" & p.Value))
         Return name
@@ -53,7 +53,7 @@ Public Class SenderJobs
     Public Sub NoArgumentShowsVersionUsageAndDemoNotice()
         For Each args As String() In {New String() {}, New String() {"one"}}
             Dim output As String = RunMain(args)
-            Assert.Contains(GetType(찐).Assembly.GetName().Version.ToString(), output)
+            Assert.Contains(GetType(RunSession).Assembly.GetName().Version.ToString(), output)
             Assert.Contains(a.l.챝챉, output)
             Assert.Contains(a.l.챝찤, output)
         Next
@@ -75,10 +75,10 @@ Public Class SenderJobs
         RunMain(a.l.챝쯭, name)
         Assert.True(Glowny.DemoMode)
         Assert.Equal("a=b", Glowny.Config.Item("extra"))
-        Dim log As String = Path.Combine(찐.ProfilesFolder(), name, a.l.채찓)
+        Dim log As String = Path.Combine(RunSession.ProfilesFolder(), name, a.l.채찓)
         ' The session line, then the error that the missing database ends the run with.
         Assert.Equal(2, File.ReadAllLines(log).Length)
-        Assert.True(Directory.Exists(Path.Combine(찐.ProfilesFolder(), name, "output")))
+        Assert.True(Directory.Exists(Path.Combine(RunSession.ProfilesFolder(), name, "output")))
     End Sub
 
     <Fact>
@@ -86,6 +86,6 @@ Public Class SenderJobs
         Glowny.Config.Clear()
         Assert.Equal("", RunMain(a.l.챝쯭, "nosuch"))
         Assert.Empty(Glowny.Config)
-        Assert.False(Directory.Exists(Path.Combine(찐.ProfilesFolder(), "nosuch")))
+        Assert.False(Directory.Exists(Path.Combine(RunSession.ProfilesFolder(), "nosuch")))
     End Sub
 End Class

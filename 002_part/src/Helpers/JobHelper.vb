@@ -20,11 +20,8 @@ Public Class JobHelper
         Try
             Dim connectionString As String = DBConnect.GetConnectString()
 
-            Dim table As DataTable = New DataTable()
-
             connection = New SqlConnection(connectionString)
             connection.Open()
-            connection.CreateCommand()
 
             Dim command As SqlCommand = connection.CreateCommand()
             command.CommandText = Literals.Text.CommandPrepare()
@@ -34,7 +31,7 @@ Public Class JobHelper
             command.CommandText = Literals.Text.CommandInsert()
 
             Dim parameters As SqlParameterCollection = command.Parameters
-            parameters.Add(New SqlParameter(Literals.Text.Param1(), Glowny.Session.찔))
+            parameters.Add(New SqlParameter(Literals.Text.Param1(), Glowny.Session.Id))
             parameters.Add(New SqlParameter(Literals.Text.Param2(), System.DateTime.Now.ToString(Literals.Text.DateFormat())))
             parameters.Add(New SqlParameter(Literals.Text.Param3(), GtHelper.TranslateCode(CStr(row(Literals.Text.Column1())), Literals.Text.DefaultText())))
             parameters.Add(New SqlParameter(Literals.Text.Param4(), text))
@@ -67,8 +64,6 @@ Public Class JobHelper
         Dim connection As SqlConnection
         Try
             Dim connectionString As String = DBConnect.GetConnectString()
-
-            Dim table As DataTable = New DataTable()
 
             connection = New SqlConnection(connectionString)
 

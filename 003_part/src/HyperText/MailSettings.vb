@@ -10,7 +10,7 @@ Public Class MailSettings
     ''' recipients.
     ''' </summary>
     Private Sub btnMailTest_Click(sender As Object, e As EventArgs) Handles btnMailTest.Click
-        Dim validator As New 찰.찧
+        Dim validator As New 찰.MailValidator
         Dim recipients As New List(Of String)
 
         ' A login is required because Authenticate is always called before sending.
@@ -23,9 +23,9 @@ Public Class MailSettings
         ' or commas.
         If 쬶.쮏.쮤쭈(SettingKeys.ReportEmail).Length > 0 Then
             For Each address In 쬶.쮏.쮤쭈(SettingKeys.ReportEmail).Split({" "c, ";"c, ","c})
-                If validator.찰(address.Trim) Then recipients.Add(address.Trim)
+                If validator.IsEmail(address.Trim) Then recipients.Add(address.Trim)
             Next
-        ElseIf recipients.Count = 0 AndAlso validator.찰(txtMailAddress.Text) Then
+        ElseIf recipients.Count = 0 AndAlso validator.IsEmail(txtMailAddress.Text) Then
             recipients.Add(txtMailAddress.Text)
         Else
             recipients.Add(txtMailUsername.Text)
@@ -39,19 +39,19 @@ Public Class MailSettings
             Dim app As New MimeMessage
             ' If the address field does not validate, the username is used as the sender. The
             ' read-receipt header below uses the same fallback.
-            app.From.Add(New MailboxAddress(txtMailFrom.Text, If(validator.찰(txtMailAddress.Text), txtMailAddress.Text, txtMailUsername.Text)))
+            app.From.Add(New MailboxAddress(txtMailFrom.Text, If(validator.IsEmail(txtMailAddress.Text), txtMailAddress.Text, txtMailUsername.Text)))
             For Each s In recipients
                 app.To.Add(MailboxAddress.Parse(s.Trim))
             Next
-            If txtMailRespondTo.Text.Length > 0 AndAlso validator.찰(txtMailRespondTo.Text) Then app.ReplyTo.Add(MailboxAddress.Parse(txtMailRespondTo.Text))
+            If txtMailRespondTo.Text.Length > 0 AndAlso validator.IsEmail(txtMailRespondTo.Text) Then app.ReplyTo.Add(MailboxAddress.Parse(txtMailRespondTo.Text))
             If txtMailCC.Text.Length > 0 Then
                 ' Only entries the validator accepts are added; the rest are dropped without
                 ' notice.
                 For Each s In txtMailCC.Text.Split({" "c, ";"c, ","c})
-                    If validator.찰(s.Trim) Then app.Cc.Add(MailboxAddress.Parse(s.Trim))
+                    If validator.IsEmail(s.Trim) Then app.Cc.Add(MailboxAddress.Parse(s.Trim))
                 Next
             End If
-            If chkRequireMDN.Checked Then app.Headers(MimeKit.HeaderId.DispositionNotificationTo) = MailboxAddress.Parse(If(validator.찰(txtMailAddress.Text), txtMailAddress.Text, txtMailUsername.Text)).ToString
+            If chkRequireMDN.Checked Then app.Headers(MimeKit.HeaderId.DispositionNotificationTo) = MailboxAddress.Parse(If(validator.IsEmail(txtMailAddress.Text), txtMailAddress.Text, txtMailUsername.Text)).ToString
             app.Subject = "Gonieci - Test ustawień serwera"
             Dim builder As New BodyBuilder With {.HtmlBody = "<h2 style=""color: #e44c65; font-size: 2em;"">Test działania pocztowych ustawień serwera dla serwera Gonieci GT.</h2>" + txtMailFrom.Text + "<p style=""font-size:2em;"">Gonieci</p>"}
             app.Body = builder.ToMessageBody
@@ -63,7 +63,7 @@ Public Class MailSettings
             End If
 
             If chkRequireDSN.Checked Then
-                client = New 찰.창
+                client = New 찰.DsnSmtpClient
             Else
                 client = New SmtpClient
             End If

@@ -36,7 +36,7 @@ Public Class ProfileFolders
     '📃 The sender's run log of the current profile, shown in the log tab
     Public ReadOnly Property 쬹쭑 As String
         Get
-            Return System.IO.Path.GetDirectoryName(찰.찐.SettingsFile(ProfileName)) & System.IO.Path.DirectorySeparatorChar & 찰.a.l.채찓
+            Return System.IO.Path.GetDirectoryName(찰.RunSession.SettingsFile(ProfileName)) & System.IO.Path.DirectorySeparatorChar & 찰.a.l.채찓
         End Get
     End Property
 

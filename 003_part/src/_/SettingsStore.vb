@@ -10,7 +10,7 @@ Public Class 쮓
 
     ''' <summary>Writes every setting of 쮏.쮤쭈 to the current profile's settings file.</summary>
     Public Function 쬶(ByVal reload As Boolean) As Object
-        Dim file As String = 찰.찐.SettingsFile(쮏.쮤쭚.ProfileName)
+        Dim file As String = 찰.RunSession.SettingsFile(쮏.쮤쭚.ProfileName)
         Directory.CreateDirectory(Path.GetDirectoryName(file))
         IO.File.WriteAllLines(file, 쮏.쮤쭈.Select(Function(p) p.Key & "=" & p.Value))
         If reload Then 쭡()
@@ -25,20 +25,20 @@ Public Class 쮓
     Public Function 쭡() As Object
         쮏.쮤쭈.Clear()
         Read(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "defaults.ini"))
-        Dim file As String = 찰.찐.SettingsFile(쮏.쮤쭚.ProfileName)
+        Dim file As String = 찰.RunSession.SettingsFile(쮏.쮤쭚.ProfileName)
         Dim loaded As Boolean = IO.File.Exists(file)
         If loaded Then Read(file)
         For Each setting As KeyValuePair(Of String, String) In 쮏.쮤쭈
             찰.Glowny.Config.Item(setting.Key) = setting.Value
         Next
         찰.Glowny.Session.SetProfileFolders(쮏.쮤쭚.ProfileName)
-        Directory.CreateDirectory(찰.Glowny.Session.찠)
+        Directory.CreateDirectory(찰.Glowny.Session.ProfileFolder)
         Return loaded
     End Function
 
     Private Sub Read(ByVal file As String)
         If Not IO.File.Exists(file) Then Return
-        For Each setting As KeyValuePair(Of String, String) In 찰.찐.ReadSettings(file)
+        For Each setting As KeyValuePair(Of String, String) In 찰.RunSession.ReadSettings(file)
             쮏.쮤쭈(setting.Key) = setting.Value
         Next
     End Sub
@@ -53,7 +53,7 @@ End Class
 ''' <summary>Writes one setting of a profile to its settings file.</summary>
 Public Class 쮙
     Public Shared Function 쬶(ByVal profile As String, ByVal key As String, ByVal value As Object, ByVal section As String) As Object
-        Dim file As String = 찰.찐.SettingsFile(profile)
+        Dim file As String = 찰.RunSession.SettingsFile(profile)
         Directory.CreateDirectory(Path.GetDirectoryName(file))
         Dim lines As List(Of String) = If(IO.File.Exists(file), IO.File.ReadAllLines(file).ToList(), New List(Of String))
         lines.RemoveAll(Function(l) l.StartsWith(key & "="))

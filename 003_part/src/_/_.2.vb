@@ -39,7 +39,7 @@ Module 쮏
     Public 쮤쭢 As 쮓 = New 쮓
     Public 쮤쭯 As DB = New DB
     Public 쮤쭮 As 쮳 = New 쮳
-    Public 쮤쮪 As 찰.찧 = New 찰.찧
+    Public 쮤쮪 As 찰.MailValidator = New 찰.MailValidator
     Public 쮤쭜 As 찰.쯾 = New 찰.쯾
 
     'Lists

@@ -192,10 +192,10 @@ Partial Public Class o
             If value.Contains(a.u.쮤쮕()) OrElse value.Contains(a.u.쮣쭚()) OrElse value.Contains(a.u.쮣쭐()) Then
                 Dim parts As String() = value.Split(New Char() {" "c, ";"c, ","c}, StringSplitOptions.RemoveEmptyEntries)
                 For i As Integer = 0 To parts.Length - 1
-                    If Global.쬶.쮏.쮤쮪.찰(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                    If Global.쬶.쮏.쮤쮪.IsEmail(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
                 Next
             Else
-                If Global.쬶.쮏.쮤쮪.찰(value.Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                If Global.쬶.쮏.쮤쮪.IsEmail(value.Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
             End If
             '
             If CBool(Global.쬶.쮏.쮤쭯.UpdateSelectedData(CInt(rowId), value)) Then
@@ -222,10 +222,10 @@ Partial Public Class o
             If value.Contains(a.u.쮤쮕()) OrElse value.Contains(a.u.쮣쭚()) OrElse value.Contains(a.u.쮣쭐()) Then
                 Dim parts As String() = value.Split(New Char() {" "c, ";"c, ","c}, StringSplitOptions.RemoveEmptyEntries)
                 For i As Integer = 0 To parts.Length - 1
-                    If Global.쬶.쮏.쮤쮪.찰(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                    If Global.쬶.쮏.쮤쮪.IsEmail(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
                 Next
             Else
-                If Global.쬶.쮏.쮤쮪.찰(value.Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                If Global.쬶.쮏.쮤쮪.IsEmail(value.Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
             End If
         End If
     End Sub
