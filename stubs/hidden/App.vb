@@ -1253,7 +1253,7 @@ Namespace My.Resources
     End Module
 End Namespace
 
-Namespace 쬶
+Namespace VeltaZa
     ' The hidden image of the main window's logo.
     Public NotInheritable Class 쭇
         Public Shared Function 쮣() As System.Drawing.Image

@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
 Imports Xunit
-Imports 쬶
+Imports VeltaZa
 
 ''' <summary>The dialogs of the main window's menus and actions: mail settings, licence, issue report, print-template rules, recipient prompt.</summary>
 Public Class DialogJobs
@@ -40,7 +40,7 @@ Public Class DialogJobs
         listener.Start()
         Dim received = OneMail(listener)
         UI.Run(Sub(form)
-                   쮏.쮤쭈(a.SettingKeys.MailServer) = "127.0.0.1"
+                   AppCore.Settings(a.SettingKeys.MailServer) = "127.0.0.1"
                    form.UstawieniaEmailToolStripMenuItem.PerformClick()
                End Sub, UI.Dialog(Sub(f)
                                       Dim dialog As HyperText.MailSettings = CType(f, HyperText.MailSettings)
@@ -57,7 +57,7 @@ Public Class DialogJobs
         Assert.Equal({"Musisz określić serwer oraz dane do logowania w/w serwera.", "Email testowy został wysłany pomyślnie!"}, UI.Messages)
         ' The address check's pattern is a hidden value that no address passes: the login is the sender and the recipient.
         Assert.Contains("To: login@example.test", received.Result)
-        Assert.Contains(a.SettingKeys.MailUsername & "=login@example.test", File.ReadAllLines(찰.RunSession.SettingsFile(쮏.쮤쭚.ProfileName)))
+        Assert.Contains(a.SettingKeys.MailUsername & "=login@example.test", File.ReadAllLines(찰.RunSession.SettingsFile(AppCore.Profiles.ProfileName)))
     End Sub
 
     <Fact>
@@ -65,14 +65,14 @@ Public Class DialogJobs
         Dim log As String = Nothing, before As Integer
         UI.Run(Sub(form)
                    ' The run log is the profile's that the window has loaded.
-                   log = 쮏.쮤쭚.쬹쭑
+                   log = AppCore.Profiles.RunLogPath
                    before = UI.LogEntries(log)
                    form.LicencjaToolStripMenuItem.PerformClick()
                End Sub,
                UI.Dialog(Sub(f)
                              Dim dialog As VeltaZa_Config.Form_Licencja = CType(f, VeltaZa_Config.Form_Licencja)
                              Assert.Equal(찰.a.l.찀, dialog.txtLicenseStatus.Text)
-                             Assert.Equal("Wersja GT: " & CStr(쮏.쬶()), dialog.lblVersion.Text)
+                             Assert.Equal("Wersja GT: " & CStr(AppCore.GetVersion()), dialog.lblVersion.Text)
                              Assert.False(dialog.btnDeactivate.Enabled)
                              dialog.txtLicenseKey.Text = ""
                              dialog.btnActivate.PerformClick()
@@ -86,7 +86,7 @@ Public Class DialogJobs
                       "Nie można dezaktywować licencji na tym komputerze. Jeżeli chcesz przenieść licencję na inny komputer, skontaktuj się z nami."}, UI.Messages)
         ' The sender's licence class logs each failed request, activation and deactivation, into the profile's run log.
         Assert.Equal(before + 2, UI.LogEntries(log))
-        Assert.False(CBool(쮏.쮤쭜.쯿()))
+        Assert.False(CBool(AppCore.쮤쭜.쯿()))
     End Sub
 
     <Fact>

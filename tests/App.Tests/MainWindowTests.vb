@@ -1,6 +1,6 @@
 Imports System.IO
 Imports Xunit
-Imports 쬶
+Imports VeltaZa
 
 Public Class MainWindowJobs
     Private Shared Function Profile(name As String) As String
@@ -35,45 +35,45 @@ Public Class MainWindowJobs
                    Call New ProfileManagerForm().ShowDialog()
                    Assert.Equal({a.u.쭇쮧, Global.My.Resources.Resources.gxd}, UI.Messages)
 
-                   쮏.쮤쭚.AddProfile("second")
+                   AppCore.Profiles.AddProfile("second")
                    Dim item As New ToolStripMenuItem("second")
                    form.ProfileToolStripMenuItem.DropDownItems.Add(item)
                    AddHandler item.Click, CType([Delegate].CreateDelegate(GetType(EventHandler), form, "UserMapMenuItem_Click"), EventHandler)
-                   Dim gameFolderFile As String = 쮏.쮤쭚.ProfileFolder & AppGlobals.Paths.GameFolderFile
+                   Dim gameFolderFile As String = AppCore.Profiles.ProfileFolder & AppGlobals.Paths.GameFolderFile
                    File.WriteAllText(gameFolderFile, "folder")
-                   쮏.쮤쭚.SetProfile(쮏.쮤쭚.ProfileName)
-                   Assert.Equal("folder", 쮏.쮤쭚.GameFolder)
+                   AppCore.Profiles.SetProfile(AppCore.Profiles.ProfileName)
+                   Assert.Equal("folder", AppCore.Profiles.GameFolder)
                    item.PerformClick()
                    File.Delete(gameFolderFile)
-                   Assert.Equal("second", 쮏.쮤쭚.ProfileName)
+                   Assert.Equal("second", AppCore.Profiles.ProfileName)
                    ' A profile without the folder file has no folder of its own.
-                   Assert.Null(쮏.쮤쭚.GameFolder)
+                   Assert.Null(AppCore.Profiles.GameFolder)
                    Assert.Equal("second", form.lblProfile.Text)
                    ' A profile with no settings file yet: the sender's classes log into its run log.
-                   Assert.False(File.Exists(쮏.쮤쭚.쬹쭑))
+                   Assert.False(File.Exists(AppCore.Profiles.RunLogPath))
                    찰.Glowny.Log("second's run")
-                   Assert.Equal({찰.a.l.채찈}, File.ReadAllLines(쮏.쮤쭚.쬹쭑))
+                   Assert.Equal({찰.a.l.채찈}, File.ReadAllLines(AppCore.Profiles.RunLogPath))
                    Assert.True(item.Checked)
-                   Dim folder As String = 쮏.쮤쭚.ProfileFolder
+                   Dim folder As String = AppCore.Profiles.ProfileFolder
                    Assert.True(Directory.Exists(folder))
                End Sub)
         UI.Run(Sub(form)
-                   form.쬹쭫.PerformClick()
-                   Assert.Equal("second", 쮏.쮤쭚.ProfileName)
+                   form.UsunToolStripMenuItem.PerformClick()
+                   Assert.Equal("second", AppCore.Profiles.ProfileName)
                End Sub, DialogResult.No)
         UI.Run(Sub(form)
-                   Dim folder As String = 쮏.쮤쭚.ProfileFolder
-                   form.쬹쭫.PerformClick()
+                   Dim folder As String = AppCore.Profiles.ProfileFolder
+                   form.UsunToolStripMenuItem.PerformClick()
                    Assert.False(Directory.Exists(folder))
-                   Assert.Equal(AppGlobals.Paths.DefaultProfileName, 쮏.쮤쭚.ProfileName)
+                   Assert.Equal(AppGlobals.Paths.DefaultProfileName, AppCore.Profiles.ProfileName)
                End Sub, DialogResult.Yes)
     End Sub
 
     <Fact>
     Public Sub LogLoadsIntoTheBoxAndClearsAfterTheQuestion()
         UI.Run(Sub(form)
-                   Directory.CreateDirectory(Path.GetDirectoryName(쮏.쮤쭚.쬹쭑))
-                   File.WriteAllLines(쮏.쮤쭚.쬹쭑, {"first run", "second run"})
+                   Directory.CreateDirectory(Path.GetDirectoryName(AppCore.Profiles.RunLogPath))
+                   File.WriteAllLines(AppCore.Profiles.RunLogPath, {"first run", "second run"})
                    UI.Press(form.btnGetLog)
                    Assert.Contains("second run", form.txtLogFile.Text)
                End Sub)
@@ -85,37 +85,37 @@ Public Class MainWindowJobs
                    UI.Press(form.btn_FlushLog)
                    ' Cleared to the hidden empty text.
                    Assert.Equal(a.u.쮯, form.txtLogFile.Text)
-                   Assert.Equal(a.u.쮯, File.ReadAllText(쮏.쮤쭚.쬹쭑))
+                   Assert.Equal(a.u.쮯, File.ReadAllText(AppCore.Profiles.RunLogPath))
                End Sub, DialogResult.Yes)
     End Sub
 
     <Fact>
     Public Sub FtpSettingsShowAndSaveToTheProfileWhileEscapeAndCancelDoNot()
         UI.Run(Sub(form)
-                   쮏.쮤쭈(a.u.쮥쭲) = "ftp.example.test"
+                   AppCore.Settings(a.u.쮥쭲) = "ftp.example.test"
                    form.UstawieniaFTPToolStripMenuItem.PerformClick()
                End Sub, UI.Dialog(Sub(f)
-                            Dim dialog As 쭊 = CType(f, 쭊)
+                            Dim dialog As FtpSettingsForm = CType(f, FtpSettingsForm)
                             Assert.Equal("ftp.example.test", dialog.txtFTPServer.Text)
                             dialog.txtFTPServer.Text = "other.example.test"
                             dialog.txtFTPPort.Text = "2121"
-                            dialog.btnSaveSchedule.PerformClick()
+                            dialog.btnSave.PerformClick()
                         End Sub))
-        Dim file As String = 찰.RunSession.SettingsFile(쮏.쮤쭚.ProfileName)
+        Dim file As String = 찰.RunSession.SettingsFile(AppCore.Profiles.ProfileName)
         Assert.Contains(a.u.쮥쭲 & "=other.example.test", IO.File.ReadAllLines(file))
         Assert.Contains(a.u.쮥쮴 & "=2121", IO.File.ReadAllLines(file))
         UI.Run(Sub(form) form.UstawieniaFTPToolStripMenuItem.PerformClick(),
                UI.Dialog(Sub(f)
-                   CType(f, 쭊).txtFTPServer.Text = "cancelled.example.test"
-                   CType(f, 쭊).btnCancel.PerformClick()
+                   CType(f, FtpSettingsForm).txtFTPServer.Text = "cancelled.example.test"
+                   CType(f, FtpSettingsForm).btnCancel.PerformClick()
                End Sub))
         UI.Run(Sub(form) form.UstawieniaFTPToolStripMenuItem.PerformClick(),
                UI.Dialog(Sub(f)
-                   CType(f, 쭊).txtFTPServer.Text = "escaped.example.test"
+                   CType(f, FtpSettingsForm).txtFTPServer.Text = "escaped.example.test"
                    f.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {New KeyEventArgs(Keys.Escape)})
                End Sub))
         Assert.Contains(a.u.쮥쭲 & "=other.example.test", IO.File.ReadAllLines(file))
-        Assert.Equal("other.example.test", 쮏.쮤쭈(a.u.쮥쭲))
+        Assert.Equal("other.example.test", AppCore.Settings(a.u.쮥쭲))
     End Sub
 
     <Fact>
@@ -125,15 +125,15 @@ Public Class MainWindowJobs
                UI.Dialog(Sub(f)
                    shown = f
                    Dim dialog As FastSearchSettingsForm = CType(f, FastSearchSettingsForm)
-                   Dim grid As DataGridView = Global.My.MyProject.Forms.o.dgDokumenty
+                   Dim grid As DataGridView = Global.My.MyProject.Forms.FormMain.dgDokumenty
                    ' The ticks start as the grid shows its columns.
-                   Assert.All(쮏.쮠쬶, Sub(c) Assert.Equal(grid.Columns(c.Id).Visible, dialog.cmbColumns.CheckBoxItems(쮏.쮠쬶.IndexOf(c)).Checked))
+                   Assert.All(AppCore.DocumentGridColumns, Sub(c) Assert.Equal(grid.Columns(c.Id).Visible, dialog.cmbColumns.CheckBoxItems(AppCore.DocumentGridColumns.IndexOf(c)).Checked))
                    Dim box As CheckBox = dialog.cmbColumns.CheckBoxItems(0)
                    box.Checked = False
-                   Assert.False(grid.Columns(쮏.쮠쬶(0).Id).Visible)
-                   Assert.True(grid.Columns(쮏.쮠쬶(1).Id).Visible)
+                   Assert.False(grid.Columns(AppCore.DocumentGridColumns(0).Id).Visible)
+                   Assert.True(grid.Columns(AppCore.DocumentGridColumns(1).Id).Visible)
                    box.Checked = True
-                   Assert.True(grid.Columns(쮏.쮠쬶(0).Id).Visible)
+                   Assert.True(grid.Columns(AppCore.DocumentGridColumns(0).Id).Visible)
                    dialog.cbColumnsAutoSize.Checked = True
                    Assert.Equal(DataGridViewAutoSizeColumnsMode.Fill, grid.AutoSizeColumnsMode)
                    dialog.cbColumnsAutoSize.Checked = False
@@ -160,7 +160,7 @@ Public Class MainWindowJobs
     Public Sub AboutShowsTheVersion()
         UI.Run(Sub(form) form.AboutToolStripMenuItem.PerformClick(),
                UI.Dialog(Sub(f)
-                   Assert.Equal(GetType(o).Assembly.GetName().Version.ToString(), CType(f, Okno_O_Programie).lblVersion.Text)
+                   Assert.Equal(GetType(FormMain).Assembly.GetName().Version.ToString(), CType(f, Okno_O_Programie).lblVersion.Text)
                    f.Close()
                End Sub))
     End Sub

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 Imports Xunit
-Imports 쬶
+Imports VeltaZa
 Imports a
 Imports AppGlobals
 Imports System.Drawing
@@ -21,7 +21,7 @@ Public Class SliceJobs
         GetType(DataGridView).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {args.GetType()}, Nothing).Invoke(grid, {args})
     End Sub
 
-    Private Shared Sub TwoDocuments(form As o)
+    Private Shared Sub TwoDocuments(form As FormMain)
         form.dgDokumenty.Rows.Clear()
         form.dgDokumenty.Rows.Add(False, "7", "FS", "2026-12-01", "FV 7", "Klient", "", "", False, "", False, "", "", "", "", "", "", "TAK", "TAK", "TAK")
         form.dgDokumenty.Rows.Add(False, "8", "FS", "2026-12-02", "FV 8", "", "", "", False, "", False, "", "", "", "", "", "", "TAK", "TAK", "TAK")
@@ -30,11 +30,11 @@ Public Class SliceJobs
     <Fact>
     Public Sub SendAllStartsTheSenderUnderTheProgressWindowAndReloadsTheLogAtItsEnd()
         UI.Run(Sub(form)
-                   Directory.CreateDirectory(Path.GetDirectoryName(쮏.쮤쭚.쬹쭑))
-                   File.WriteAllLines(쮏.쮤쭚.쬹쭑, {"last run"})
+                   Directory.CreateDirectory(Path.GetDirectoryName(AppCore.Profiles.RunLogPath))
+                   File.WriteAllLines(AppCore.Profiles.RunLogPath, {"last run"})
                    form.txtLogFile.Text = ""
                    form.menuRun.PerformClick()
-                   Dim progress As 쮯 = form.Docs
+                   Dim progress As ProgressForm = form.ProgressWindow
                    Assert.True(progress.Visible)
                    Assert.False(form.Enabled)
                    ' The sender's file name is a hidden value: its start fails, and the worker ends.
@@ -60,7 +60,7 @@ Public Class SliceJobs
                        Assert.Equal(expected(i)(0), form.dtDokFilterFrom.Value.Date)
                        Assert.Equal(expected(i)(1), form.dtDokFilterTo.Value.Date)
                    Next
-                   Assert.Equal("5", 쮏.쮤쭈("DzisiajWtyg"))
+                   Assert.Equal("5", AppCore.Settings("DzisiajWtyg"))
                    ' A date the user picks clears the preset.
                    form.TabControl1.SelectedTab = form.TabPage5
                    form.dtDokFilterFrom.Focus()
@@ -74,11 +74,11 @@ Public Class SliceJobs
                        Assert.Equal(form.colNumer, form.dgDokumenty.SortColumn)
                        Assert.Equal(direction, form.dgDokumenty.sortArrowDirection)
                        Assert.Equal(direction.ToString(), form.colNumer.HeaderCell.SortGlyphDirection.ToString())
-                       Assert.Equal(CStr(CInt(direction)), 쮏.쮤쭈("SortowanieKoDir"))
+                       Assert.Equal(CStr(CInt(direction)), AppCore.Settings("SortowanieKoDir"))
                    Next
-                   Assert.Equal("4", CStr(쮏.쮤쭈("SortowanieKoIn")))
+                   Assert.Equal("4", CStr(AppCore.Settings("SortowanieKoIn")))
 
-                   쮏.쮤쭯.DiskMessagesCount = 100
+                   AppCore.DocumentStore.DiskMessagesCount = 100
                    form.dgDokumenty.ClearSelection()
                    form.dgDokumenty.Rows(0).Selected = True
                    form.dgDokumenty.Rows(1).Selected = True
@@ -88,12 +88,12 @@ Public Class SliceJobs
                    Assert.True(form.TrwaLadowanie)
                    Pump(Function() Not form.TrwaLadowanie)
 
-                   쮏.쮤쭈("FLAGI") = "1"
+                   AppCore.Settings("FLAGI") = "1"
                    Dim edit As New DataGridViewCellCancelEventArgs(9, 0)
                    Raise(form.dgDokumenty, "OnCellBeginEdit", edit)
                    Assert.True(edit.Cancel)
                    ' The default, read again from defaults.ini, leaves the e-mail cell open.
-                   쮏.쮤쭢.쭡()
+                   AppCore.Config.LoadSettings()
                    edit = New DataGridViewCellCancelEventArgs(9, 0)
                    Raise(form.dgDokumenty, "OnCellBeginEdit", edit)
                    Assert.False(edit.Cancel)
@@ -110,7 +110,7 @@ Public Class SliceJobs
                    TwoDocuments(form)
                    form.dgDokumenty.Rows(0).Selected = True
                    form.dgDokumenty.Rows(1).Selected = False
-                   Dim log As String = 쮏.쮤쭚.쬹쭷 & a.u.쭹쭠
+                   Dim log As String = AppCore.Profiles.AppLogFolder & a.u.쭹쭠
                    Dim before As Integer = UI.LogEntries(log)
                    form.menuClearSave.PerformClick()
                    Assert.Equal(0, form.dgDokumenty.Rows(0).Cells(19).Value)

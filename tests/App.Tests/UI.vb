@@ -80,7 +80,7 @@ Public Module UI
     ''' The message boxes the action opens get the DialogResult answers in turn, its other dialogs
     ''' the Action(Of Form) answers; the rest are closed. What the window says on opening is not kept.
     ''' </summary>
-    Public Sub Run(action As Action(Of 쬶.o), ParamArray dialogAnswers As Object())
+    Public Sub Run(action As Action(Of VeltaZa.FormMain), ParamArray dialogAnswers As Object())
         Dim failure As Exception = Nothing
         Using done As New ManualResetEventSlim()
             work.Add(Sub()
@@ -88,7 +88,7 @@ Public Module UI
                          boxAnswers.Clear()
                          formAnswers.Clear()
                          Try
-                             Dim form As 쬶.o = Global.My.MyProject.Forms.o
+                             Dim form As VeltaZa.FormMain = Global.My.MyProject.Forms.FormMain
                              If Not form.Visible Then form.Show()
                              Application.DoEvents()
                              Messages.Clear()

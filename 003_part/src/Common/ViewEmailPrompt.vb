@@ -62,7 +62,7 @@ Public Class ViewEmailPrompt
         Catch ex As SqlClient.SqlException
             ' Only SQL errors are caught, and the dialog still opens with whatever entries were
             ' read before the error.
-            쬶.쮏.쮣("Error occurred building view email addresses control: " & ex.ToString())
+            VeltaZa.AppCore.WriteLog("Error occurred building view email addresses control: " & ex.ToString())
         Finally
             oConnection?.Dispose()
         End Try
@@ -93,10 +93,10 @@ Public Class ViewEmailPrompt
             For Each email As String In emails
                 ' Empty parts are passed over. The first invalid part shows a message and leaves the
                 ' dialog open with no result set.
-                If (email.Trim.Length > 0 AndAlso Not 쬶.쮏.쮤쮪.IsEmail(email.Trim)) Then MsgBox("One of the email addresses is invalid.", MsgBoxStyle.Exclamation) : Exit Sub
+                If (email.Trim.Length > 0 AndAlso Not VeltaZa.AppCore.EmailValidator.IsEmail(email.Trim)) Then MsgBox("One of the email addresses is invalid.", MsgBoxStyle.Exclamation) : Exit Sub
             Next
         Else
-            If (Not 쬶.쮏.쮤쮪.IsEmail(Me.EmailRecipient)) Then MsgBox("Email address is invalid", MsgBoxStyle.Exclamation) : Exit Sub
+            If (Not VeltaZa.AppCore.EmailValidator.IsEmail(Me.EmailRecipient)) Then MsgBox("Email address is invalid", MsgBoxStyle.Exclamation) : Exit Sub
         End If
 
         ' OK is set only after every address passes the check.

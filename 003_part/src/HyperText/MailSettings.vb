@@ -21,8 +21,8 @@ Public Class MailSettings
         ' Recipients come from the saved ReportEmail setting, not from txtReportEmail, so edits
         ' there reach the test only after saving. Entries may be separated by spaces, semicolons
         ' or commas.
-        If 쬶.쮏.쮤쭈(SettingKeys.ReportEmail).Length > 0 Then
-            For Each address In 쬶.쮏.쮤쭈(SettingKeys.ReportEmail).Split({" "c, ";"c, ","c})
+        If VeltaZa.AppCore.Settings(SettingKeys.ReportEmail).Length > 0 Then
+            For Each address In VeltaZa.AppCore.Settings(SettingKeys.ReportEmail).Split({" "c, ";"c, ","c})
                 If validator.IsEmail(address.Trim) Then recipients.Add(address.Trim)
             Next
         ElseIf recipients.Count = 0 AndAlso validator.IsEmail(txtMailAddress.Text) Then
@@ -80,16 +80,16 @@ Public Class MailSettings
             client.Send(app)
             client.Disconnect(True)
             MsgBox("Email testowy został wysłany pomyślnie!", MsgBoxStyle.Information)
-            쬶.쮏.쮣("Wysłano testowy email do: " & String.Join(", ", recipients) & ".")
+            VeltaZa.AppCore.WriteLog("Wysłano testowy email do: " & String.Join(", ", recipients) & ".")
         Catch ex As MailKit.Security.AuthenticationException
             MsgBox("Nieprawidłowe dane uwierzytelnienia pocztowego.", MsgBoxStyle.Critical)
-            쬶.쮏.쮣("Błąd uwierzytelnienia podczas testu poczty: " & ex.ToString)
+            VeltaZa.AppCore.WriteLog("Błąd uwierzytelnienia podczas testu poczty: " & ex.ToString)
         Catch ex As MailKit.Security.SslHandshakeException
             MsgBox("Serwer SMTP odrzucił próbę połączenia. Należy przejrzeć certyfikat serwera oraz port połączenia.", MsgBoxStyle.Critical)
-            쬶.쮏.쮣("Błąd połączenia SSL podczas testu poczty: " & ex.ToString)
+            VeltaZa.AppCore.WriteLog("Błąd połączenia SSL podczas testu poczty: " & ex.ToString)
         Catch ex As Exception
             MsgBox("Wystąpił wyjątek w procesie wysyłania emailu, szczegóły: " & ex.Message, MsgBoxStyle.Critical)
-            쬶.쮏.쮣("Błąd wysyłania testowego emaila: " & ex.ToString)
+            VeltaZa.AppCore.WriteLog("Błąd wysyłania testowego emaila: " & ex.ToString)
         Finally
             client?.Dispose()
         End Try
@@ -112,25 +112,25 @@ Public Class MailSettings
         cmbMailEncryption.DataSource = New BindingSource(encryptions, Nothing)
         cmbMailEncryption.ValueMember = "Key"
         cmbMailEncryption.DisplayMember = "Value"
-        txtMailServer.Text = 쬶.쮏.쮤쭈(SettingKeys.MailServer)
-        txtMailPort.Text = 쬶.쮏.쮤쭈(SettingKeys.MailPort)
-        txtMailUsername.Text = 쬶.쮏.쮤쭈(SettingKeys.MailUsername)
-        txtMailPassword.Text = 쬶.쮏.쮤쭈(SettingKeys.MailPassword)
-        txtMailFrom.Text = 쬶.쮏.쮤쭈(SettingKeys.MailFrom)
-        cmbMailEncryption.SelectedValue = CInt(쬶.쮏.쮤쭈(SettingKeys.MailEncryption))
-        cmbMailPriority.SelectedIndex = 쬶.쮏.쮤쭈(SettingKeys.MailPriority)
-        txtMailAddress.Text = 쬶.쮏.쮤쭈(SettingKeys.MailAddress)
-        txtMailRespondTo.Text = 쬶.쮏.쮤쭈(SettingKeys.MailRespondTo)
-        txtMailCC.Text = 쬶.쮏.쮤쭈(SettingKeys.MailCC)
-        chkRequireDSN.Checked = 쬶.쮏.쮤쭈(SettingKeys.RequireDSN)
-        chkRequireMDN.Checked = 쬶.쮏.쮤쭈(SettingKeys.RequireMDN)
+        txtMailServer.Text = VeltaZa.AppCore.Settings(SettingKeys.MailServer)
+        txtMailPort.Text = VeltaZa.AppCore.Settings(SettingKeys.MailPort)
+        txtMailUsername.Text = VeltaZa.AppCore.Settings(SettingKeys.MailUsername)
+        txtMailPassword.Text = VeltaZa.AppCore.Settings(SettingKeys.MailPassword)
+        txtMailFrom.Text = VeltaZa.AppCore.Settings(SettingKeys.MailFrom)
+        cmbMailEncryption.SelectedValue = CInt(VeltaZa.AppCore.Settings(SettingKeys.MailEncryption))
+        cmbMailPriority.SelectedIndex = VeltaZa.AppCore.Settings(SettingKeys.MailPriority)
+        txtMailAddress.Text = VeltaZa.AppCore.Settings(SettingKeys.MailAddress)
+        txtMailRespondTo.Text = VeltaZa.AppCore.Settings(SettingKeys.MailRespondTo)
+        txtMailCC.Text = VeltaZa.AppCore.Settings(SettingKeys.MailCC)
+        chkRequireDSN.Checked = VeltaZa.AppCore.Settings(SettingKeys.RequireDSN)
+        chkRequireMDN.Checked = VeltaZa.AppCore.Settings(SettingKeys.RequireMDN)
         ' A NumericUpDown rejects values outside its Minimum and Maximum (1..300 here, 1..999 for
         ' the limit). The error resumes, and the old value stays.
-        numMailInterval.Value = 쬶.쮏.쮤쭈(SettingKeys.MailInterval)
-        numMailLimit.Value = 쬶.쮏.쮤쭈(SettingKeys.MailLimit)
-        chkMailInterval.Checked = 쬶.쮏.쮤쭈(SettingKeys.MailIntervalEnabled)
-        chkMailLimit.Checked = 쬶.쮏.쮤쭈(SettingKeys.MailLimitEnabled)
-        txtReportEmail.Text = 쬶.쮏.쮤쭈(SettingKeys.ReportEmail)
+        numMailInterval.Value = VeltaZa.AppCore.Settings(SettingKeys.MailInterval)
+        numMailLimit.Value = VeltaZa.AppCore.Settings(SettingKeys.MailLimit)
+        chkMailInterval.Checked = VeltaZa.AppCore.Settings(SettingKeys.MailIntervalEnabled)
+        chkMailLimit.Checked = VeltaZa.AppCore.Settings(SettingKeys.MailLimitEnabled)
+        txtReportEmail.Text = VeltaZa.AppCore.Settings(SettingKeys.ReportEmail)
     End Sub
 
 
@@ -138,25 +138,25 @@ Public Class MailSettings
     ''' Procedura zapisania nowych ustawień poczty
     ''' </summary>
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
-        쬶.쮏.쮤쭈(SettingKeys.MailServer) = txtMailServer.Text
-        쬶.쮏.쮤쭈(SettingKeys.MailUsername) = txtMailUsername.Text
-        쬶.쮏.쮤쭈(SettingKeys.MailPassword) = txtMailPassword.Text
-        쬶.쮏.쮤쭈(SettingKeys.MailFrom) = txtMailFrom.Text
+        VeltaZa.AppCore.Settings(SettingKeys.MailServer) = txtMailServer.Text
+        VeltaZa.AppCore.Settings(SettingKeys.MailUsername) = txtMailUsername.Text
+        VeltaZa.AppCore.Settings(SettingKeys.MailPassword) = txtMailPassword.Text
+        VeltaZa.AppCore.Settings(SettingKeys.MailFrom) = txtMailFrom.Text
         ' The stored key (0..2) is what Load selects and what the test maps to a socket option.
-        쬶.쮏.쮤쭈(SettingKeys.MailEncryption) = cmbMailEncryption.SelectedValue
-        쬶.쮏.쮤쭈(SettingKeys.MailPort) = txtMailPort.Text
-        쬶.쮏.쮤쭈(SettingKeys.MailPriority) = cmbMailPriority.SelectedIndex
-        쬶.쮏.쮤쭈(SettingKeys.MailAddress) = txtMailAddress.Text
-        쬶.쮏.쮤쭈(SettingKeys.MailRespondTo) = txtMailRespondTo.Text
-        쬶.쮏.쮤쭈(SettingKeys.MailCC) = txtMailCC.Text
-        쬶.쮏.쮤쭈(SettingKeys.RequireDSN) = chkRequireDSN.Checked
-        쬶.쮏.쮤쭈(SettingKeys.RequireMDN) = chkRequireMDN.Checked
-        쬶.쮏.쮤쭈(SettingKeys.MailLimitEnabled) = chkMailLimit.Checked
-        쬶.쮏.쮤쭈(SettingKeys.MailIntervalEnabled) = chkMailInterval.Checked
-        쬶.쮏.쮤쭈(SettingKeys.MailInterval) = numMailInterval.Value
-        쬶.쮏.쮤쭈(SettingKeys.MailLimit) = numMailLimit.Value
-        쬶.쮏.쮤쭈(SettingKeys.ReportEmail) = txtReportEmail.Text
-        쬶.쮏.쮤쭢.쬶(False)
+        VeltaZa.AppCore.Settings(SettingKeys.MailEncryption) = cmbMailEncryption.SelectedValue
+        VeltaZa.AppCore.Settings(SettingKeys.MailPort) = txtMailPort.Text
+        VeltaZa.AppCore.Settings(SettingKeys.MailPriority) = cmbMailPriority.SelectedIndex
+        VeltaZa.AppCore.Settings(SettingKeys.MailAddress) = txtMailAddress.Text
+        VeltaZa.AppCore.Settings(SettingKeys.MailRespondTo) = txtMailRespondTo.Text
+        VeltaZa.AppCore.Settings(SettingKeys.MailCC) = txtMailCC.Text
+        VeltaZa.AppCore.Settings(SettingKeys.RequireDSN) = chkRequireDSN.Checked
+        VeltaZa.AppCore.Settings(SettingKeys.RequireMDN) = chkRequireMDN.Checked
+        VeltaZa.AppCore.Settings(SettingKeys.MailLimitEnabled) = chkMailLimit.Checked
+        VeltaZa.AppCore.Settings(SettingKeys.MailIntervalEnabled) = chkMailInterval.Checked
+        VeltaZa.AppCore.Settings(SettingKeys.MailInterval) = numMailInterval.Value
+        VeltaZa.AppCore.Settings(SettingKeys.MailLimit) = numMailLimit.Value
+        VeltaZa.AppCore.Settings(SettingKeys.ReportEmail) = txtReportEmail.Text
+        VeltaZa.AppCore.Config.Save(False)
         Me.Close()
     End Sub
 

@@ -17,7 +17,7 @@ Namespace My
         
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()>  _
         Protected Overrides Sub OnCreateMainForm()
-            Me.MainForm = My.Forms.o
+            Me.MainForm = My.Forms.FormMain
         End Sub
     End Class
 End Namespace

@@ -37,7 +37,7 @@ Public Class MessageRule
             connection.Close()
             Return groupIds
         Catch ex As SqlClient.SqlException
-            쬶.쮏.쮣(Texts.SqlErrorText() & ex.ToString)
+            VeltaZa.AppCore.WriteLog(Texts.SqlErrorText() & ex.ToString)
         Finally
             connection?.Dispose()
         End Try
@@ -51,7 +51,7 @@ Public Class MessageRule
     ''' </summary>
     Public Shared Function FindTemplate(ByRef document As SqlClient.SqlDataReader)
         Dim groupIds As New List(Of Integer)
-        Dim query As Object = Texts.RulesQueryStart() & 쬶.쮏.쮣(document(Texts.DocKeyColumn()), document(Texts.DocKindColumn())) & Texts.RulesQueryEnd()
+        Dim query As Object = Texts.RulesQueryStart() & VeltaZa.AppCore.TranslateCode(document(Texts.DocKeyColumn()), document(Texts.DocKindColumn())) & Texts.RulesQueryEnd()
         Dim connectionString As String = 찰.DBConnect.GetConnectString()
         Dim table As New DataTable
         Try
@@ -123,9 +123,9 @@ Public Class MessageRule
                 End Using
             End Using
         Catch ex As SqlClient.SqlException
-            쬶.쮏.쮣(Texts.SqlErrorText() & ex.ToString)
+            VeltaZa.AppCore.WriteLog(Texts.SqlErrorText() & ex.ToString)
         Catch ex As Exception
-            쬶.쮏.쮣(ex.Message & ex.StackTrace)
+            VeltaZa.AppCore.WriteLog(ex.Message & ex.StackTrace)
         End Try
         Return False
     End Function
@@ -171,7 +171,7 @@ Public Class MessageRule
             connection.Dispose()
             Return options
         Catch ex As SqlClient.SqlException
-            쬶.쮏.쮣(Texts.SqlErrorText() & ex.ToString)
+            VeltaZa.AppCore.WriteLog(Texts.SqlErrorText() & ex.ToString)
         Finally
             connection?.Dispose()
         End Try
@@ -185,9 +185,9 @@ Public Class MessageRule
         ' And binds tighter than Or in Visual Basic, so a missing user name blocks the listing
         ' only when integrated security is off. For example, with the server and database set, the
         ' user name empty and integrated security on, the listing goes ahead. Any other missing
-        ' setting, or 쬶.쮏.쮠쭡 being False, returns an empty table without touching the
+        ' setting, or AppCore.IsConnected being False, returns an empty table without touching the
         ' database.
-        If (쬶.쮏.쮤쭈(Texts.ServerSettingKey()).Length = 0) Or (쬶.쮏.쮤쭈(Texts.UserSettingKey()).Length = 0) And (쬶.쮏.쮤쭈(Texts.IntegratedSecurityKey()) = False) Or (쬶.쮏.쮤쭈(Texts.DatabaseSettingKey()).Length = 0) Or (쬶.쮏.쮠쭡 = False) Then : Return rulesTable
+        If (VeltaZa.AppCore.Settings(Texts.ServerSettingKey()).Length = 0) Or (VeltaZa.AppCore.Settings(Texts.UserSettingKey()).Length = 0) And (VeltaZa.AppCore.Settings(Texts.IntegratedSecurityKey()) = False) Or (VeltaZa.AppCore.Settings(Texts.DatabaseSettingKey()).Length = 0) Or (VeltaZa.AppCore.IsConnected = False) Then : Return rulesTable
         Else
             ' Runs before every listing. A failure there is reported but does not stop the
             ' listing.
@@ -257,7 +257,7 @@ Public Class MessageRule
                 ' On error the user sees the full exception, and the raw table, possibly partly
                 ' filled, is returned instead of the summary.
                 MsgBox(ex.ToString, MsgBoxStyle.Critical)
-                쬶.쮏.쮣(Texts.RulesListErrorText() & ex.ToString())
+                VeltaZa.AppCore.WriteLog(Texts.RulesListErrorText() & ex.ToString())
                 Return rulesTable
             Finally
                 connection?.Dispose()
@@ -298,7 +298,7 @@ Public Class MessageRule
                     connection.Open()
                     command.ExecuteNonQuery()
                 Catch ex As SqlClient.SqlException
-                    쬶.쮏.쮣(ex.Message)
+                    VeltaZa.AppCore.WriteLog(ex.Message)
                     Return False
                 End Try
             End Using
@@ -348,7 +348,7 @@ Public Class MessageRule
                         End If
                     End While
                 Catch ex As SqlClient.SqlException
-                    쬶.쮏.쮣(ex.Message)
+                    VeltaZa.AppCore.WriteLog(ex.Message)
                     Return False
                 End Try
             Finally
@@ -392,7 +392,7 @@ Public Class MessageRule
                     connection.Open()
                     command.ExecuteNonQuery()
                 Catch ex As SqlClient.SqlException
-                    쬶.쮏.쮣(ex.Message)
+                    VeltaZa.AppCore.WriteLog(ex.Message)
                     Return False
                 End Try
             End Using
@@ -415,7 +415,7 @@ Public Class MessageRule
                     connection.Open()
                     command.ExecuteNonQuery()
                 Catch ex As SqlClient.SqlException
-                    쬶.쮏.쮣(ex.Message)
+                    VeltaZa.AppCore.WriteLog(ex.Message)
                     Return False
                 End Try
             End Using
@@ -451,7 +451,7 @@ Public Class MessageRule
             sqlConnection.Close()
             sqlConnection.Dispose()
         Catch ex As Exception
-            쬶.쮏.쮣(ex.Message)
+            VeltaZa.AppCore.WriteLog(ex.Message)
             MsgBox(Texts.PrepareErrorText(), MsgBoxStyle.Critical)
         Finally
             sqlConnection?.Dispose()

@@ -7,8 +7,8 @@ Imports Org.BouncyCastle.Crypto.Parameters
 Imports Org.BouncyCastle.Pkcs
 Imports Org.BouncyCastle.X509
 
-Namespace 쬶
-Partial Public Class o
+Namespace VeltaZa
+Partial Public Class FormMain
 
     ''' <summary>
     ''' When set, this template is used for every document instead of the one chosen per document.
@@ -92,10 +92,10 @@ Partial Public Class o
         Dim dodatki As InsERT.Dodatki
         Dim listFilesXL As New List(Of String)
 
-        Dim startupPath As String = 쮏.쮤쭚.ProfileFolder & IO_file() & Konfiguracja.KatalogPdf
+        Dim startupPath As String = AppCore.Profiles.ProfileFolder & IO_file() & Konfiguracja.KatalogPdf
         Dim listPDF As New List(Of String)
 
-        쮏.쮥(쮏.쮤쭚.ProfileFolder)
+        AppCore.GrantCurrentUserFullControl(AppCore.Profiles.ProfileFolder)
         If Not (Directory.Exists(startupPath)) Then Directory.CreateDirectory(startupPath)
 
         ' This flag stays True when signing is not configured. The condition before signing
@@ -106,13 +106,13 @@ Partial Public Class o
         Dim cCert As ICollection(Of X509Certificate) = New List(Of X509Certificate)
 
         Try
-            If (CBool(쮏.쮤쭈(optionEnable.PodpisPdf))) And (Not CBool(쮏.쮤쭈(optionEnable.Provider))) Then
+            If (CBool(AppCore.Settings(optionEnable.PodpisPdf))) And (Not CBool(AppCore.Settings(optionEnable.Provider))) Then
                 Dim sPKCS12 As Pkcs12Store
-                Using plikPfx As New FileStream(path:=쮏.쮤쭈(optionProv.CertyfikatPlik),
+                Using plikPfx As New FileStream(path:=AppCore.Settings(optionProv.CertyfikatPlik),
                                                 mode:=FileMode.Open,
                                                 access:=FileAccess.Read)
                     sPKCS12 = New Pkcs12StoreBuilder().Build()
-                sPKCS12.Load(plikPfx, CStr(쮏.쮤쭈(optionProv.CertyfikatHaslo)).ToCharArray())
+                sPKCS12.Load(plikPfx, CStr(AppCore.Settings(optionProv.CertyfikatHaslo)).ToCharArray())
                 End Using
                 ' This alias stays in use when no entry has a private key. The first alias holding
                 ' a private key wins, and its full chain is passed to SetCrypto.
@@ -132,7 +132,7 @@ Partial Public Class o
                 privateKey = keyPFX.Key
             End If
         Catch ex As Exception
-            쮏.쮣(mailTyp.the & ex.Message & mailTyp.certError)
+            AppCore.WriteLog(mailTyp.the & ex.Message & mailTyp.certError)
             signPDFenabled = False
         End Try
 
@@ -179,23 +179,23 @@ Partial Public Class o
 
             Else
                 If GT Is Nothing Then
-                    쮏.쮣(mailTyp.no_insert)
+                    AppCore.WriteLog(mailTyp.no_insert)
                     Me.Cursor = Cursors.Default
                     Exit Sub
                 End If
                 GT.Produkt = InsERT.ProduktEnum.gtaProduktSubiekt
-                GT.Serwer = 쮏.쮤쭈(optionProv.Serwer)
-                GT.Baza = 쮏.쮤쭈(optionProv.Baza)
+                GT.Serwer = AppCore.Settings(optionProv.Serwer)
+                GT.Baza = AppCore.Settings(optionProv.Baza)
                 GT.Autentykacja = InsERT.AutentykacjaEnum.gtaAutentykacjaMieszana
-                GT.Uzytkownik = 쮏.쮤쭈(optionProv.Uzytkownik)
-                GT.UzytkownikHaslo = dodatki.Szyfruj(쮏.쮤쭈(optionProv.UzytkownikHaslo))
-                GT.Operator = 쮏.쮤쭈(optionProv.Operator)
-                GT.OperatorHaslo = dodatki.Szyfruj(쮏.쮤쭈(optionProv.Password))
+                GT.Uzytkownik = AppCore.Settings(optionProv.Uzytkownik)
+                GT.UzytkownikHaslo = dodatki.Szyfruj(AppCore.Settings(optionProv.UzytkownikHaslo))
+                GT.Operator = AppCore.Settings(optionProv.Operator)
+                GT.OperatorHaslo = dodatki.Szyfruj(AppCore.Settings(optionProv.Password))
                 GetInsert = GT.Uruchom(0, 6)
             End If
 
             If GetInsert Is Nothing Then
-                쮏.쮣(mailTyp.error_conn)
+                AppCore.WriteLog(mailTyp.error_conn)
                 Me.Cursor = Cursors.Default
                 Exit Sub
             End If
@@ -215,7 +215,7 @@ Partial Public Class o
 
                 ' A file with the same name is removed first, so the saved document never mixes
                 ' with an older one.
-                Dim filename As String = 쮏.쬶(쮏.쮤쭈(optionProv.NazwaPliku), ssqlread)
+                Dim filename As String = AppCore.FillTemplate(AppCore.Settings(optionProv.NazwaPliku), ssqlread)
                 If IO.File.Exists(startupPath & IO_file() & filename) Then
                     My.Computer.FileSystem.DeleteFile(startupPath & IO_file() & filename)
                 End If
@@ -249,9 +249,9 @@ Partial Public Class o
                 ' Signing needs all of these: signing switched on, the certificate loaded,
                 ' provider mode off, and the row's column 2 value in the comma-separated
                 ' Sign_cond_provider list. IO_array() is first replaced there by mailTyp.Minvidx,
-                ' and the row value goes through PobierzWartosc with the same Minvidx, so both
+                ' and the row value goes through AppCore.TranslateCode with the same Minvidx, so both
                 ' sides compare in the same form.
-                If (CBool(쮏.쮤쭈(optionEnable.PodpisPdf))) And (signPDFenabled) And (Not CBool(쮏.쮤쭈(optionEnable.Provider))) And (쮏.쮤쭈(optionProv.Sign_cond_provider).Replace(IO_array(), mailTyp.Minvidx).Split(New Char() {","c}).Contains(CStr(쮏.쮣(CStr(ssqlread.GetInt32(2)), mailTyp.Minvidx)))) Then
+                If (CBool(AppCore.Settings(optionEnable.PodpisPdf))) And (signPDFenabled) And (Not CBool(AppCore.Settings(optionEnable.Provider))) And (AppCore.Settings(optionProv.Sign_cond_provider).Replace(IO_array(), mailTyp.Minvidx).Split(New Char() {","c}).Contains(CStr(AppCore.TranslateCode(CStr(ssqlread.GetInt32(2)), mailTyp.Minvidx)))) Then
 
                     Dim existingFile As String = startupPath & IO_file() & filename
                     ' The signed copy goes to a separate path because PdfReader still holds the
@@ -264,8 +264,8 @@ Partial Public Class o
 
                         Dim appearance As PdfSignatureAppearance = stamper.SignatureAppearance
 
-                        appearance.Reason = 쮏.쮤쭈(optionProv.PodpisPowod)
-                        appearance.Location = 쮏.쮤쭈(optionProv.PodpisMiejsce)
+                        appearance.Reason = AppCore.Settings(optionProv.PodpisPowod)
+                        appearance.Location = AppCore.Settings(optionProv.PodpisMiejsce)
                         appearance.SignDate = DateTime.Now
                         appearance.SetCrypto(privateKey, cCert.ToArray(), Nothing, PdfSignatureAppearance.WincerSigned)
 
@@ -312,7 +312,7 @@ Partial Public Class o
             If GetInsert IsNot Nothing Then GetInsert.Zakoncz()
             Me.Cursor = Cursors.Default
             MsgBox(a.message.MailMsg & ex.Message, MsgBoxStyle.Exclamation)
-            쮏.쮣(mailTyp.send_error & ex.Message)
+            AppCore.WriteLog(mailTyp.send_error & ex.Message)
         End Try
 
     End Sub

@@ -5,8 +5,8 @@ Imports System.ComponentModel
 Imports System.IO.Compression
 Imports System.Runtime.InteropServices
 
-Namespace 쬶
-Partial Class o
+Namespace VeltaZa
+Partial Class FormMain
 
     Public WynikEdycji As String
     Public TrwaLadowanie As Boolean
@@ -37,7 +37,7 @@ Partial Class o
                 Exit Sub
             End If
             dialog = New SaveFileDialog()
-            dialog.InitialDirectory = 쮏.쮤쭈("")
+            dialog.InitialDirectory = AppCore.Settings("")
             dialog.Filter = ""
             If dialog.ShowDialog() = DialogResult.OK Then
                 sciezka = dialog.FileName
@@ -58,13 +58,13 @@ Partial Class o
                     Exit Sub
                 End If
                 gt.Produkt = InsERT.ProduktEnum.gtaProduktSubiekt
-                gt.Serwer = 쮏.쮤쭈("")
-                gt.Baza = 쮏.쮤쭈("")
+                gt.Serwer = AppCore.Settings("")
+                gt.Baza = AppCore.Settings("")
                 gt.Autentykacja = InsERT.AutentykacjaEnum.gtaAutentykacjaMieszana
-                gt.Uzytkownik = 쮏.쮤쭈("")
-                gt.UzytkownikHaslo = dodatki.Szyfruj(쮏.쮤쭈(""))
-                gt.Operator = 쮏.쮤쭈("")
-                gt.OperatorHaslo = dodatki.Szyfruj(쮏.쮤쭈(""))
+                gt.Uzytkownik = AppCore.Settings("")
+                gt.UzytkownikHaslo = dodatki.Szyfruj(AppCore.Settings(""))
+                gt.Operator = AppCore.Settings("")
+                gt.OperatorHaslo = dodatki.Szyfruj(AppCore.Settings(""))
                 aplikacja = gt.Uruchom(0, 6)
             End If
             aplikacja.Okno.Widoczne = False
@@ -87,13 +87,13 @@ Partial Class o
             If aplikacja IsNot Nothing Then aplikacja.Zakoncz()
             Me.Cursor = Cursors.Default
             MsgBox("" & ex.Message, MsgBoxStyle.Exclamation)
-            쮏.쮣("" & ex.Message)
+            AppCore.WriteLog("" & ex.Message)
         End Try
     End Sub
 
     Private Sub PokazLiczbeZaznaczonych(ByVal sender As Object, ByVal e As EventArgs)
         ' This counts selected rows, not ticked ones, against the row limit.
-        Me.lblNaleznosciCount.Text = dgDokumenty.SelectedRows.Count & " / " & 쮏.쮤쭯.DiskMessagesCount
+        Me.lblNaleznosciCount.Text = dgDokumenty.SelectedRows.Count & " / " & AppCore.DocumentStore.DiskMessagesCount
     End Sub
 
     ''' <summary>
@@ -113,7 +113,7 @@ Partial Class o
     End Sub
 
     Private Sub OdswiezKlik(ByVal sender As Object, ByVal e As EventArgs)
-        Me.쭹(sender, e)
+        Me.OdswiezListe(sender, e)
     End Sub
 
     ''' <summary>
@@ -165,11 +165,11 @@ Partial Class o
         End Select
         ' Only a choice made by the user reloads the list, not an index set from code.
         If cbPeriod.Focused Then
-            Me.쭹(sender, e)
+            Me.OdswiezListe(sender, e)
         End If
         ' The index is saved on every change, including the -1 set by the date pickers.
-        쮏.쮤쭈("DzisiajWtyg") = CStr(cbPeriod.SelectedIndex)
-        쮙.쬶(쮏.쮤쭚.ProfileName, "DzisiajWtyg", 쮏.쮤쭈("DzisiajWtyg"), "Formatki")
+        AppCore.Settings("DzisiajWtyg") = CStr(cbPeriod.SelectedIndex)
+        IniFile.Write(AppCore.Profiles.ProfileName, "DzisiajWtyg", AppCore.Settings("DzisiajWtyg"), "Formatki")
 
     End Sub
 
@@ -203,9 +203,9 @@ Partial Class o
         s.DataOd = Me.dtDokFilterFrom.Value.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
         s.DataDo = Me.dtDokFilterTo.Value.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
         s.Status = CType(cbDokFilterType, ComboBox).Text
-        s.Magazyn = 쮏.쬶(cbFilterStash)
-        s.Kategoria = 쮏.쬶(cbFilterTrait)
-        s.Kontrahent = 쮏.쬶(cbFilterGroup)
+        s.Magazyn = AppCore.GetCheckedIds(cbFilterStash)
+        s.Kategoria = AppCore.GetCheckedIds(cbFilterTrait)
+        s.Kontrahent = AppCore.GetCheckedIds(cbFilterGroup)
         s.Szukaj = Me.txtFilterDocument.Text
         s.LiczbaWierszy = dgDokumenty.Rows.Count
 
@@ -217,11 +217,11 @@ Partial Class o
         s.KierunekSortowania = dgDokumenty.sortArrowDirection
         Try
             If (e.Type = System.Windows.Forms.ScrollEventType.LargeIncrement) Or (e.Type = System.Windows.Forms.ScrollEventType.SmallIncrement) Or (e.Type = System.Windows.Forms.ScrollEventType.Last) Then
-                ' More rows are loaded once the scroll position is within 쭡쮮() + 30
+                ' More rows are loaded once the scroll position is within VisibleRowCount() + 30
                 ' rows of the end. For example, with 200 rows and an offset of 10, loading starts
                 ' at position 160 or later.
-                If e.NewValue >= dgDokumenty.Rows.Count - 쭡쮮() - 30 Then
-                    If dgDokumenty.Rows.Count < 쮏.쮤쭯.DiskMessagesCount Then
+                If e.NewValue >= dgDokumenty.Rows.Count - VisibleRowCount() - 30 Then
+                    If dgDokumenty.Rows.Count < AppCore.DocumentStore.DiskMessagesCount Then
                         If Not TrwaLadowanie Then
                             ' The flag is set before the thread starts, so scroll events that
                             ' arrive during a load do not start a second one.
@@ -257,13 +257,13 @@ Partial Class o
         dgDokumenty.sortArrowDirection = If(kierunek = SortOrder.Descending, ListSortDirection.Descending, ListSortDirection.Ascending)
 
 
-        Me.쭹(Nothing, Nothing)
+        Me.OdswiezListe(Nothing, Nothing)
 
         ' If saving the sort settings fails, the sort itself is kept.
         On Error Resume Next
-        쮏.쮤쭈("SortowanieKoIn") = dgDokumenty.SortColumn.Index
+        AppCore.Settings("SortowanieKoIn") = dgDokumenty.SortColumn.Index
         ' Fix stores the enum's integer value: 0 for Ascending and 1 for Descending.
-        쮏.쮤쭈("SortowanieKoDir") = Fix(dgDokumenty.sortArrowDirection)
+        AppCore.Settings("SortowanieKoDir") = Fix(dgDokumenty.sortArrowDirection)
     End Sub
 
     Private Sub PokazUstawienia(ByVal sender As Object, ByVal e As EventArgs)
@@ -279,7 +279,7 @@ Partial Class o
         End If
 
 
-        If e.ColumnIndex = 9 And 쮏.쮤쭈("FLAGI") > 0 Then
+        If e.ColumnIndex = 9 And AppCore.Settings("FLAGI") > 0 Then
             e.Cancel = True
             Return
         End If

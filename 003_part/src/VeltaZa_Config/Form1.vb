@@ -2,8 +2,8 @@ Imports System.Data.SqlClient
 Imports System.Text.RegularExpressions
 Imports System.Xml
 
-Namespace 쬶
-Partial Public Class o
+Namespace VeltaZa
+Partial Public Class FormMain
 
 
     ''' <summary>
@@ -51,7 +51,7 @@ Partial Public Class o
             End If
 
             'wyciagniecie listy faktur z filtra
-            Dim qFilter As String = 쮏.쮤쭈(Texts.KeyFilter())
+            Dim qFilter As String = AppCore.Settings(Texts.KeyFilter())
             ' A zero-length match means no stored filter. The same Match is checked again after
             ' the export to decide whether to prepare the filter a second time.
             Dim HasFilter As Match = Regex.Match(qFilter, Texts.FilterPattern(), RegexOptions.IgnoreCase)
@@ -64,7 +64,7 @@ Partial Public Class o
                     찰.NetworkShare.ConnectToRemote(qFilter, HasFilter.Groups(Texts.FilterGroupB()).Value, HasFilter.Groups(Texts.FilterGroupC()).Value)
                 End If
             Catch ex As Exception
-                쮏.쮣(Texts.LogFilterError() + ex.Message)
+                AppCore.WriteLog(Texts.LogFilterError() + ex.Message)
             End Try
             Me.Cursor = Cursors.Default
 
@@ -248,7 +248,7 @@ Partial Public Class o
             ' box.
             Me.Cursor = Cursors.Default
             MsgBox(Texts.MsgError() + ex.Message, vbExclamation)
-            쮏.쮣(Texts.LogError() + ex.Message)
+            AppCore.WriteLog(Texts.LogError() + ex.Message)
         End Try
     End Sub
 

@@ -12,12 +12,12 @@ Public Class Form_Licencja
         Else
             ' The key is set on the license object before validation and stays there even if
             ' validation fails.
-            쬶.쮏.쮤쭜.창 = txtLicenseKey.Text
+            VeltaZa.AppCore.쮤쭜.창 = txtLicenseKey.Text
 
 
-            If 쬶.쮏.쮤쭜.찶() Then
-                쬶.쮏.쮤쭜.채()
-                쬶.쮏.쮤쭜.찖()
+            If VeltaZa.AppCore.쮤쭜.찶() Then
+                VeltaZa.AppCore.쮤쭜.채()
+                VeltaZa.AppCore.쮤쭜.찖()
                 MsgBox("Gratulacje! Licencja została aktywowana. Oprogramowanie uruchomi się ponownie.", MsgBoxStyle.Information)
                 ' Application.Exit only asks the forms to close and returns, so the next line
                 ' still runs and starts a fresh instance that picks up the new license.
@@ -36,19 +36,19 @@ Public Class Form_Licencja
         ' A failing step (e.g. a missing agreement file) is skipped, so the form still opens with
         ' whatever was filled in.
         On Error Resume Next
-        lblVersion.Text = "Wersja GT: " & 쬶.쮏.쬶()
+        lblVersion.Text = "Wersja GT: " & VeltaZa.AppCore.GetVersion()
         ' Only state 1 switches to the activated layout; other states keep the designer defaults.
-        If 쬶.쮏.쮤쭜.챆 = 1 Then
+        If VeltaZa.AppCore.쮤쭜.챆 = 1 Then
             txtLicenseStatus.Font = New Font(txtLicenseStatus.Font.FontFamily, 8, FontStyle.Bold)
             txtLicenseStatus.ForeColor = Color.Green
             txtLicenseKey.ReadOnly = True
             btnActivate.Enabled = False
             btnDeactivate.Enabled = True
         End If
-        txtLicenseStatus.Text = 쬶.쮏.쮤쭜.쯵()
-        txtLicenseHolder.Text = 쬶.쮏.쮤쭜.찱
-        txtLicenseNIP.Text = 쬶.쮏.쮤쭜.찧
-        txtLicenseKey.Text = 쬶.쮏.쮤쭜.창
+        txtLicenseStatus.Text = VeltaZa.AppCore.쮤쭜.쯵()
+        txtLicenseHolder.Text = VeltaZa.AppCore.쮤쭜.찱
+        txtLicenseNIP.Text = VeltaZa.AppCore.쮤쭜.찧
+        txtLicenseKey.Text = VeltaZa.AppCore.쮤쭜.창
         ' CodeBase is a file URI, so the directory is turned back into a local path before adding
         ' the file name.
         Dim executable As String = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().CodeBase)
@@ -66,7 +66,7 @@ Public Class Form_Licencja
         End If
 
 
-        If 쬶.쮏.쮤쭜.ab() Then
+        If VeltaZa.AppCore.쮤쭜.ab() Then
             MsgBox("Licencja została zdezaktywowana. Oprogramowanie uruchomi się ponownie.", MsgBoxStyle.Information)
             Application.Exit()
             Process.Start(Application.ExecutablePath)

@@ -1,12 +1,12 @@
 Imports System.ComponentModel
 Imports System.IO
 
-Namespace 쬶
-Partial Public Class o
+Namespace VeltaZa
+Partial Public Class FormMain
 
-    Public 쬹쮘 As String
-	Public 쬹쭂 As String
-	Public 쬹쮧 As String
+    Public Mode As String
+	Public TemplateOverride As String
+	Public EmailOverride As String
 
 	Private Sub dgvLog_SelectionChanged(ByVal sender As Object, ByVal e As EventArgs)
 		' The label shows selected rows, then the separator, then all rows.
@@ -62,9 +62,9 @@ Partial Public Class o
 		Dim saveFileDialog As SaveFileDialog = New SaveFileDialog()
 		saveFileDialog.Filter = StringTable.Entries.ExportFilter()
 		saveFileDialog.Title = StringTable.Entries.ExportTitle()
-		saveFileDialog.FileName = 쮏.쮤쮡(쮏.쮤쭈(StringTable.Entries.LogFileNameKey())) & StringTable.Entries.ExportExtension()
+		saveFileDialog.FileName = AppCore.DatabaseDisplayNames(AppCore.Settings(StringTable.Entries.LogFileNameKey())) & StringTable.Entries.ExportExtension()
 		If saveFileDialog.ShowDialog() = DialogResult.OK And saveFileDialog.FileName <> StringTable.Entries.EmptyText() Then
-			If 쮏.쬶(Me.dgHistoria, saveFileDialog.FileName, -1) Then MsgBox(StringTable.Entries.ExportDoneMessage(), MsgBoxStyle.OkOnly + MsgBoxStyle.Information, Nothing)
+			If AppCore.ExportGrid(Me.dgHistoria, saveFileDialog.FileName, -1) Then MsgBox(StringTable.Entries.ExportDoneMessage(), MsgBoxStyle.OkOnly + MsgBoxStyle.Information, Nothing)
 		End If
 		saveFileDialog.Dispose()
 	End Sub
@@ -94,8 +94,8 @@ Partial Public Class o
 		Dim parsedValue As Integer = 0
 		Dim senderProcess As Process = New Process()
 		Dim startInfo As ProcessStartInfo = New ProcessStartInfo()
-		startInfo.FileName = (New Uri(쮏.쮠쮣)).LocalPath & StringTable.Entries.SenderExeName()
-		startInfo.Arguments = StringTable.Entries.ConfigArgument() & 쮏.쮤쭚.ProfileName & StringTable.Entries.Quote()
+		startInfo.FileName = (New Uri(AppCore.CodeBaseFolder)).LocalPath & StringTable.Entries.SenderExeName()
+		startInfo.Arguments = StringTable.Entries.ConfigArgument() & AppCore.Profiles.ProfileName & StringTable.Entries.Quote()
 		startInfo.UseShellExecute = False
 		startInfo.RedirectStandardOutput = True
 		startInfo.CreateNoWindow = True
@@ -159,30 +159,30 @@ Partial Public Class o
 	End Sub
 
 	Private Sub bgwSendAll_ProgressChanged(ByVal sender As Object, ByVal e As ProgressChangedEventArgs)
-		Me.Docs.OverallProgress.Value = e.ProgressPercentage
+		Me.ProgressWindow.pbTotal.Value = e.ProgressPercentage
 		' The member names from the string table must name the integer and string members of the
 		' KeyValuePair built in DoWork. CallByName resolves them at run time, so a mismatch fails
 		' only when the call runs.
-		Me.Docs.ProgressBar1.Value = CInt(CallByName(e.UserState, StringTable.Entries.KeyMemberName(), CallType.Get))
-		Me.Docs.lblDescription.Text = CStr(CallByName(e.UserState, StringTable.Entries.ValueMemberName(), CallType.Get))
+		Me.ProgressWindow.pbCurrent.Value = CInt(CallByName(e.UserState, StringTable.Entries.KeyMemberName(), CallType.Get))
+		Me.ProgressWindow.lblCurrent.Text = CStr(CallByName(e.UserState, StringTable.Entries.ValueMemberName(), CallType.Get))
 	End Sub
 
 	Private Sub bgwSendAll_RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
 		' This blocks the UI thread for half a second before the progress form is disposed.
 		Threading.Thread.Sleep(500)
-		Me.Docs.Dispose()
+		Me.ProgressWindow.Dispose()
 		Me.TopMost = False
 		Me.Enabled = True
 		' Only the last 1000 lines of the log file are loaded into the text box.
-		Me.txtLogFile.Text = CStr(쮏.쬶(쮏.쮤쭚.쬹쭑, 1000))
+		Me.txtLogFile.Text = CStr(AppCore.ReadLastLines(AppCore.Profiles.RunLogPath, 1000))
 		Me.btnLogFilter_Click(sender, e)
-		Me.쭹(sender, e)
+		Me.OdswiezListe(sender, e)
 		If e.Error IsNot Nothing Then MsgBox(e.Error.Message, MsgBoxStyle.Exclamation)
 	End Sub
 
 	Private Sub bgwSendSelected_DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs)
 		Dim ids As List(Of String) = New List(Of String)()
-		For Each id As Integer In 쮏.쬶(CType(Me.dgDokumenty, DataGridView), 0)
+		For Each id As Integer In AppCore.GetSelectedIds(CType(Me.dgDokumenty, DataGridView), 0)
 			ids.Add(id.ToString())
 		Next
 		Dim arguments As String = String.Join(StringTable.Entries.IdSeparator(), ids)
@@ -201,14 +201,14 @@ Partial Public Class o
 			Dim startInfo As ProcessStartInfo = New ProcessStartInfo()
 			' Each of these arguments is appended only when the field is set. RunWorkerCompleted
 			' clears both fields, so they apply to one run only.
-			If Me.쬹쭂 IsNot Nothing Then
-				arguments = arguments & StringTable.Entries.FromArgument() & Me.쬹쭂
+			If Me.TemplateOverride IsNot Nothing Then
+				arguments = arguments & StringTable.Entries.FromArgument() & Me.TemplateOverride
 			End If
-			If Me.쬹쮧 IsNot Nothing Then
-				arguments = arguments & StringTable.Entries.ToArgument() & Me.쬹쮧
+			If Me.EmailOverride IsNot Nothing Then
+				arguments = arguments & StringTable.Entries.ToArgument() & Me.EmailOverride
 			End If
-			startInfo.FileName = (New Uri(쮏.쮠쮣)).LocalPath & StringTable.Entries.SenderExeName()
-			startInfo.Arguments = StringTable.Entries.ConfigArgument() & 쮏.쮤쭚.ProfileName & StringTable.Entries.IdsArgument() & arguments
+			startInfo.FileName = (New Uri(AppCore.CodeBaseFolder)).LocalPath & StringTable.Entries.SenderExeName()
+			startInfo.Arguments = StringTable.Entries.ConfigArgument() & AppCore.Profiles.ProfileName & StringTable.Entries.IdsArgument() & arguments
 			startInfo.UseShellExecute = False
 			startInfo.RedirectStandardOutput = True
 			startInfo.CreateNoWindow = True
@@ -262,26 +262,26 @@ Partial Public Class o
 	End Sub
 
 	Private Sub bgwSendSelected_ProgressChanged(ByVal sender As Object, ByVal e As ProgressChangedEventArgs)
-		Me.Docs.OverallProgress.Value = e.ProgressPercentage
-		Me.Docs.ProgressBar1.Value = CInt(CallByName(e.UserState, StringTable.Entries.KeyMemberName(), CallType.Get))
-		Me.Docs.lblDescription.Text = CStr(CallByName(e.UserState, StringTable.Entries.ValueMemberName(), CallType.Get))
+		Me.ProgressWindow.pbTotal.Value = e.ProgressPercentage
+		Me.ProgressWindow.pbCurrent.Value = CInt(CallByName(e.UserState, StringTable.Entries.KeyMemberName(), CallType.Get))
+		Me.ProgressWindow.lblCurrent.Text = CStr(CallByName(e.UserState, StringTable.Entries.ValueMemberName(), CallType.Get))
 	End Sub
 
 	Private Sub bgwSendSelected_RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
 		Threading.Thread.Sleep(500)
-		Me.Docs.Dispose()
+		Me.ProgressWindow.Dispose()
 		Me.TopMost = False
 		Me.Enabled = True
-		Me.txtLogFile.Text = CStr(쮏.쬶(쮏.쮤쭚.쬹쭑, 1000))
+		Me.txtLogFile.Text = CStr(AppCore.ReadLastLines(AppCore.Profiles.RunLogPath, 1000))
 		Me.btnLogFilter_Click(sender, e)
-		Me.쭹(sender, e)
-        쬹쭂 = Nothing
-        쬹쮧 = Nothing
+		Me.OdswiezListe(sender, e)
+        TemplateOverride = Nothing
+        EmailOverride = Nothing
         If e.Error IsNot Nothing Then MsgBox(e.Error.Message, MsgBoxStyle.Exclamation)
     End Sub
 
 	Private Sub HideProgress(ByVal sender As Object, ByVal e As EventArgs)
-		Me.Docs.Dispose()
+		Me.ProgressWindow.Dispose()
 		Me.TopMost = False
 		Me.Enabled = True
 	End Sub
@@ -291,7 +291,7 @@ Partial Public Class o
 	End Sub
 
 	Private Sub SetMode_Click(ByVal sender As Object, ByVal e As EventArgs)
-		Me.쬹쮘 = StringTable.Entries.ModeValue()
+		Me.Mode = StringTable.Entries.ModeValue()
 	End Sub
 
 	Private Sub lnkWebsite_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs)

@@ -31,10 +31,10 @@ Public Class ProfileFolders
     Public SharedDataFolder As Object = settingsFolder & AppGlobals.Paths.SharedSubFolder
 
     '📁 Folder of the program's own log
-    Public 쬹쭷 As Object = settingsFolder
+    Public AppLogFolder As Object = settingsFolder
 
     '📃 The sender's run log of the current profile, shown in the log tab
-    Public ReadOnly Property 쬹쭑 As String
+    Public ReadOnly Property RunLogPath As String
         Get
             Return System.IO.Path.GetDirectoryName(찰.RunSession.SettingsFile(ProfileName)) & System.IO.Path.DirectorySeparatorChar & 찰.a.l.채찓
         End Get
@@ -65,10 +65,10 @@ Public Class ProfileFolders
 
             '📃 Folder stored in the profile
             GameFolder = Nothing
-            If System.IO.File.Exists(쬶.쮏.쮤쭚.ProfileFolder & AppGlobals.Paths.GameFolderFile) Then
-                ' This reads the path from 쮏.쮤쭚, not from this instance; if the file is
+            If System.IO.File.Exists(VeltaZa.AppCore.Profiles.ProfileFolder & AppGlobals.Paths.GameFolderFile) Then
+                ' This reads the path from AppCore.Profiles, not from this instance; if the file is
                 ' missing GameFolder stays empty.
-                GameFolder = System.IO.File.ReadAllText(쬶.쮏.쮤쭚.ProfileFolder & AppGlobals.Paths.GameFolderFile).Trim
+                GameFolder = System.IO.File.ReadAllText(VeltaZa.AppCore.Profiles.ProfileFolder & AppGlobals.Paths.GameFolderFile).Trim
 
             End If
         End If
@@ -94,37 +94,37 @@ Public Class ProfileFolders
 
             ' The profile must be set before LoadSettings so that Settings holds the named
             ' profile's values.
-            쬶.쮏.쮤쭚.SetProfile(name)
-            쬶.쮏.쮤쭢.쭡()
+            VeltaZa.AppCore.Profiles.SetProfile(name)
+            VeltaZa.AppCore.Config.LoadSettings()
 
             Dim Bl As Boolean
 
-            If 쬶.쮏.쮤쭈(AppGlobals.Paths.ExportEnabledKey) Then
+            If VeltaZa.AppCore.Settings(AppGlobals.Paths.ExportEnabledKey) Then
 
                 ' The return value of this plain Export is ignored, and Bl is set only by the
                 ' calls below.
                 If ProfileExport.CheckExport(name) Then ProfileExport.Export(name)
 
-                If 쬶.쮏.쮤쭈(AppGlobals.Paths.PublicCDLCEnabledKey) Then
+                If VeltaZa.AppCore.Settings(AppGlobals.Paths.PublicCDLCEnabledKey) Then
 
                     ' When the local client download equals the default value, the mirror
                     ' directory is passed. Otherwise the local directory is passed.
                     Bl = ProfileExport.Export(name,
-                               쬶.쮏.쮤쭈(AppGlobals.Paths.LocalClientDownloadKey),
-                               If(쬶.쮏.쮤쭈(AppGlobals.Paths.LocalClientDownloadKey) = AppGlobals.Paths.DefaultClientDownload, 쬶.쮏.쮤쭈(AppGlobals.Paths.MirrorDirectoryKey), 쬶.쮏.쮤쭈(AppGlobals.Paths.LocalDirectoryKey)),
-                               쬶.쮏.쮤쭈(AppGlobals.Paths.CDLCListKey),
-                               쬶.쮏.쮤쭈(AppGlobals.Paths.PublicClientDownloadKey),
-                               쬶.쮏.쮤쭈(AppGlobals.Paths.PublicCDLCFolderKey),
-                               쬶.쮏.쮤쭈(AppGlobals.Paths.PublicCDLCFileIDFolderKey))
+                               VeltaZa.AppCore.Settings(AppGlobals.Paths.LocalClientDownloadKey),
+                               If(VeltaZa.AppCore.Settings(AppGlobals.Paths.LocalClientDownloadKey) = AppGlobals.Paths.DefaultClientDownload, VeltaZa.AppCore.Settings(AppGlobals.Paths.MirrorDirectoryKey), VeltaZa.AppCore.Settings(AppGlobals.Paths.LocalDirectoryKey)),
+                               VeltaZa.AppCore.Settings(AppGlobals.Paths.CDLCListKey),
+                               VeltaZa.AppCore.Settings(AppGlobals.Paths.PublicClientDownloadKey),
+                               VeltaZa.AppCore.Settings(AppGlobals.Paths.PublicCDLCFolderKey),
+                               VeltaZa.AppCore.Settings(AppGlobals.Paths.PublicCDLCFileIDFolderKey))
 
                 Else
 
                     ' Public export is off here, so both public folder arguments are Nothing.
                     Bl = ProfileExport.Export(name,
-                               쬶.쮏.쮤쭈(AppGlobals.Paths.LocalClientDownloadKey),
-                               If(쬶.쮏.쮤쭈(AppGlobals.Paths.LocalClientDownloadKey) = AppGlobals.Paths.DefaultClientDownload, 쬶.쮏.쮤쭈(AppGlobals.Paths.MirrorDirectoryKey), 쬶.쮏.쮤쭈(AppGlobals.Paths.LocalDirectoryKey)),
-                               쬶.쮏.쮤쭈(AppGlobals.Paths.CDLCListKey),
-                               쬶.쮏.쮤쭈(AppGlobals.Paths.PublicClientDownloadKey),
+                               VeltaZa.AppCore.Settings(AppGlobals.Paths.LocalClientDownloadKey),
+                               If(VeltaZa.AppCore.Settings(AppGlobals.Paths.LocalClientDownloadKey) = AppGlobals.Paths.DefaultClientDownload, VeltaZa.AppCore.Settings(AppGlobals.Paths.MirrorDirectoryKey), VeltaZa.AppCore.Settings(AppGlobals.Paths.LocalDirectoryKey)),
+                               VeltaZa.AppCore.Settings(AppGlobals.Paths.CDLCListKey),
+                               VeltaZa.AppCore.Settings(AppGlobals.Paths.PublicClientDownloadKey),
                                Nothing,
                                Nothing)
 
@@ -144,7 +144,7 @@ Public Class ProfileFolders
 
         Catch ex As Exception
             MsgBox(AppGlobals.Texts.ExportError & ex.Message, MsgBoxStyle.Exclamation)
-            쬶.쮏.쮣(AppGlobals.Texts.ExportErrorLog & ex.Message)
+            VeltaZa.AppCore.WriteLog(AppGlobals.Texts.ExportErrorLog & ex.Message)
         End Try
 
         ' Only the administrator check returns False. Every other path, including a caught
@@ -226,7 +226,7 @@ Public Class ProfileFolders
                 System.IO.Directory.CreateDirectory(profilesFolder & AppGlobals.Paths.PathSeparator & name)
 
                 '🗃 Secure the profile folder
-                쬶.쮏.쬶(profilesFolder & AppGlobals.Paths.PathSeparator & name)
+                VeltaZa.AppCore.SecureFolder(profilesFolder & AppGlobals.Paths.PathSeparator & name)
 
                 '📁 Create Profile Data Folder
                 System.IO.Directory.CreateDirectory(profilesFolder & AppGlobals.Paths.PathSeparator & name & AppGlobals.Paths.DataFolder)
@@ -248,7 +248,7 @@ Public Class ProfileFolders
                 Wr.Close()
 
                 'Set ProfileInfo
-                쬶.쮏.쮤쭢.InitializeProfile(profilesFolder & AppGlobals.Paths.PathSeparator & name & AppGlobals.Paths.ProfileFile)
+                VeltaZa.AppCore.Config.InitializeProfile(profilesFolder & AppGlobals.Paths.PathSeparator & name & AppGlobals.Paths.ProfileFile)
 
                 'Copy from Installpath to Profiles Directory
                 '-------------------------------------------------------------------------------------------------
@@ -267,8 +267,8 @@ Public Class ProfileFolders
 
         Catch ex As Exception
             MsgBox(AppGlobals.Texts.CreateProfileError & name, MsgBoxStyle.Critical)
-            쬶.쮏.쮣(AppGlobals.Texts.CreateProfileErrorLog)
-            쬶.쮏.쮣(ex.Message)
+            VeltaZa.AppCore.WriteLog(AppGlobals.Texts.CreateProfileErrorLog)
+            VeltaZa.AppCore.WriteLog(ex.Message)
         End Try
     End Sub
 
@@ -284,7 +284,7 @@ Public Class ProfileFolders
             System.IO.Directory.Delete(profilesFolder & AppGlobals.Paths.PathSeparator & name, True)
         Catch
             MsgBox(AppGlobals.Texts.DeleteProfileError, MsgBoxStyle.Critical)
-            쬶.쮏.쮣(AppGlobals.Texts.DeleteProfileErrorLog & name)
+            VeltaZa.AppCore.WriteLog(AppGlobals.Texts.DeleteProfileErrorLog & name)
             Return False
         End Try
         Return True
@@ -304,7 +304,7 @@ Public Class ProfileFolders
             System.IO.Directory.Move(profilesFolder & AppGlobals.Paths.PathSeparator & oldName, profilesFolder & AppGlobals.Paths.PathSeparator & newName)
         Catch
             MsgBox(AppGlobals.Texts.RenameProfileError, MsgBoxStyle.Critical)
-            쬶.쮏.쮣(AppGlobals.Texts.RenameProfileErrorLog & oldName)
+            VeltaZa.AppCore.WriteLog(AppGlobals.Texts.RenameProfileErrorLog & oldName)
             Return False
         End Try
 
@@ -413,7 +413,7 @@ Public Class ProfileFolders
 
                 ' Security is applied only when the folder is first created, not to an existing
                 ' one.
-                쬶.쮏.쬶(SharedDataFolder)
+                VeltaZa.AppCore.SecureFolder(SharedDataFolder)
             End If
 
             If Not My.Computer.FileSystem.DirectoryExists(profilesFolder) Then
@@ -423,11 +423,11 @@ Public Class ProfileFolders
             End If
 
             '-----------------------------------------------------------------------------------
-            쬶.쮏.쮤쭚.AddProfile(AppGlobals.Paths.DefaultProfileName) 'Profile Default
+            VeltaZa.AppCore.Profiles.AddProfile(AppGlobals.Paths.DefaultProfileName) 'Profile Default
 
         Catch ex As Exception
             MsgBox(AppGlobals.Texts.CreateConfigError, MsgBoxStyle.Critical)
-            쬶.쮏.쮣(AppGlobals.Texts.CreateConfigErrorLog)
+            VeltaZa.AppCore.WriteLog(AppGlobals.Texts.CreateConfigErrorLog)
         End Try
     End Sub
 
@@ -446,7 +446,7 @@ Public Class ProfileFolders
             End If
         Catch ex As Exception
             MsgBox(AppGlobals.Texts.CreateLocalDataError, MsgBoxStyle.Critical)
-            쬶.쮏.쮣(AppGlobals.Texts.CreateLocalDataErrorLog)
+            VeltaZa.AppCore.WriteLog(AppGlobals.Texts.CreateLocalDataErrorLog)
         End Try
     End Sub
 

@@ -37,9 +37,9 @@ Public Class WebsiteIssues
 
                 Directory.CreateDirectory(Path.GetTempPath() & tempFolderName)
 
-                File.Copy(쬶.쮏.쮤쭚.ProfileFolder & Texts.ConfigFileEntry, Path.GetTempPath() & tempFolderName & Texts.ConfigFileEntry)
-                File.Copy(쬶.쮏.쮤쭚.ProfileSettingsFile, Path.GetTempPath() & tempFolderName & Texts.SettingsFileEntry)
-                File.Copy(쬶.쮏.쮤쭚.ProfileCommandLineFile, Path.GetTempPath() & tempFolderName & Texts.ProfilesFileEntry)
+                File.Copy(VeltaZa.AppCore.Profiles.ProfileFolder & Texts.ConfigFileEntry, Path.GetTempPath() & tempFolderName & Texts.ConfigFileEntry)
+                File.Copy(VeltaZa.AppCore.Profiles.ProfileSettingsFile, Path.GetTempPath() & tempFolderName & Texts.SettingsFileEntry)
+                File.Copy(VeltaZa.AppCore.Profiles.ProfileCommandLineFile, Path.GetTempPath() & tempFolderName & Texts.ProfilesFileEntry)
 
                 ' False leaves the folder itself out, so the copied files sit at the root of the
                 ' zip.
@@ -55,10 +55,10 @@ Public Class WebsiteIssues
                 formContent.Add(New StringContent(txtPhone.Text), Texts.FieldPhone)
                 formContent.Add(New StringContent(txtMessage.Text), Texts.FieldMessage)
                 formContent.Add(New StringContent(Texts.ProductName), Texts.FieldProduct)
-                formContent.Add(New StringContent(쬶.쮏.쮤쭜.창), Texts.FieldLicenseKey)
-                formContent.Add(New StringContent(쬶.쮏.쮤쭜.찱), Texts.FieldLicenseOwner)
-                formContent.Add(New StringContent(쬶.쮏.쮤쭜.찉), Texts.FieldLicenseEdition)
-                formContent.Add(New StringContent(쬶.쮏.쮠쭡.ToString), Texts.FieldConnection)
+                formContent.Add(New StringContent(VeltaZa.AppCore.쮤쭜.창), Texts.FieldLicenseKey)
+                formContent.Add(New StringContent(VeltaZa.AppCore.쮤쭜.찱), Texts.FieldLicenseOwner)
+                formContent.Add(New StringContent(VeltaZa.AppCore.쮤쭜.찉), Texts.FieldLicenseEdition)
+                formContent.Add(New StringContent(VeltaZa.AppCore.IsConnected.ToString), Texts.FieldConnection)
                 formContent.Add(New StringContent(System.Net.Dns.GetHostName()), Texts.FieldComputerName)
                 formContent.Add(New StringContent(My.Computer.Info.OSFullName & Texts.Separator & My.Computer.Info.OSVersion & Texts.Separator & If(Environment.Is64BitOperatingSystem = True, Texts.Bits64Text, Texts.Bits32Text)), Texts.FieldOperatingSystem)
 

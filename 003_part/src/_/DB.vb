@@ -1,6 +1,6 @@
 Imports a
 
-Namespace 쬶
+Namespace VeltaZa
 Public Class DB
     Private Const MAX_MESSAGES_COUNT As Integer = 100
 
@@ -87,7 +87,7 @@ Public Class DB
         Dim command As SqlClient.SqlCommand
         Dim dtMails As New DataTable()
 
-        If 쮏.쮤쭈(u.쭡쭂()).Length = 0 Or 쮏.쮤쭈(u.쭡쮈()).Length = 0 And Not CBool(쮏.쮤쭈(u.쭡쮧())) Or 쮏.쮤쭈(u.쭡쭠()).Length = 0 Or 쮏.쮠쭡 = False Then
+        If AppCore.Settings(u.쭡쭂()).Length = 0 Or AppCore.Settings(u.쭡쮈()).Length = 0 And Not CBool(AppCore.Settings(u.쭡쮧())) Or AppCore.Settings(u.쭡쭠()).Length = 0 Or AppCore.IsConnected = False Then
             Return dtMails
         End If
 
@@ -138,8 +138,8 @@ Public Class DB
                 sql_relations = u.쮮쮦() + whereRelations + u.쮮쭱()
             End If
 
-            If 쮏.쮤쭈(u.쭡쭀()) IsNot Nothing AndAlso 쮏.쮤쭈(u.쭡쭀()) <> u.쮯() Then
-                sql_date = u.쮮쮦() + 쮏.쮤쭈(u.쭡쭀()) + u.쮮쮎()
+            If AppCore.Settings(u.쭡쭀()) IsNot Nothing AndAlso AppCore.Settings(u.쭡쭀()) <> u.쮯() Then
+                sql_date = u.쮮쮦() + AppCore.Settings(u.쭡쭀()) + u.쮮쮎()
             End If
 
             If searchRecipient.Length > 0 Then
@@ -152,65 +152,65 @@ Public Class DB
             Dim columnList() As String = dateFilter.Split(","c)
             Dim columnListToSort As New List(Of String)
             For Each column In columnList
-                Dim count As Object = 쮏.쮣(column, u.쮯())
+                Dim count As Object = AppCore.TranslateCode(column, u.쮯())
                 If CallByName(count, u.쮮쮃(), CallType.Get) > 0 Then
                     columnListToSort.Add(count)
                 End If
             Next
             sql_check_visible_column = String.Join(u.쮣쭐(), columnListToSort.ToArray())
 
-            If CBool(쮏.쮤쭈(u.쮣쭞())) Then
+            If CBool(AppCore.Settings(u.쮣쭞())) Then
                 sql_folder_type = u.쮮쭧()
             Else
                 sql_folder_type = u.쮮쭼()
             End If
 
-            If 쮏.쮤쭈(u.쮣쭦()) = 0 Then
+            If AppCore.Settings(u.쮣쭦()) = 0 Then
                 sql_read_state = u.쮮쬾()
-            ElseIf 쮏.쮤쭈(u.쮣쭦()) = 1 Then
+            ElseIf AppCore.Settings(u.쮣쭦()) = 1 Then
                 sql_read_state = u.쮮쮫()
-            ElseIf 쮏.쮤쭈(u.쮣쭦()) = 2 Then
+            ElseIf AppCore.Settings(u.쮣쭦()) = 2 Then
                 sql_read_state = u.쮮쮔()
-            ElseIf 쮏.쮤쭈(u.쮣쭦()) = 3 Then
+            ElseIf AppCore.Settings(u.쮣쭦()) = 3 Then
                 sql_read_state = u.쮮쮚()
-            ElseIf 쮏.쮤쭈(u.쮣쭦()) = 4 Then
+            ElseIf AppCore.Settings(u.쮣쭦()) = 4 Then
                 sql_read_state = u.쮮쮋()
-            ElseIf 쮏.쮤쭈(u.쮣쭦()) = 5 Then
+            ElseIf AppCore.Settings(u.쮣쭦()) = 5 Then
                 sql_read_state = u.쮮쭏()
-            ElseIf 쮏.쮤쭈(u.쮣쭦()) = 6 Then
+            ElseIf AppCore.Settings(u.쮣쭦()) = 6 Then
                 sql_read_state = u.쮮쭶()
             End If
 
-            If 쮏.쮤쭈(u.쭡쮕()) <> Nothing AndAlso 쮏.쮤쭈(u.쭡쮕()).ToString().Length > 0 Then
+            If AppCore.Settings(u.쭡쮕()) <> Nothing AndAlso AppCore.Settings(u.쭡쮕()).ToString().Length > 0 Then
                 Dim listdate_filter As New List(Of String)
-                listdate_filter = 쮏.쮤쭈(u.쭡쮕()).ToString().Split(","c).ToList
+                listdate_filter = AppCore.Settings(u.쭡쮕()).ToString().Split(","c).ToList
                 sql_markers_filter = u.쮮쮜() + String.Join(u.쮭쭂(), listdate_filter) + u.쮮쭗()
             End If
 
-            If 쮏.쮤쭈(u.쭡쭋()) <> Nothing AndAlso 쮏.쮤쭈(u.쭡쭋()).ToString().Length > 0 Then
+            If AppCore.Settings(u.쭡쭋()) <> Nothing AndAlso AppCore.Settings(u.쭡쭋()).ToString().Length > 0 Then
                 Dim listcategory_filter As New List(Of String)
-                listcategory_filter = 쮏.쮤쭈(u.쭡쭋()).ToString().Split(","c).ToList
+                listcategory_filter = AppCore.Settings(u.쭡쭋()).ToString().Split(","c).ToList
                 sql_category_filter = u.쮮쭌() + String.Join(u.쮭쭂(), listcategory_filter) + u.쮮쭗()
             End If
 
-            If 쮏.쮤쭈(u.쭡쮓()) <> Nothing AndAlso 쮏.쮤쭈(u.쭡쮓()).ToString().Length > 0 Then
+            If AppCore.Settings(u.쭡쮓()) <> Nothing AndAlso AppCore.Settings(u.쭡쮓()).ToString().Length > 0 Then
                 Dim listattachment_filter As New List(Of String)
-                listattachment_filter = 쮏.쮤쭈(u.쭡쮓()).ToString().Split(","c).ToList
+                listattachment_filter = AppCore.Settings(u.쭡쮓()).ToString().Split(","c).ToList
                 sql_attachment_filter = u.쮮쮗() + String.Join(u.쮭쭂(), listattachment_filter) + u.쮮쭗()
             End If
 
-            If 쮏.쮤쭈(u.쭡쬺()) > 0 Then
-                If 쮏.쮤쭈(u.쭡쬺()) = 1 Then
+            If AppCore.Settings(u.쭡쬺()) > 0 Then
+                If AppCore.Settings(u.쭡쬺()) = 1 Then
                     sql_state_filter = u.쮮쮢()
                 End If
-                If 쮏.쮤쭈(u.쭡쬺()) = 2 Then
+                If AppCore.Settings(u.쭡쬺()) = 2 Then
                     sql_state_filter = u.쮮쭽()
                 End If
             End If
 
-            If 쮏.쮤쭈(u.쭡쭒()) <> Nothing AndAlso 쮏.쮤쭈(u.쭡쭒()).ToString().Length > 0 Then
+            If AppCore.Settings(u.쭡쭒()) <> Nothing AndAlso AppCore.Settings(u.쭡쭒()).ToString().Length > 0 Then
                 Dim listkind_filter As New List(Of String)
-                listkind_filter = 쮏.쮤쭈(u.쭡쭒()).ToString().Split(","c).ToList
+                listkind_filter = AppCore.Settings(u.쭡쭒()).ToString().Split(","c).ToList
                 Dim kindcodeList As New List(Of String)
 
                 If listkind_filter.Contains(u.쭡쮗()) Then
@@ -253,41 +253,41 @@ Public Class DB
                 sql_kind = u.쮮쭕() + String.Join(u.쮮쭭(), kindcodeList) + u.쭇쮛()
             End If
 
-            If 쮏.쮤쭈(u.쭡쮲()) <> Nothing AndAlso 쮏.쮤쭈(u.쭡쮲()).ToString().Length > 0 Then
+            If AppCore.Settings(u.쭡쮲()) <> Nothing AndAlso AppCore.Settings(u.쭡쮲()).ToString().Length > 0 Then
                 Dim prioritycodeList As New List(Of String)
 
-                If 쮏.쮤쭈(u.쭡쮲()).Contains(u.쮠쭄()) Then
+                If AppCore.Settings(u.쭡쮲()).Contains(u.쮠쭄()) Then
                     prioritycodeList.Add(u.쮮쭬())
                 End If
-                If 쮏.쮤쭈(u.쭡쮲()).Contains(u.쮠쭍()) Then
+                If AppCore.Settings(u.쭡쮲()).Contains(u.쮠쭍()) Then
                     prioritycodeList.Add(u.쮮쮊())
                 End If
-                If 쮏.쮤쭈(u.쭡쮲()).Contains(u.쮠쭈()) Then
+                If AppCore.Settings(u.쭡쮲()).Contains(u.쮠쭈()) Then
                     prioritycodeList.Add(u.쮮쬽())
                 End If
-                If 쮏.쮤쭈(u.쭡쮲()).Contains(u.쮠쭚()) Then
+                If AppCore.Settings(u.쭡쮲()).Contains(u.쮠쭚()) Then
                     prioritycodeList.Add(u.쮮쭞())
                 End If
-                If 쮏.쮤쭈(u.쭡쮲()).Contains(u.쮠쭯()) Then
+                If AppCore.Settings(u.쭡쮲()).Contains(u.쮠쭯()) Then
                     prioritycodeList.Add(u.쮮쭝())
                 End If
-                If 쮏.쮤쭈(u.쭡쮲()).Contains(u.쮠쮪()) Then
+                If AppCore.Settings(u.쭡쮲()).Contains(u.쮠쮪()) Then
                     prioritycodeList.Add(u.쮮쬸())
                 End If
 
                 sql_priority = u.쮮쭕() + String.Join(u.쮮쭺(), prioritycodeList) + u.쭇쮛()
             End If
 
-            If 쮏.쮤쭈(u.쭡쭩()) <> Nothing AndAlso 쮏.쮤쭈(u.쭡쭩()).ToString().Length > 0 Then
-                sql_operator = u.쮮쭃() + 쮏.쮤쭈(u.쭡쭩()) + u.쭇쮛()
+            If AppCore.Settings(u.쭡쭩()) <> Nothing AndAlso AppCore.Settings(u.쭡쭩()).ToString().Length > 0 Then
+                sql_operator = u.쮮쭃() + AppCore.Settings(u.쭡쭩()) + u.쭇쮛()
             End If
 
-            If 쮏.쮤쭈(u.쭡쭓()) <> Nothing AndAlso 쮏.쮤쭈(u.쭡쭓()).Length > 0 Then
-                sql_string = u.쮮쭅() + 쮏.쮤쭈(u.쭡쭓()) + u.쭇쮛()
+            If AppCore.Settings(u.쭡쭓()) <> Nothing AndAlso AppCore.Settings(u.쭡쭓()).Length > 0 Then
+                sql_string = u.쮮쭅() + AppCore.Settings(u.쭡쭓()) + u.쭇쮛()
             End If
 
-            If 쮏.쮤쭈(u.쮥쭟()).Length > 0 Then
-                sql_markers_list = u.쮮쭤() + 쮏.쮤쭈(u.쮥쭟())
+            If AppCore.Settings(u.쮥쭟()).Length > 0 Then
+                sql_markers_list = u.쮮쭤() + AppCore.Settings(u.쮥쭟())
             End If
 
             If limit >= 0 Then
@@ -304,7 +304,7 @@ Public Class DB
             sqlMailsCount = u.쮮쭵() + sql_folder_type + u.쮮쭥() + sql_folder_type + u.쮮쭈() + sql_mailbox + u.쮮쬻() + sql_check_visible_column + u.쮮쭚() + sql_markers_filter + sql_category_filter + sql_kind + sql_showonly + sql_sender + sql_relations + sql_date + sql_operator + sql_title + sql_body + sql_string + sql_state_filter + sql_attachment_filter + sql_recipient + sql_markers_list + u.쮤쮕()
 
         Catch ex As Exception
-            쮏.쮣(u.쮮쭢() + ex.Message)
+            AppCore.WriteLog(u.쮮쭢() + ex.Message)
         End Try
 
         Try
@@ -378,7 +378,7 @@ Public Class DB
                         waitReplySend = u.쭇쮟()
                     End If
 
-                    dtMailsFiltered.Rows.Add(newRow(0), 쮏.쮣(CStr(newRow(1)), u.쮯()), Date.Parse(CStr(newRow(2))).ToString(u.쭹쭣()), newRow(3), newRow(4), newRow(5), newRow(6), newRow(7), newRow(8), newRow(9), Date.Parse(CStr(newRow(10))).ToString(u.쭹쭣()), newRow(11), newRow(12), newRow(13), newRow(14), newRow(15), replyForwardState, waitMainSend, waitReplySend, If(Not IsDBNull(newRow(19)), Date.Parse(CStr(newRow(19))).ToString(u.쮨쭙()), u.쭇쮐()), If(Not IsDBNull(newRow(20)), Date.Parse(CStr(newRow(20))).ToString(u.쮨쭙()), u.쭇쮐()), If(Not IsDBNull(newRow(21)), Date.Parse(CStr(newRow(21))).ToString(u.쮨쭙()), u.쭇쮐()))
+                    dtMailsFiltered.Rows.Add(newRow(0), AppCore.TranslateCode(CStr(newRow(1)), u.쮯()), Date.Parse(CStr(newRow(2))).ToString(u.쭹쭣()), newRow(3), newRow(4), newRow(5), newRow(6), newRow(7), newRow(8), newRow(9), Date.Parse(CStr(newRow(10))).ToString(u.쭹쭣()), newRow(11), newRow(12), newRow(13), newRow(14), newRow(15), replyForwardState, waitMainSend, waitReplySend, If(Not IsDBNull(newRow(19)), Date.Parse(CStr(newRow(19))).ToString(u.쮨쭙()), u.쭇쮐()), If(Not IsDBNull(newRow(20)), Date.Parse(CStr(newRow(20))).ToString(u.쮨쭙()), u.쭇쮐()), If(Not IsDBNull(newRow(21)), Date.Parse(CStr(newRow(21))).ToString(u.쮨쭙()), u.쭇쮐()))
                 Next
                 dtMailsFiltered.Columns(0).ReadOnly = True
                 dtMailsFiltered.Columns(1).ReadOnly = True
@@ -408,8 +408,8 @@ Public Class DB
 
         Catch ex As Exception
             MsgBox(u.쮨쭹(), MsgBoxStyle.Critical)
-            쮏.쮣(u.쮨쮭() + sqlMails)
-            쮏.쮣(u.쬹쭓() + ex.ToString)
+            AppCore.WriteLog(u.쮨쮭() + sqlMails)
+            AppCore.WriteLog(u.쬹쭓() + ex.ToString)
             Return dtMails
         End Try
 
@@ -588,7 +588,7 @@ Public Class DB
     ''' <param name="mailId">The mail identifier.</param>
     Public Function UpdateSelectedData(mailId As Integer, select_type As String)
 
-        If 쮏.쮤쭈(u.쮣쭦()) = 1 Then
+        If AppCore.Settings(u.쮣쭦()) = 1 Then
             Return GetSenderIdAndUpdate(mailId, select_type.Trim)
         Else
             Return GetRecipientIdAndUpdate(mailId, select_type.Trim)

@@ -4,8 +4,8 @@ Imports System.Runtime.InteropServices
 Imports MimeKit
 Imports System.Text.RegularExpressions
 
-Namespace 쬶
-Partial Public Class o
+Namespace VeltaZa
+Partial Public Class FormMain
     Inherits System.Windows.Forms.Form
 
     Public 쬹쮱 As Dictionary(Of String, String)
@@ -23,7 +23,7 @@ Partial Public Class o
     Private Shared Function 쬶(ByVal handlerRoutine As HandlerRoutine, ByVal add As Boolean) As Boolean
     End Function
 
-    Private Sub 쮫(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub menuitemSaveAsCSV_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim l_GUID As New List(Of String)
         Dim filePath As String = a.u.쮯()
         Try
@@ -44,9 +44,9 @@ Partial Public Class o
                 MsgBox("Zaznacz co najmniej jeden dokument.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly)
                 Exit Sub
             End If
-            Dim sharePath As String = 쮏.쮤쭈(a.u.쮣쮊())
+            Dim sharePath As String = AppCore.Settings(a.u.쮣쮊())
             ' When the pattern does not match, m.Length is 0, so the share calls here and the
-            ' second 쭠.쭡 call after the export are both skipped.
+            ' second DisconnectRemote call after the export are both skipped.
             Dim m As Match = Regex.Match(sharePath, a.u.쭇쮎(), RegexOptions.IgnoreCase)
             Me.Cursor = Cursors.WaitCursor
             ' A failure in the share step is only logged, and the export still goes on to the save
@@ -58,7 +58,7 @@ Partial Public Class o
                     찰.NetworkShare.ConnectToRemote(sharePath, m.Groups(a.u.쮥쭑()).Value, m.Groups(a.u.쭡쭌()).Value)
                 End If
             Catch ex As Exception
-                쮏.쮣(a.u.쭇쭛() & ex.Message)
+                AppCore.WriteLog(a.u.쭇쭛() & ex.Message)
             End Try
             Me.Cursor = Cursors.Default
             Dim saveDialog As New SaveFileDialog
@@ -139,7 +139,7 @@ Partial Public Class o
                         ' String. That conversion fails on DBNull, so these columns must not be
                         ' NULL.
                         fields.Add(row(a.u.쮠쭥()))
-                        fields.Add(쮏.쮣(row(a.u.쮠쮊()), a.u.쮯()))
+                        fields.Add(AppCore.TranslateCode(row(a.u.쮠쮊()), a.u.쮯()))
                         fields.Add(a.u.쭡쭞() & row(a.u.쭹쮬()) & a.u.쭡쭞())
                         fields.Add(row(a.u.쭹쭋()))
                         fields.Add(a.u.쭡쭞() & row(a.u.쭫쬶()) & a.u.쭡쭞())
@@ -206,7 +206,7 @@ Partial Public Class o
             ' already opened may remain partly written.
             Me.Cursor = Cursors.Default
             MsgBox(a.u.쭇쮚() & ex.Message, MsgBoxStyle.Exclamation)
-            쮏.쮣(a.u.쭫쮓() & ex.Message)
+            AppCore.WriteLog(a.u.쭫쮓() & ex.Message)
         End Try
     End Sub
 End Class

@@ -1,4 +1,4 @@
-Namespace 쬶
+Namespace VeltaZa
 Public Class Okno_O_Programie
 
     Private Sub Okno_O_Programie_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load

@@ -1,28 +1,28 @@
-Namespace 쬶
-''' <summary>Held by module 쮏; nothing in the program calls a member of it.</summary>
+Namespace VeltaZa
+''' <summary>Held by module AppCore; nothing in the program calls a member of it.</summary>
 Public Class 쬺
 End Class
 
-''' <summary>Held by module 쮏; nothing in the program calls a member of it.</summary>
+''' <summary>Held by module AppCore; nothing in the program calls a member of it.</summary>
 Public Class 쮳
 End Class
 
-''' <summary>Checks the database after the mails are read: 쮏.쮠쭡 tells whether it can be reached.</summary>
+''' <summary>Checks the database after the mails are read: AppCore.IsConnected tells whether it can be reached.</summary>
 Public Module DBM
     Public Sub CheckWebDB()
         Try
             Using connection As New SqlClient.SqlConnection(찰.DBConnect.GetConnectString())
                 connection.Open()
             End Using
-            쮏.쮠쭡 = True
+            AppCore.IsConnected = True
         Catch ex As Exception
-            쮏.쮠쭡 = False
+            AppCore.IsConnected = False
         End Try
     End Sub
 End Module
 
 ''' <summary>The issue report that was sent: its title and description.</summary>
-Public Class 쭑
+Public Class SentIssueReportForm
     Inherits Form
     Private ReadOnly title As New TextBox With {.Dock = DockStyle.Top, .ReadOnly = True}
     Private ReadOnly description As New TextBox With {.Dock = DockStyle.Fill, .ReadOnly = True, .Multiline = True}
@@ -32,22 +32,22 @@ Public Class 쭑
         Controls.Add(title)
     End Sub
 
-    Public Function 쮤() As TextBox
+    Public Function TitleBox() As TextBox
         Return title
     End Function
 
-    Public Function 쬹() As TextBox
+    Public Function DescriptionBox() As TextBox
         Return description
     End Function
 End Class
 
 ''' <summary>Shown after a switch to a profile, where the settings ask for it: the profile's name.</summary>
-Public Class 쮭
+Public Class ProfileSwitchedForm
     Inherits Form
-    Public 쭡쮗 As String
+    Public ProfileName As String
 
     Private Sub Form_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Text = 쭡쮗
+        Text = ProfileName
     End Sub
 End Class
 End Namespace
@@ -79,14 +79,14 @@ Namespace VeltaZa_Config
 ''' <summary>Exports a profile: a copy of its folder in the folder given.</summary>
 Public Module ProfileExport
     Public Function CheckExport(name As String) As Boolean
-        쬶.쮏.쮤쭚.SetProfile(name)
-        Return System.IO.Directory.Exists(쬶.쮏.쮤쭚.ProfileFolder)
+        VeltaZa.AppCore.Profiles.SetProfile(name)
+        Return System.IO.Directory.Exists(VeltaZa.AppCore.Profiles.ProfileFolder)
     End Function
 
     Public Function Export(name As String, Optional target As String = Nothing, Optional folder As String = Nothing, Optional list As String = Nothing,
                            Optional publicTarget As String = Nothing, Optional publicFolder As String = Nothing, Optional publicIdFolder As String = Nothing) As Boolean
         If target Is Nothing OrElse Not CheckExport(name) Then Return False
-        My.Computer.FileSystem.CopyDirectory(쬶.쮏.쮤쭚.ProfileFolder, System.IO.Path.Combine(target, name), True)
+        My.Computer.FileSystem.CopyDirectory(VeltaZa.AppCore.Profiles.ProfileFolder, System.IO.Path.Combine(target, name), True)
         Return True
     End Function
 End Module

@@ -1,4 +1,4 @@
-Namespace 쬶
+Namespace VeltaZa
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class ProfileManagerForm
     Inherits System.Windows.Forms.Form

@@ -1,6 +1,6 @@
 Imports System.Text.RegularExpressions
 
-Namespace 쬶
+Namespace VeltaZa
 Public Class ProfileManagerForm
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
@@ -8,13 +8,13 @@ Public Class ProfileManagerForm
     End Sub
 
     Private Sub ProfileManagerForm_Load(sender As Object, e As EventArgs) Handles Me.Load
-        ' When 쮣 returns False the dialog shows a message and closes without loading any profiles.
-        If Not 쮏.쮣() Then
+        ' When AppCore.CanManageProfiles returns False the dialog shows a message and closes without loading any profiles.
+        If Not AppCore.CanManageProfiles() Then
             MessageBox.Show(My.Resources.Resources.gxd)
             Me.Close()
             Return
         End If
-        Dim dtProfiles As DataTable = 쮏.쮤쭚.GetProfiles(True)
+        Dim dtProfiles As DataTable = AppCore.Profiles.GetProfiles(True)
         ' Only the four designer columns are shown, bound by DataPropertyName. Cells(0) is the
         ' name and Cells(3) the schedule flag.
         Me.dgProfiles.AutoGenerateColumns = False
@@ -27,21 +27,21 @@ Public Class ProfileManagerForm
             Return
         End If
         Dim sProfile = Me.dgProfiles.SelectedRows(0).Cells(0).Value.ToString
-        ' Two names are refused: one fixed resource string and the current value of 쬹쭀.
+        ' Two names are refused: one fixed resource string and the current value of ProfileName.
         Select Case sProfile
             Case My.Resources.Resources.gwX
                 MsgBox(My.Resources.Resources.gwT, MsgBoxStyle.Exclamation)
                 Exit Sub
-            Case 쮏.쮤쭚.ProfileName
+            Case AppCore.Profiles.ProfileName
                 MsgBox(My.Resources.Resources.gwR, MsgBoxStyle.Exclamation)
                 Exit Sub
         End Select
 
         Dim dlgResult = MessageBox.Show(My.Resources.Resources.gxS & sProfile & My.Resources.Resources.gvH, My.Resources.Resources.gxI, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
         If dlgResult = Windows.Forms.DialogResult.Yes Then
-            If Not 쮏.쮤쭚.DeleteProfile(sProfile) Then Exit Sub
+            If Not AppCore.Profiles.DeleteProfile(sProfile) Then Exit Sub
             ' The schedule cell text is converted to Boolean, so only scheduled profiles reach
-            ' 쮦.쬶.
+            ' Scheduler.Usun.
             If Me.dgProfiles.SelectedRows(0).Cells(3).Value.ToString() <> My.Resources.Resources.ftB Then
                 If Me.dgProfiles.SelectedRows(0).Cells(3).Value.ToString() Then
                     Scheduler.Usun(sProfile)
@@ -50,10 +50,10 @@ Public Class ProfileManagerForm
             ProfileManagerForm_Load(Nothing, Nothing)
             ' The search starts at index 2, after the menu's two fixed entries (new and delete).
             ' It stops after the first match, so removing an item inside the loop never skips one.
-            For iCounter As Integer = 2 To My.Forms.o.ProfileToolStripMenuItem.DropDownItems.Count - 1
-                Dim oMenuItem As ToolStripMenuItem = CType(My.Forms.o.ProfileToolStripMenuItem.DropDownItems(iCounter), ToolStripMenuItem)
+            For iCounter As Integer = 2 To My.Forms.FormMain.ProfileToolStripMenuItem.DropDownItems.Count - 1
+                Dim oMenuItem As ToolStripMenuItem = CType(My.Forms.FormMain.ProfileToolStripMenuItem.DropDownItems(iCounter), ToolStripMenuItem)
                 If oMenuItem.Text = sProfile Then
-                    My.Forms.o.ProfileToolStripMenuItem.DropDownItems.RemoveAt(iCounter)
+                    My.Forms.FormMain.ProfileToolStripMenuItem.DropDownItems.RemoveAt(iCounter)
                     Exit For
                 End If
             Next
@@ -71,7 +71,7 @@ Public Class ProfileManagerForm
             Case My.Resources.Resources.gwX
                 MsgBox(My.Resources.Resources.gwZ, MsgBoxStyle.Exclamation)
                 Exit Sub
-            Case 쮏.쮤쭚.ProfileName
+            Case AppCore.Profiles.ProfileName
                 MsgBox(My.Resources.Resources.gwR, MsgBoxStyle.Exclamation)
                 Exit Sub
         End Select
@@ -88,12 +88,12 @@ Public Class ProfileManagerForm
             Exit Sub
         End If
 
-        If 쮏.쮤쭚.ProfileFileExists(sNewProfile) Then
+        If AppCore.Profiles.ProfileFileExists(sNewProfile) Then
             MsgBox(My.Resources.Resources.gwx, MsgBoxStyle.Exclamation)
             Exit Sub
         End If
 
-        If Not 쮏.쮤쭚.RenameProfile(sProfile, sNewProfile) Then Exit Sub
+        If Not AppCore.Profiles.RenameProfile(sProfile, sNewProfile) Then Exit Sub
 
         If Me.dgProfiles.SelectedRows(0).Cells(3).Value.ToString() <> My.Resources.Resources.ftB Then
             If Me.dgProfiles.SelectedRows(0).Cells(3).Value.ToString() Then
@@ -114,10 +114,10 @@ Public Class ProfileManagerForm
         End If
 
         ProfileManagerForm_Load(Nothing, Nothing)
-        For iCounter As Integer = 2 To My.Forms.o.ProfileToolStripMenuItem.DropDownItems.Count - 1
-            Dim oMenuItem As ToolStripMenuItem = CType(My.Forms.o.ProfileToolStripMenuItem.DropDownItems(iCounter), ToolStripMenuItem)
+        For iCounter As Integer = 2 To My.Forms.FormMain.ProfileToolStripMenuItem.DropDownItems.Count - 1
+            Dim oMenuItem As ToolStripMenuItem = CType(My.Forms.FormMain.ProfileToolStripMenuItem.DropDownItems(iCounter), ToolStripMenuItem)
             If oMenuItem.Text = sProfile Then
-                CType(My.Forms.o.ProfileToolStripMenuItem.DropDownItems(iCounter), ToolStripMenuItem).Text = sNewProfile
+                CType(My.Forms.FormMain.ProfileToolStripMenuItem.DropDownItems(iCounter), ToolStripMenuItem).Text = sNewProfile
                 Exit For
             End If
         Next

@@ -1,30 +1,30 @@
 Namespace VeltaZa_Config
 ''' <summary>
 ''' What the print-template rule editor (EditBankAccountForm) lists, as ID and Value rows: the
-''' statuses, types, groups and categories through the list getters of module 쮏, read with the
-''' profile's settings (쮏.쮤쭈); the channels and the codes as the rules name them.
+''' statuses, types, groups and categories through the list getters of module AppCore, read with the
+''' profile's settings (AppCore.Settings); the channels and the codes as the rules name them.
 ''' </summary>
 Public Module Database
     Public ReadOnly Property Settings As Dictionary(Of String, String)
         Get
-            Return 쬶.쮏.쮤쭈
+            Return VeltaZa.AppCore.Settings
         End Get
     End Property
 
     Public Function GetStashes(server As String, database As String, user As String, password As String, integrated As Boolean) As DataTable
-        Return ById(쬶.쮏.쬶(server, database, user, password, integrated))
+        Return ById(VeltaZa.AppCore.GetStashes(server, database, user, password, integrated))
     End Function
 
     Public Function GetTraits(server As String, database As String, user As String, password As String, integrated As Boolean) As DataTable
-        Return ById(쬶.쮏.쭡(server, database, user, password, integrated))
+        Return ById(VeltaZa.AppCore.GetTraits(server, database, user, password, integrated))
     End Function
 
     Public Function GetGroups(server As String, database As String, user As String, password As String, integrated As Boolean) As DataTable
-        Return ById(쬶.쮏.쮣(server, database, user, password, integrated))
+        Return ById(VeltaZa.AppCore.GetGroups(server, database, user, password, integrated))
     End Function
 
     Public Function GetCategories(server As String, database As String, user As String, password As String, integrated As Boolean) As DataTable
-        Return ById(쬶.쮏.쮤(server, database, user, password, integrated))
+        Return ById(VeltaZa.AppCore.GetCategories(server, database, user, password, integrated))
     End Function
 
     ''' <summary>The channels a rule can name: none, or one of Rules.Contacts.ChannelNames.</summary>
@@ -59,9 +59,9 @@ Public Module Database
 End Module
 
 Public Module Globals
-    ''' <summary>The owners a rule can name: the users from 쮏's user list, read as the other lists are.</summary>
+    ''' <summary>The owners a rule can name: the users from AppCore's user list, read as the other lists are.</summary>
     Public Function PaymentMethods() As Dictionary(Of Integer, String)
-        Return 쬶.쮏.쭪(Database.Settings("C_doNazwy%"), Database.Settings("C_doNazwyIStarNazwe%"), Database.Settings("C_doNazwyZOpisem%"), Database.Settings("C_doOpisuPrzelewu%"), CBool(Database.Settings("C_doIdentyfikateraPrzelewu%")))
+        Return VeltaZa.AppCore.쭪(Database.Settings("C_doNazwy%"), Database.Settings("C_doNazwyIStarNazwe%"), Database.Settings("C_doNazwyZOpisem%"), Database.Settings("C_doOpisuPrzelewu%"), CBool(Database.Settings("C_doIdentyfikateraPrzelewu%")))
     End Function
 End Module
 End Namespace

@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 Imports System.Security.Principal
 
 
-Namespace 쬶
+Namespace VeltaZa
 Public Class Scheduler
 
     ''' <summary>
@@ -105,7 +105,7 @@ Public Class Scheduler
                 End If
 
                 statek.Triggers.Add(mechanizm)
-                statek.Actions.Add(New ExecAction(a.u.쭡쭞() & New Uri(쮏.쮠쮣).LocalPath & a.u.쮨쮚(), a.u.쮨쮋() & nazwa & a.u.쭡쭞(), Nothing))
+                statek.Actions.Add(New ExecAction(a.u.쭡쭞() & New Uri(AppCore.CodeBaseFolder).LocalPath & a.u.쮨쮚(), a.u.쮨쮋() & nazwa & a.u.쭡쭞(), Nothing))
 
                 If uzytkownik = Nothing Then
                     td.RootFolder.RegisterTaskDefinition(a.u.쮨쭏() & nazwa, statek, TaskCreation.CreateOrUpdate, WindowsIdentity.GetCurrent.Name, Nothing, TaskLogonType.S4U, Nothing)
@@ -117,7 +117,7 @@ Public Class Scheduler
 
         Catch ex As Exception
 
-            쮏.쮣(a.u.쮨쭶() & ex.Message)
+            AppCore.WriteLog(a.u.쮨쭶() & ex.Message)
 
             Return False
 

@@ -1,4 +1,4 @@
-Namespace 쬶
+Namespace VeltaZa
 ''' <summary>The options: the profile's settings, one key and value a row, saved through the settings store.</summary>
 Public Class OptionsForm
     Inherits Form
@@ -7,10 +7,10 @@ Public Class OptionsForm
     Friend WithEvents btnSave As New Button With {.Text = NameOf(btnSave), .Dock = DockStyle.Bottom}
 
     Public Sub New()
-        grid.Columns.Add(NameOf(쮏.쮤쭈), NameOf(쮏.쮤쭈))
+        grid.Columns.Add(NameOf(AppCore.Settings), NameOf(AppCore.Settings))
         grid.Columns.Add(NameOf(KeyValuePair(Of String, String).Value), NameOf(KeyValuePair(Of String, String).Value))
         grid.Columns(0).ReadOnly = True
-        For Each setting As KeyValuePair(Of String, String) In 쮏.쮤쭈
+        For Each setting As KeyValuePair(Of String, String) In AppCore.Settings
             grid.Rows.Add(setting.Key, setting.Value)
         Next
         Controls.Add(grid)
@@ -19,9 +19,9 @@ Public Class OptionsForm
 
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
         For Each row As DataGridViewRow In grid.Rows
-            쮏.쮤쭈(CStr(row.Cells(0).Value)) = If(CStr(row.Cells(1).Value), a.u.쮯())
+            AppCore.Settings(CStr(row.Cells(0).Value)) = If(CStr(row.Cells(1).Value), a.u.쮯())
         Next
-        쮏.쮤쭢.쬶(False)
+        AppCore.Config.Save(False)
         DialogResult = DialogResult.OK
     End Sub
 End Class
@@ -68,7 +68,7 @@ Public Class oLogi
     Friend ReadOnly txtLog As New TextBox With {.Dock = DockStyle.Fill, .Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Both}
 
     Public Sub New()
-        txtLog.Text = CStr(쮏.쬶(쮏.쮤쭚.쬹쭑, 1000))
+        txtLog.Text = CStr(AppCore.ReadLastLines(AppCore.Profiles.RunLogPath, 1000))
         Controls.Add(txtLog)
     End Sub
 End Class
@@ -123,7 +123,7 @@ End Class
 Public Class oKontakty
     Inherits FilterEntriesForm
     Public Sub New()
-        MyBase.New(My.Forms.o.cbFilterGroup)
+        MyBase.New(My.Forms.FormMain.cbFilterGroup)
     End Sub
 End Class
 
@@ -131,7 +131,7 @@ End Class
 Public Class oGrupy
     Inherits FilterEntriesForm
     Public Sub New()
-        MyBase.New(My.Forms.o.cbFilterTrait)
+        MyBase.New(My.Forms.FormMain.cbFilterTrait)
     End Sub
 End Class
 End Namespace

@@ -1,9 +1,9 @@
 Imports System.ComponentModel
 Imports System.Data.SqlClient
 
-Namespace 쬶
+Namespace VeltaZa
 ''' <summary>
-''' The documents' status marks, kept by the document store (쮏.쮤쭯): an empty status takes the
+''' The documents' status marks, kept by the document store (AppCore.DocumentStore): an empty status takes the
 ''' mark off, another puts it on. The store needs the database; where it fails, the failure is logged.
 ''' </summary>
 Public Class Rejestr
@@ -18,16 +18,16 @@ Public Class Rejestr
     Private Shared Sub Zapisz(ByVal id As Object, ByVal status As String, ByVal kind As String)
         Try
             If kind Is Nothing AndAlso status.Length = 0 Then
-                쮏.쮤쭯.UnMarkMailAs(CInt(id))
+                AppCore.DocumentStore.UnMarkMailAs(CInt(id))
             ElseIf kind Is Nothing Then
-                쮏.쮤쭯.MarkMailAs(CInt(id))
+                AppCore.DocumentStore.MarkMailAs(CInt(id))
             ElseIf status.Length = 0 Then
-                쮏.쮤쭯.UnMarkMailAs(CInt(id), kind)
+                AppCore.DocumentStore.UnMarkMailAs(CInt(id), kind)
             Else
-                쮏.쮤쭯.MarkMailAs(CInt(id), kind)
+                AppCore.DocumentStore.MarkMailAs(CInt(id), kind)
             End If
         Catch ex As Exception
-            쮏.쮣(ex.Message)
+            AppCore.WriteLog(ex.Message)
         End Try
     End Sub
 End Class
@@ -47,11 +47,11 @@ End Class
 
 ''' <summary>
 ''' The next page of the document list: its filters are copied on the window thread, the page is
-''' read on a worker thread (the ten arguments of 쮤쭯.GetMailsInFolder), and appended to the grid's
+''' read on a worker thread (the ten arguments of DocumentStore.GetMailsInFolder), and appended to the grid's
 ''' table on the window thread.
 ''' </summary>
 Public Class ObiektSprawa1
-    Public Okno As o
+    Public Okno As FormMain
     Public DataOd As String
     Public DataDo As String
     Public Status As String
@@ -63,19 +63,19 @@ Public Class ObiektSprawa1
     Public KolumnaSortowania As String
     Public KierunekSortowania As ListSortDirection
 
-    Public Sub New(ByVal okno As o)
+    Public Sub New(ByVal okno As FormMain)
         Me.Okno = okno
     End Sub
 
     Public Sub JakaKolwiekNazwaMetodyDlaZabawyElokwencji()
         Dim page As DataTable = Nothing
         Try
-            page = CType(쮏.쮤쭯.GetMailsInFolder(DataOd, DataDo, Status, Magazyn, CStr(Kategoria), CStr(Kontrahent), Szukaj, LiczbaWierszy, KolumnaSortowania, KierunekSortowania), DataTable)
+            page = CType(AppCore.DocumentStore.GetMailsInFolder(DataOd, DataDo, Status, Magazyn, CStr(Kategoria), CStr(Kontrahent), Szukaj, LiczbaWierszy, KolumnaSortowania, KierunekSortowania), DataTable)
         Catch ex As Exception
-            쮏.쮣(ex.Message)
+            AppCore.WriteLog(ex.Message)
         End Try
         Okno.BeginInvoke(Sub()
-                             If page IsNot Nothing Then 쮏.쮤쭯.DataTable.Merge(page)
+                             If page IsNot Nothing Then AppCore.DocumentStore.DataTable.Merge(page)
                              Okno.TrwaLadowanie = False
                              Okno.dgDokumenty.Cursor = Cursors.Default
                          End Sub)
@@ -118,12 +118,12 @@ Public Class MailLog
                 End Using
             End Using
         Catch ex As Exception
-            쬶.쮏.쮣(ex.Message)
+            VeltaZa.AppCore.WriteLog(ex.Message)
         End Try
     End Sub
 End Class
 
-''' <summary>The scheduler's tasks by number (named as 쬶.Scheduler names them), switched on or off.</summary>
+''' <summary>The scheduler's tasks by number (named as VeltaZa.Scheduler names them), switched on or off.</summary>
 Public Class Tasks
     Public Shared Sub Activate(ByVal id As Integer)
         Switch(id, True)

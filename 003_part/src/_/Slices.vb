@@ -1,11 +1,11 @@
 Imports System.ComponentModel
 
-Namespace 쬶
+Namespace VeltaZa
 ''' <summary>
 ''' What the joined slices of this window (FormGlowny, oGlowne, MainForm, Form1) call and nothing in
 ''' the repo answers: the run starters, and the bindings of their handlers to this window's controls.
 ''' </summary>
-Partial Public Class o
+Partial Public Class FormMain
 
     ''' <summary>Sends all documents of the profile: the sender runs in bgSendNow.</summary>
     Private Sub WyslijWszystkie(ByVal sender As Object, ByVal e As EventArgs)
@@ -14,13 +14,13 @@ Partial Public Class o
 
     ''' <summary>Sends the ticked documents, with the template chosen for this run where one is.</summary>
     Private Sub WyslijZaznaczone(ByVal sender As Object, ByVal e As EventArgs)
-        If WybranyWzorzec IsNot Nothing Then 쬹쭂 = WybranyWzorzec
+        If WybranyWzorzec IsNot Nothing Then TemplateOverride = WybranyWzorzec
         Uruchom(bgSendSelected, a.u.쭇쮢())
     End Sub
 
     ''' <summary>Sends the ticked documents to the address chosen in the e-mail prompt.</summary>
     Private Sub ZastosujWynik(ByVal sender As Object, ByVal e As EventArgs)
-        쬹쮧 = WynikEdycji
+        EmailOverride = WynikEdycji
         WyslijZaznaczone(sender, e)
     End Sub
 
@@ -30,8 +30,8 @@ Partial Public Class o
     ''' </summary>
     Private Sub Uruchom(ByVal worker As BackgroundWorker, ByVal kind As String)
         If worker.IsBusy Then Exit Sub
-        Docs = New 쮯 With {.쬹쮳 = kind}
-        Docs.Show(Me)
+        ProgressWindow = New ProgressForm With {.RunKind = kind}
+        ProgressWindow.Show(Me)
         Enabled = False
         worker.RunWorkerAsync()
     End Sub

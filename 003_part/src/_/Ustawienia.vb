@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Reflection
 
 
-Namespace 쬶
+Namespace VeltaZa
 ''' <summary>
 ''' Each definition maps a key to three strings: a template file name, a value passed out by
 ''' Pobierz, and a description.
@@ -27,7 +27,7 @@ Public Class Ustawienia
 
         ' The set of definitions and markers depends on this setting. If it matches neither value,
         ' Znaczniki stays Nothing and the sort fails.
-        If 쮏.쮤쭈(a.u.쮣쭖()) = a.u.쭪쮖() Then
+        If AppCore.Settings(a.u.쮣쭖()) = a.u.쭪쮖() Then
 
             dict.Add(a.u.쮥쮃(), {a.u.쮨쮜(), a.u.쮥쮙(), a.u.쮨쭗()})
             dict.Add(a.u.쮥쮫(), {a.u.쮨쭌(), a.u.쮥쮙(), a.u.쮨쮗()})
@@ -43,7 +43,7 @@ Public Class Ustawienia
 
         End If
 
-        If 쮏.쮤쭈(a.u.쮣쭖()) = a.u.쭇쭡() Then
+        If AppCore.Settings(a.u.쮣쭖()) = a.u.쭇쭡() Then
 
             dict.Add(a.u.쮥쭶(), {a.u.쬼쮨(), a.u.쮥쮙(), a.u.쬼쬼()})
 
@@ -71,8 +71,8 @@ Public Class Ustawienia
             If IO.File.Exists(sciezka & a.u.쬼쮱() & definicja(0)) Then
                 ' The old copy is deleted first because CopyFile throws when the target already
                 ' exists.
-                If IO.File.Exists(쮏.쮤쭚.ProfileFolder & a.u.쬼쮱() & definicja(0)) Then My.Computer.FileSystem.DeleteFile(쮏.쮤쭚.ProfileFolder & a.u.쬼쮱() & definicja(0))
-                My.Computer.FileSystem.CopyFile(sciezka & a.u.쬼쮱() & definicja(0), 쮏.쮤쭚.ProfileFolder & a.u.쬼쮱() & definicja(0))
+                If IO.File.Exists(AppCore.Profiles.ProfileFolder & a.u.쬼쮱() & definicja(0)) Then My.Computer.FileSystem.DeleteFile(AppCore.Profiles.ProfileFolder & a.u.쬼쮱() & definicja(0))
+                My.Computer.FileSystem.CopyFile(sciezka & a.u.쬼쮱() & definicja(0), AppCore.Profiles.ProfileFolder & a.u.쬼쮱() & definicja(0))
             End If
 
             ' Stops the document from resolving any external resources while it loads.
@@ -81,9 +81,9 @@ Public Class Ustawienia
 
             zestaw.ReadXml(New Xml.XmlTextReader(New System.IO.StringReader(dokument.DocumentElement.OuterXml)))
 
-            쮏.쮤쭈(a.u.쬼쭾() & klucz) = zestaw.Tables(a.u.쮥쮌()).Rows(0).Item(klucz).ToString
+            AppCore.Settings(a.u.쬼쭾() & klucz) = zestaw.Tables(a.u.쮥쮌()).Rows(0).Item(klucz).ToString
 
-            쮏.쮤쭢.쬶(False)
+            AppCore.Config.Save(False)
 
         Catch ex As Exception
 
@@ -108,20 +108,20 @@ Public Class Ustawienia
 
         wynik.Add(a.u.쬼쮍(), definicja(1))
 
-        If 쮏.쮤쭈.ContainsKey(a.u.쬼쭾() & klucz) Then
-            wynik.Add(a.u.쮤쭠(), 쮏.쮤쭈(a.u.쬼쭾() & klucz))
+        If AppCore.Settings.ContainsKey(a.u.쬼쭾() & klucz) Then
+            wynik.Add(a.u.쮤쭠(), AppCore.Settings(a.u.쬼쭾() & klucz))
         Else
             wynik.Add(a.u.쮤쭠(), a.u.쮯())
         End If
 
         If definicja(0).Length > 0 Then
-            If IO.File.Exists(쮏.쮤쭚.ProfileFolder & a.u.쬼쮱() & definicja(0)) Then
-                wynik.Add(a.u.쮤쭎(), IO.File.ReadAllText(쮏.쮤쭚.ProfileFolder & a.u.쬼쮱() & definicja(0)))
+            If IO.File.Exists(AppCore.Profiles.ProfileFolder & a.u.쬼쮱() & definicja(0)) Then
+                wynik.Add(a.u.쮤쭎(), IO.File.ReadAllText(AppCore.Profiles.ProfileFolder & a.u.쬼쮱() & definicja(0)))
             Else
                 MsgBox(a.u.쬼쮙() & definicja(0) & a.u.쬼쮝(), MsgBoxStyle.Exclamation)
                 ' A missing template file is restored from the defaults, and where that succeeds
                 ' and the file is there the read is repeated.
-                If Przywroc(klucz) AndAlso IO.File.Exists(쮏.쮤쭚.ProfileFolder & a.u.쬼쮱() & definicja(0)) Then Return Pobierz(klucz)
+                If Przywroc(klucz) AndAlso IO.File.Exists(AppCore.Profiles.ProfileFolder & a.u.쬼쮱() & definicja(0)) Then Return Pobierz(klucz)
             End If
         End If
 
@@ -136,12 +136,12 @@ Public Class Ustawienia
     Public Shared Function Zapisz(ByVal klucz, ByVal wartosc, ByVal tresc)
 
         Dim definicja = Definicje(klucz)
-        쮏.쮤쭈(a.u.쬼쭾() & klucz) = wartosc
-        쮏.쮤쭢.쬶(False)
+        AppCore.Settings(a.u.쬼쭾() & klucz) = wartosc
+        AppCore.Config.Save(False)
 
         If definicja(0).Length > 0 Then
             ' A newline is always appended to the text that is saved.
-            IO.File.WriteAllText(쮏.쮤쭚.ProfileFolder & a.u.쬼쮱() & definicja(0), tresc + Environment.NewLine)
+            IO.File.WriteAllText(AppCore.Profiles.ProfileFolder & a.u.쬼쮱() & definicja(0), tresc + Environment.NewLine)
         End If
 
         Return True

@@ -1,5 +1,5 @@
-Namespace 쬶
-Partial Public Class o
+Namespace VeltaZa
+Partial Public Class FormMain
 
     Private Sub UserMapMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
         ' Any failing step is skipped and the rest still run, so the clicked item is checked even
@@ -12,18 +12,18 @@ Partial Public Class o
                 CType(ToolMItms, ToolStripMenuItem).Checked = False
             End If
         Next
-        If 쮏.쮤쭚.ProfileName.Length > 0 Then
-            쮏.쮤쭈(a.u.쮥쭭()) = 쮏.쬶(쮠쭙)
-            쮏.쮤쭢.쬶(False)
+        If AppCore.Profiles.ProfileName.Length > 0 Then
+            AppCore.Settings(a.u.쮥쭭()) = AppCore.GetSelectedColumnIds(ColumnSelection)
+            AppCore.Config.Save(False)
         End If
-        쮏.쮤쭚.SetProfile(CType(sender, ToolStripMenuItem).Text)
+        AppCore.Profiles.SetProfile(CType(sender, ToolStripMenuItem).Text)
         CType(sender, ToolStripMenuItem).Checked = True
-        쮏.쮤쭢.쭡()
-        If 쮏.쮤쭈(a.u.쮣쮉()) Then
-            My.Forms.쮭.쭡쮗 = CType(sender, ToolStripMenuItem).Text
-            My.Forms.쮭.ShowDialog()
+        AppCore.Config.LoadSettings()
+        If AppCore.Settings(a.u.쮣쮉()) Then
+            My.Forms.ProfileSwitchedForm.ProfileName = CType(sender, ToolStripMenuItem).Text
+            My.Forms.ProfileSwitchedForm.ShowDialog()
         End If
-        쬶(True, True)
+        LoadProfile(True, True)
         쬹쮑 = False
     End Sub
 
@@ -34,9 +34,9 @@ Partial Public Class o
         On Error Resume Next
         ' Each stored list is split on one character; CChar keeps only the first character of the
         ' separator.
-        Call 쮏.쬶(cbFilterStash, 쮏.쮤쭈(a.u.쭡쭎).Split(CChar(a.u.쮤)).ToList)
-        Call 쮏.쬶(cbFilterTrait, 쮏.쮤쭈(a.u.쭡쭑).Split(CChar(a.u.쮤)).ToList)
-        Call 쮏.쬶(cbFilterGroup, 쮏.쮤쭈(a.u.쭡쮬).Split(CChar(a.u.쮤)).ToList)
+        Call AppCore.SetCheckedIds(cbFilterStash, AppCore.Settings(a.u.쭡쭎).Split(CChar(a.u.쮤)).ToList)
+        Call AppCore.SetCheckedIds(cbFilterTrait, AppCore.Settings(a.u.쭡쭑).Split(CChar(a.u.쮤)).ToList)
+        Call AppCore.SetCheckedIds(cbFilterGroup, AppCore.Settings(a.u.쭡쮬).Split(CChar(a.u.쮤)).ToList)
         ' The text and selection are cleared first, so only the default groups remain checked.
         CType(cbDokFilterType, ComboBox).Text = a.u.쮯
         CType(cbHistoryFilterType, ComboBox).Text = a.u.쮯
@@ -44,7 +44,7 @@ Partial Public Class o
         cbHistoryFilterType.ClearSelection()
 
         ' Names are trimmed before lookup. A lookup that fails is skipped and the loop goes on.
-        For Each groupName In 쮏.쮤쭈(a.u.쭡쭷).Split(CChar(a.u.쮤))
+        For Each groupName In AppCore.Settings(a.u.쭡쭷).Split(CChar(a.u.쮤))
             CType(cbDokFilterType.CheckBoxItems(groupName.Trim()), CheckBox).Checked = True
             CType(cbHistoryFilterType.CheckBoxItems(groupName.Trim()), CheckBox).Checked = True
         Next
@@ -54,25 +54,25 @@ Partial Public Class o
         ' The size is stored only in the normal state, so a maximized or minimized size is not
         ' saved as the window size.
         If WindowState = FormWindowState.Normal Then
-            쮏.쮤쭈(a.u.쮥쭞) = Size.Width & a.u.쮣쭐 & Size.Height
+            AppCore.Settings(a.u.쮥쭞) = Size.Width & a.u.쮣쭐 & Size.Height
         End If
-        쮏.쮤쭈(a.u.쮥쭭) = 쮏.쬶(쮠쭙)
-        쮏.쮤쭈(a.u.쭡쭧) = 쮏.쬶(dgDokumenty)
+        AppCore.Settings(a.u.쮥쭭) = AppCore.GetSelectedColumnIds(ColumnSelection)
+        AppCore.Settings(a.u.쭡쭧) = AppCore.GetColumnWidths(dgDokumenty)
 
         ' These writes read the values set just above, so those assignments must come first.
-        Global.쬶.쮙.쬶(쮏.쮤쭚.ProfileName, a.u.쮥쭭, 쮏.쮤쭈(a.u.쮥쭭), a.u.쮤쭑)
-        Global.쬶.쮙.쬶(쮏.쮤쭚.ProfileName, a.u.쭡쭧, 쮏.쮤쭈(a.u.쭡쭧), a.u.쮤쭑)
-        Global.쬶.쮙.쬶(쮏.쮤쭚.ProfileName, a.u.쭡쮃, 쮏.쮤쭈(a.u.쭡쮃), a.u.쮤쭑)
+        Global.VeltaZa.IniFile.Write(AppCore.Profiles.ProfileName, a.u.쮥쭭, AppCore.Settings(a.u.쮥쭭), a.u.쮤쭑)
+        Global.VeltaZa.IniFile.Write(AppCore.Profiles.ProfileName, a.u.쭡쭧, AppCore.Settings(a.u.쭡쭧), a.u.쮤쭑)
+        Global.VeltaZa.IniFile.Write(AppCore.Profiles.ProfileName, a.u.쭡쮃, AppCore.Settings(a.u.쭡쮃), a.u.쮤쭑)
 
-        Global.쬶.쮙.쬶(쮏.쮤쭚.ProfileName, a.u.쮥쭬, 쮏.쮤쭈(a.u.쮥쭬), a.u.쮤쭑)
-        Global.쬶.쮙.쬶(쮏.쮤쭚.ProfileName, a.u.쮥쮊, 쮏.쮤쭈(a.u.쮥쮊), a.u.쮤쭑)
-        Global.쬶.쮙.쬶(쮏.쮤쭚.ProfileName, a.u.쮥쮖, 쮏.쮤쭈(a.u.쮥쭞), a.u.쮤쭑)
-        Global.쬶.쮙.쬶(쮏.쮤쭚.ProfileName, a.u.쮥쬽, 쮏.쮤쭈(a.u.쮥쬽), a.u.쮤쭑)
-        쮏.쮤()
+        Global.VeltaZa.IniFile.Write(AppCore.Profiles.ProfileName, a.u.쮥쭬, AppCore.Settings(a.u.쮥쭬), a.u.쮤쭑)
+        Global.VeltaZa.IniFile.Write(AppCore.Profiles.ProfileName, a.u.쮥쮊, AppCore.Settings(a.u.쮥쮊), a.u.쮤쭑)
+        Global.VeltaZa.IniFile.Write(AppCore.Profiles.ProfileName, a.u.쮥쮖, AppCore.Settings(a.u.쮥쭞), a.u.쮤쭑)
+        Global.VeltaZa.IniFile.Write(AppCore.Profiles.ProfileName, a.u.쮥쬽, AppCore.Settings(a.u.쮥쬽), a.u.쮤쭑)
+        AppCore.TrimLog()
     End Sub
 
     Private Sub Form_Shown(sender As Object, e As EventArgs) Handles Me.Shown
-        If 쮏.쮤쭜.쯿() = False Then
+        If AppCore.쮤쭜.쯿() = False Then
             MsgBox(a.u.쭇쮍, MsgBoxStyle.Exclamation)
             Text &= a.u.쭇쮙
         End If

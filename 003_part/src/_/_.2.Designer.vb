@@ -1,6 +1,6 @@
-Namespace 쬶
+Namespace VeltaZa
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class 쮯
+Partial Class ProgressForm
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.
@@ -23,39 +23,39 @@ Partial Class 쮯
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
-        Me.lblDescription = New System.Windows.Forms.Label()
-        Me.OverallProgress = New System.Windows.Forms.ProgressBar()
+        Me.pbCurrent = New System.Windows.Forms.ProgressBar()
+        Me.lblCurrent = New System.Windows.Forms.Label()
+        Me.pbTotal = New System.Windows.Forms.ProgressBar()
         Me.btnInterrupt = New System.Windows.Forms.Button()
-        Me.Panel = New System.Windows.Forms.Panel()
+        Me.pnlHeader = New System.Windows.Forms.Panel()
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
-        Me.Panel.SuspendLayout()
+        Me.pnlHeader.SuspendLayout()
         CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
-        'ProgressBar1
+        'pbCurrent
         '
-        Me.ProgressBar1.Location = New System.Drawing.Point(24, 122)
-        Me.ProgressBar1.Name = "ProgressBar1"
-        Me.ProgressBar1.Size = New System.Drawing.Size(280, 38)
-        Me.ProgressBar1.TabIndex = 0
+        Me.pbCurrent.Location = New System.Drawing.Point(24, 122)
+        Me.pbCurrent.Name = "ProgressBar1"
+        Me.pbCurrent.Size = New System.Drawing.Size(280, 38)
+        Me.pbCurrent.TabIndex = 0
         '
-        'lblDescription
+        'lblCurrent
         '
-        Me.lblDescription.AutoEllipsis = True
-        Me.lblDescription.Location = New System.Drawing.Point(24, 59)
-        Me.lblDescription.Name = "lblDescription"
-        Me.lblDescription.Size = New System.Drawing.Size(280, 23)
-        Me.lblDescription.TabIndex = 1
-        Me.lblDescription.Text = "ProgressBar1"
-        Me.lblDescription.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        Me.lblCurrent.AutoEllipsis = True
+        Me.lblCurrent.Location = New System.Drawing.Point(24, 59)
+        Me.lblCurrent.Name = "lblDescription"
+        Me.lblCurrent.Size = New System.Drawing.Size(280, 23)
+        Me.lblCurrent.TabIndex = 1
+        Me.lblCurrent.Text = "ProgressBar1"
+        Me.lblCurrent.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         '
-        'OverallProgress
+        'pbTotal
         '
-        Me.OverallProgress.Location = New System.Drawing.Point(24, 96)
-        Me.OverallProgress.Name = "OverallProgress"
-        Me.OverallProgress.Size = New System.Drawing.Size(280, 20)
-        Me.OverallProgress.TabIndex = 2
+        Me.pbTotal.Location = New System.Drawing.Point(24, 96)
+        Me.pbTotal.Name = "OverallProgress"
+        Me.pbTotal.Size = New System.Drawing.Size(280, 20)
+        Me.pbTotal.TabIndex = 2
         '
         'btnInterrupt
         '
@@ -66,16 +66,16 @@ Partial Class 쮯
         Me.btnInterrupt.Text = "Przerwij"
         Me.btnInterrupt.UseVisualStyleBackColor = True
         '
-        'Panel
+        'pnlHeader
         '
-        Me.Panel.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.pnlHeader.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Panel.BackColor = System.Drawing.Color.FromArgb(CType(CType(201, Byte), Integer), CType(CType(6, Byte), Integer), CType(CType(6, Byte), Integer))
-        Me.Panel.Controls.Add(Me.PictureBox1)
-        Me.Panel.Location = New System.Drawing.Point(-2, -5)
-        Me.Panel.Name = "Panel"
-        Me.Panel.Size = New System.Drawing.Size(336, 48)
-        Me.Panel.TabIndex = 4
+        Me.pnlHeader.BackColor = System.Drawing.Color.FromArgb(CType(CType(201, Byte), Integer), CType(CType(6, Byte), Integer), CType(CType(6, Byte), Integer))
+        Me.pnlHeader.Controls.Add(Me.PictureBox1)
+        Me.pnlHeader.Location = New System.Drawing.Point(-2, -5)
+        Me.pnlHeader.Name = "Panel"
+        Me.pnlHeader.Size = New System.Drawing.Size(336, 48)
+        Me.pnlHeader.TabIndex = 4
         '
         'PictureBox1
         '
@@ -89,7 +89,7 @@ Partial Class 쮯
         Me.PictureBox1.TabIndex = 0
         Me.PictureBox1.TabStop = False
         '
-        '쮯
+        'ProgressForm
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
@@ -97,11 +97,11 @@ Partial Class 쮯
         Me.CancelButton = Me.btnInterrupt
         Me.ClientSize = New System.Drawing.Size(329, 210)
         Me.ControlBox = False
-        Me.Controls.Add(Me.Panel)
+        Me.Controls.Add(Me.pnlHeader)
         Me.Controls.Add(Me.btnInterrupt)
-        Me.Controls.Add(Me.OverallProgress)
-        Me.Controls.Add(Me.lblDescription)
-        Me.Controls.Add(Me.ProgressBar1)
+        Me.Controls.Add(Me.pbTotal)
+        Me.Controls.Add(Me.lblCurrent)
+        Me.Controls.Add(Me.pbCurrent)
         Me.DoubleBuffered = True
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.MaximizeBox = False
@@ -110,16 +110,16 @@ Partial Class 쮯
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Postęp"
-        Me.Panel.ResumeLayout(False)
+        Me.pnlHeader.ResumeLayout(False)
         CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents lblDescription As System.Windows.Forms.Label
-    Public WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
-    Public WithEvents OverallProgress As System.Windows.Forms.ProgressBar
+    Friend WithEvents lblCurrent As System.Windows.Forms.Label
+    Public WithEvents pbCurrent As System.Windows.Forms.ProgressBar
+    Public WithEvents pbTotal As System.Windows.Forms.ProgressBar
     Friend WithEvents btnInterrupt As Button
-    Friend WithEvents Panel As System.Windows.Forms.Panel
+    Friend WithEvents pnlHeader As System.Windows.Forms.Panel
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
 End Class
 End Namespace

@@ -1,27 +1,27 @@
 Imports System.Data.SqlClient
 Imports System.ComponentModel
 
-Namespace 쬶
-Module 쮏
+Namespace VeltaZa
+Module AppCore
 
     <System.Runtime.InteropServices.DllImport("user32.dll", EntryPoint:="FindWindow", SetLastError:=True)>
-    Public Function 쬶(
+    Public Function FindWindow(
          className As String, windowName As String) As IntPtr
     End Function
 
     <System.Runtime.InteropServices.DllImport("user32.dll", EntryPoint:="EnableWindow")>
-    Public Function 쬶(
+    Public Function EnableWindow(
         hWnd As IntPtr, enable As Boolean) As Boolean
     End Function
 
     <System.Runtime.InteropServices.DllImport("user32.dll", EntryPoint:="ShowWindow")>
-    Public Function 쬶(
+    Public Function ShowWindow(
         hWnd As IntPtr, nCmdShow As Integer) As Boolean
     End Function
 
     'Dictionaries
-    Public 쮤쮡 As Dictionary(Of String, String) = New Dictionary(Of String, String)
-    Public 쮤쭆 As Dictionary(Of String, String) = New Dictionary(Of String, String)
+    Public DatabaseDisplayNames As Dictionary(Of String, String) = New Dictionary(Of String, String)
+    Public DatabasesByDisplayName As Dictionary(Of String, String) = New Dictionary(Of String, String)
 
     Public 쮤쭐 As Dictionary(Of Integer, String) = New Dictionary(Of Integer, String)
     Public 쮤쭥 As Dictionary(Of String, Integer) = New Dictionary(Of String, Integer)
@@ -32,34 +32,34 @@ Module 쮏
     Public 쮤쭍 As Dictionary(Of Integer, String) = New Dictionary(Of Integer, String)
     Public 쮤쭵 As Dictionary(Of String, Integer) = New Dictionary(Of String, Integer)
 
-    Public 쮤쭈 As Dictionary(Of String, String) = New Dictionary(Of String, String)
+    Public Settings As Dictionary(Of String, String) = New Dictionary(Of String, String)
 
     Public 쮤쬻 As 쬺 = New 쬺
-    Public 쮤쭚 As VeltaZa_Config.ProfileFolders = New VeltaZa_Config.ProfileFolders
-    Public 쮤쭢 As 쮓 = New 쮓
-    Public 쮤쭯 As DB = New DB
+    Public Profiles As VeltaZa_Config.ProfileFolders = New VeltaZa_Config.ProfileFolders
+    Public Config As SettingsStore = New SettingsStore
+    Public DocumentStore As DB = New DB
     Public 쮤쭮 As 쮳 = New 쮳
-    Public 쮤쮪 As 찰.MailValidator = New 찰.MailValidator
+    Public EmailValidator As 찰.MailValidator = New 찰.MailValidator
     Public 쮤쭜 As 찰.쯾 = New 찰.쯾
 
     'Lists
-    Public 쮤쮖 As List(Of String) = New List(Of String) From {
+    Public TranslatableCodes As List(Of String) = New List(Of String) From {
                                 a.u.쮣쮰(), a.u.쮣쮂(), a.u.쮣쭛(), a.u.쮣쭨(), a.u.쮣쮩(), a.u.쮣쮃(), a.u.쮣쭧(), a.u.쮣쭼(), a.u.쬹쮠()}
-    Public 쮠쬶 As List(Of VeltaZa.IColumn) = New List(Of VeltaZa.IColumn)
+    Public DocumentGridColumns As List(Of VeltaZa.IColumn) = New List(Of VeltaZa.IColumn)
 
-    Public 쮠쭡 As Boolean = True
-    Public 쮠쮣 As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)
+    Public IsConnected As Boolean = True
+    Public CodeBaseFolder As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)
 
 #Region "Common database operations"
 
-    Public Function 쭡(ByVal title As String, ByVal description As String)
+    Public Function SendIssueReport(ByVal title As String, ByVal description As String)
         Try
 
             Dim request As System.Net.HttpWebRequest
             request = System.Net.WebRequest.Create(a.u.쭹쭡())
 
             Dim postData As String
-            postData = a.u.쭹쮣() & 쬶() _
+            postData = a.u.쭹쮣() & GetVersion() _
                             & a.u.쭹쮤() & System.Web.HttpUtility.UrlEncode(쮤쭜.창) _
                             & a.u.쭹쮠() & System.Web.HttpUtility.UrlEncode(title & a.u.쭹쬹() & description) _
                             & a.u.쭹쮥() & System.Web.HttpUtility.UrlEncode(System.Environment.OSVersion.VersionString & a.u.쭹쭙() & If(System.Environment.Is64BitOperatingSystem, a.u.쭹쮭(), a.u.쭹쭹()))
@@ -81,14 +81,14 @@ Module 쮏
         Catch
         End Try
 
-        Dim dialog As New 쭑
-        dialog.쮤().Text = title
-        dialog.쬹().Text = description
+        Dim dialog As New SentIssueReportForm
+        dialog.TitleBox().Text = title
+        dialog.DescriptionBox().Text = description
         dialog.ShowDialog()
         Return True
     End Function
 
-    Public Function 쬶(ByVal path As String)
+    Public Function SecureFolder(ByVal path As String)
         Try
             Dim directory As New System.IO.DirectoryInfo(path)
             Dim directorySecurity As System.Security.AccessControl.DirectorySecurity = directory.GetAccessControl()
@@ -139,7 +139,7 @@ Module 쮏
         Return False
     End Function
 
-    Public Function 쬶(ByVal asServerName As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
+    Public Function GetConnectionStatus(ByVal asServerName As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand As String = a.u.쭹쭇()
 
         Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, aIntegrated)
@@ -148,14 +148,14 @@ Module 쮏
         Dim reader As SqlDataReader = Nothing
 
         Try
-            쮠쭡 = True
+            IsConnected = True
             connection = New SqlConnection(connectionString)
             command = connection.CreateCommand()
             command.CommandText = asCommand
 
             connection.Open()
             If connection.State <> ConnectionState.Open Then
-                쮠쭡 = False
+                IsConnected = False
                 Return (a.u.쮯())
             End If
 
@@ -183,12 +183,12 @@ Module 쮏
 
     End Function
 
-    Public Function 쬶() As Object
+    Public Function GetVersion() As Object
         Dim Version() As String = My.Application.Info.Version.ToString.Split("."c)
         Return (Version(0) & a.u.쭹쭫() & Version(1) & a.u.쭹쭫() & Version(2))
     End Function
 
-    Public Function 쭡(text As String) As String
+    Public Function NormalizeText(text As String) As String
         Dim upper As Char() = a.u.쭹쮮().ToCharArray
         Dim lower As Char() = a.u.쭹쮨().ToCharArray
 
@@ -203,7 +203,7 @@ Module 쮏
 #End Region
 
 #Region "Getting basic information"
-    Public Function 쭡() As Object
+    Public Function GetBasicInfo() As Object
         Dim Dict As Dictionary(Of String, String) = New Dictionary(Of String, String)
         Dict.Add(a.u.쭡쮄(), a.u.쮯())
         Dict.Add(a.u.쭡쮒(), a.u.쮯())
@@ -234,7 +234,7 @@ Module 쮏
                 Dict(a.u.쭡쮒()) = parts(0)
             End If
 
-            쮣(a.u.쭹쭾() & 쮤쭚.ProfileName & a.u.쭹쮑() & Dict(a.u.쭡쮄()) & a.u.쭑() & Dict(a.u.쭡쮒()))
+            WriteLog(a.u.쭹쭾() & Profiles.ProfileName & a.u.쭹쮑() & Dict(a.u.쭡쮄()) & a.u.쭑() & Dict(a.u.쭡쮒()))
         Catch ex As System.Exception
         End Try
 
@@ -246,10 +246,10 @@ Module 쮏
 #Region "Export configuration of table"
 
 
-    Public Function 쬶(by_who As PresentationControls.ListSelectionWrapper(Of VeltaZa.IColumn)) As Object
+    Public Function GetSelectedColumnIds(by_who As PresentationControls.ListSelectionWrapper(Of VeltaZa.IColumn)) As Object
         Dim list As List(Of Integer) = New List(Of Integer)
 
-        For Each column As VeltaZa.IColumn In 쮠쬶
+        For Each column As VeltaZa.IColumn In DocumentGridColumns
             If by_who.FindObjectWithItem(column).Selected Then
                 list.Add(column.Id)
             End If
@@ -258,11 +258,11 @@ Module 쮏
         Return String.Join(a.u.쮣쭐(), list)
     End Function
 
-    Public Function 쬶(by_who As DataGridView) As Object
+    Public Function GetColumnWidths(by_who As DataGridView) As Object
         Dim list As List(Of Integer) = New List(Of Integer)
 
         For i As Integer = 2 To by_who.Columns.Count - 1
-            If CBool(쮤쭈(a.u.쭡쮃())) Then
+            If CBool(Settings(a.u.쭡쮃())) Then
                 list.Add(CInt(by_who.Columns.Item(i).FillWeight.ToString))
             Else
                 list.Add(CInt(by_who.Columns.Item(i).Width.ToString))
@@ -272,12 +272,12 @@ Module 쮏
         Return String.Join(a.u.쭹쮍(), list)
     End Function
 
-    Public Function 쬶(by_who As PresentationControls.ListSelectionWrapper(Of VeltaZa.IColumn),
+    Public Function SetSelectedColumnIds(by_who As PresentationControls.ListSelectionWrapper(Of VeltaZa.IColumn),
                        with_what As String) As Object
         Dim list_of_id As List(Of String) = New List(Of String)
         list_of_id = with_what.Split(","c).ToList
 
-        For Each column As VeltaZa.IColumn In 쮠쬶
+        For Each column As VeltaZa.IColumn In DocumentGridColumns
             If list_of_id.Contains(CStr(column.Id)) Then
                 by_who.FindObjectWithItem(column).Selected = True
             Else
@@ -288,7 +288,7 @@ Module 쮏
         Return True
     End Function
 
-    Public Function 쬶(by_who As DataGridView,
+    Public Function SetVisibleColumns(by_who As DataGridView,
                        with_what As String) As Object
         Dim list_of_width As List(Of String) = New List(Of String)
         list_of_width = with_what.Split(","c).ToList
@@ -306,7 +306,7 @@ Module 쮏
         Return True
     End Function
 
-    Public Function 쭡(ByVal grid As DataGridView,
+    Public Function SetColumnWidths(ByVal grid As DataGridView,
                        ByVal widths As String) As Object
         If widths.Trim.Length = 0 Then Return True
         Try
@@ -314,14 +314,14 @@ Module 쮏
             list_of_width = widths.Split("|"c).ToList
 
             For i As Integer = 2 To grid.Columns.Count - 1
-                If CBool(쮤쭈(a.u.쭡쮃())) Then
+                If CBool(Settings(a.u.쭡쮃())) Then
                     grid.Columns.Item(i).FillWeight = CInt(list_of_width(i - 2))
                 Else
                     grid.Columns.Item(i).Width = CInt(list_of_width(i - 2))
                 End If
             Next
         Catch ex As System.Exception
-            쮣(ex.Message)
+            WriteLog(ex.Message)
         End Try
 
         Return True
@@ -331,7 +331,7 @@ Module 쮏
 
 #Region "Resessing properties."
 
-    Public Function 쬶(ByVal target As Object,
+    Public Function SetNonPublicProperty(ByVal target As Object,
                        value As Boolean) As Object
         Dim tab As Type = target.GetType
         Dim Prop As Reflection.PropertyInfo = tab.GetProperty(a.u.쭹쮙(), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
@@ -342,7 +342,7 @@ Module 쮏
 
 #Region "Returning information about User and Computer"
 
-    Public Function 쮣() As Boolean
+    Public Function CanManageProfiles() As Boolean
         For Each claim As System.Security.Claims.Claim In System.Security.Principal.WindowsIdentity.GetCurrent.Claims
             If claim.Value = a.u.쭹쮝() Then Return True
         Next
@@ -352,7 +352,7 @@ Module 쮏
 #End Region
 
 #Region "Selection factors for the lists"
-    Public Function 쬶(ByVal sender As PresentationControls.CheckBoxComboBox) As Object
+    Public Function GetCheckedIds(ByVal sender As PresentationControls.CheckBoxComboBox) As Object
         Dim result As List(Of String) = New List(Of String)
         For I As Integer = 0 To sender.CheckBoxItems.Count - 1
             If sender.CheckBoxItems(I).Checked Then
@@ -366,7 +366,7 @@ Module 쮏
         Return String.Join(a.u.쮣쭐(), result)
     End Function
 
-    Public Function 쬶(ByVal sender As PresentationControls.CheckBoxComboBox,
+    Public Function SetCheckedIds(ByVal sender As PresentationControls.CheckBoxComboBox,
                         ByVal setting As List(Of String)) As Object
         On Error Resume Next
         If setting Is Nothing Or setting.Count = 0 Then Return False
@@ -384,7 +384,7 @@ Module 쮏
         Return True
     End Function
 
-    Public Function 쬶(ByVal sender As PresentationControls.CheckBoxComboBox,
+    Public Function FillCheckBoxCombo(ByVal sender As PresentationControls.CheckBoxComboBox,
                         ByVal setting As Dictionary(Of Object, Object)) As Object
         On Error Resume Next
         Dim result As New DataTable
@@ -407,7 +407,7 @@ Module 쮏
 
 #Region "Getting lists of different params"
 
-    Public Function 쬶(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
+    Public Function GetStashes(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand As String = a.u.쭹쭂()
         Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, asDatabase, aIntegrated)
         Dim connection As SqlConnection
@@ -419,7 +419,7 @@ Module 쮏
         returnTable.Columns.Add(a.u.쮣쭳())
         returnTable.Columns.Add(a.u.쭡쮏())
 
-        If asDatabase.Length = 0 Or Not 쮠쭡 Then Return returnTable
+        If asDatabase.Length = 0 Or Not IsConnected Then Return returnTable
 
         Try
             connection = New SqlConnection(connectionString)
@@ -436,13 +436,13 @@ Module 쮏
             connection.Close()
             Return returnTable
         Catch ex As SqlException
-            쮣(a.u.쮤쮵() & ex.ToString)
+            WriteLog(a.u.쮤쮵() & ex.ToString)
         End Try
 
         Return returnTable
     End Function
 
-    Public Function 쭡(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
+    Public Function GetTraits(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand As String = a.u.쭹쮧()
         Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, asDatabase, aIntegrated)
         Dim connection As SqlConnection
@@ -454,7 +454,7 @@ Module 쮏
         returnTable.Columns.Add(a.u.쮣쭳())
         returnTable.Columns.Add(a.u.쭡쮏())
 
-        If asDatabase.Length = 0 Or Not 쮠쭡 Then Return returnTable
+        If asDatabase.Length = 0 Or Not IsConnected Then Return returnTable
 
         Try
             connection = New SqlConnection(connectionString)
@@ -471,13 +471,13 @@ Module 쮏
             connection.Close()
             Return returnTable
         Catch ex As SqlException
-            쮣(a.u.쮤쮵() & ex.ToString)
+            WriteLog(a.u.쮤쮵() & ex.ToString)
         End Try
 
         Return returnTable
     End Function
 
-    Public Function 쮣(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
+    Public Function GetGroups(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand As String = a.u.쭹쮈()
         Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, asDatabase, aIntegrated)
         Dim connection As SqlConnection
@@ -489,7 +489,7 @@ Module 쮏
         returnTable.Columns.Add(a.u.쮣쭳())
         returnTable.Columns.Add(a.u.쭡쮏())
 
-        If asDatabase.Length = 0 Or Not 쮠쭡 Then Return returnTable
+        If asDatabase.Length = 0 Or Not IsConnected Then Return returnTable
 
         Try
             connection = New SqlConnection(connectionString)
@@ -506,13 +506,13 @@ Module 쮏
             connection.Close()
             Return returnTable
         Catch ex As SqlException
-            쮣(a.u.쮤쮵() & ex.ToString)
+            WriteLog(a.u.쮤쮵() & ex.ToString)
         End Try
 
         Return returnTable
     End Function
 
-    Public Function 쮤(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
+    Public Function GetCategories(ByVal asServerName As String, ByVal asDatabase As String, ByVal asUser As String, ByVal asPassword As String, ByVal aIntegrated As Boolean)
         Dim asCommand As String = a.u.쭹쮌()
         Dim connectionString As String = 찰.DBConnect.GetConnectString(asServerName, asUser, asPassword, asDatabase, aIntegrated)
         Dim connection As SqlConnection
@@ -524,7 +524,7 @@ Module 쮏
         returnTable.Columns.Add(a.u.쮣쭳())
         returnTable.Columns.Add(a.u.쭡쮏())
 
-        If asDatabase.Length = 0 Or Not 쮠쭡 Then Return returnTable
+        If asDatabase.Length = 0 Or Not IsConnected Then Return returnTable
 
         Try
             connection = New SqlConnection(connectionString)
@@ -541,7 +541,7 @@ Module 쮏
             connection.Close()
             Return returnTable
         Catch ex As SqlException
-            쮣(a.u.쮤쮵() & ex.ToString)
+            WriteLog(a.u.쮤쮵() & ex.ToString)
         End Try
 
         Return returnTable
@@ -551,15 +551,15 @@ Module 쮏
 
 #Region "Works"
 
-    Public Sub 쮣(ByVal message As String)
+    Public Sub WriteLog(ByVal message As String)
         On Error Resume Next
-        Using sw As System.IO.StreamWriter = System.IO.File.AppendText(쮤쭚.쬹쭷 & a.u.쭹쭠())
+        Using sw As System.IO.StreamWriter = System.IO.File.AppendText(Profiles.AppLogFolder & a.u.쭹쭠())
             sw.WriteLine(a.u.쭹쭎(), DateTime.Now.ToLongTimeString, DateTime.Now.ToLongDateString(), message)
         End Using
     End Sub
 
-    Public Sub 쮤()
-        Dim Dziennik As Object = 쮤쭚.쬹쭷 & a.u.쭹쭠()
+    Public Sub TrimLog()
+        Dim Dziennik As Object = Profiles.AppLogFolder & a.u.쭹쭠()
         Dim Linie As Integer = IO.File.ReadAllLines(CStr(Dziennik)).Length
 
         If Linie > 1000 Then
@@ -572,7 +572,7 @@ Module 쮏
         End If
     End Sub
 
-    Public Function 쬶(ByVal template As String,
+    Public Function FillTemplate(ByVal template As String,
                        ByRef reader As SqlDataReader)
         Dim result As String
 
@@ -589,8 +589,8 @@ Module 쮏
         result = result.Replace(a.u.쭹쮒(), CStr(reader.Item(a.u.쭹쮦())))
         result = result.Replace(a.u.쭹쭱(), CStr(reader.Item(a.u.쮠쭥())))
         result = result.Replace(a.u.쭹쮎(), 쮤쭐.Item(CInt(reader.Item(a.u.쮠쬸()))))
-        result = result.Replace(a.u.쭹쮰(), CStr(쮣(CStr(reader.Item(a.u.쮠쮊())), a.u.쮯())))
-        result = result.Replace(a.u.쭹쮂(), CStr(쮣(CStr(reader.Item(a.u.쮠쮊())), CStr(reader.Item(a.u.쭹쭛())))))
+        result = result.Replace(a.u.쭹쮰(), CStr(TranslateCode(CStr(reader.Item(a.u.쮠쮊())), a.u.쮯())))
+        result = result.Replace(a.u.쭹쮂(), CStr(TranslateCode(CStr(reader.Item(a.u.쮠쮊())), CStr(reader.Item(a.u.쭹쭛())))))
         result = result.Replace(a.u.쮣쭚(), a.u.쭹쭨())
         result = result.Replace(a.u.쭹쮩(), a.u.쭹쭨())
         result = result.Replace(a.u.쭹쮩(), a.u.쭹쭨())
@@ -657,7 +657,7 @@ Module 쮏
             connection.Close()
             Return result
         Catch ex As SqlException
-            쮣(a.u.쮤쮵() & ex.ToString)
+            WriteLog(a.u.쮤쮵() & ex.ToString)
         End Try
 
         Return result
@@ -689,13 +689,13 @@ Module 쮏
             connection.Close()
             Return result
         Catch ex As SqlException
-            쮣(a.u.쮤쮵() & ex.ToString)
+            WriteLog(a.u.쮤쮵() & ex.ToString)
         End Try
 
         Return result
     End Function
 
-    Public Function 쮣(ByVal name As String,
+    Public Function TranslateCode(ByVal name As String,
                        ByVal kind As String) As Object
         Dim result As String = a.u.쮯()
         If kind.Length = 0 OrElse kind = a.u.쭡쮗() Then
@@ -791,7 +791,7 @@ Module 쮏
         Return result
     End Function
 
-    Public Function 쭡(ByVal server As String,
+    Public Function GetDatabaseList(ByVal server As String,
                        ByVal user As String,
                        ByVal password As String,
                        ByVal Integrated As Boolean) As Object
@@ -804,10 +804,10 @@ Module 쮏
 
         Try
             connectionString = 찰.DBConnect.GetConnectString(server, user, password, Integrated)
-            쮠쭡 = True
+            IsConnected = True
 
-            쮤쮡.Clear()
-            쮤쭆.Clear()
+            DatabaseDisplayNames.Clear()
+            DatabasesByDisplayName.Clear()
 
             connection = New SqlConnection(connectionString)
             command = connection.CreateCommand()
@@ -815,13 +815,13 @@ Module 쮏
 
             connection.Open()
             If connection.State <> ConnectionState.Open Then
-                쮠쭡 = False
+                IsConnected = False
                 Return list
             End If
 
             reader = command.ExecuteReader()
             While reader.Read
-                If Not 쮠(server, reader.Item(a.u.쭡쮋()).ToString, user, password, Integrated) Then Continue While
+                If Not IsSupportedDatabase(server, reader.Item(a.u.쭡쮋()).ToString, user, password, Integrated) Then Continue While
 
                 Dim name1, name2 As String
 
@@ -846,8 +846,8 @@ Module 쮏
                     name2 = reader.Item(a.u.쭡쮋()).ToString
                 End If
 
-                쮤쮡.Add(name2, name1)
-                쮤쭆.Add(name1, name2)
+                DatabaseDisplayNames.Add(name2, name1)
+                DatabasesByDisplayName.Add(name1, name2)
 
                 list.Add(name1)
                 new_connection.Close()
@@ -862,7 +862,7 @@ Module 쮏
 
     End Function
 
-    Public Function 쮠(ByVal server As String,
+    Public Function IsSupportedDatabase(ByVal server As String,
                        ByVal database As String,
                        ByVal user As String,
                        ByVal password As String,
@@ -896,7 +896,7 @@ Module 쮏
         Return result
     End Function
 
-    Public Function 쬹(ByVal server As String,
+    Public Function GetDatabaseDisplayName(ByVal server As String,
                        ByVal database As String,
                        ByVal user As String,
                        ByVal password As String,
@@ -942,7 +942,7 @@ Module 쮏
         쮤쭐.Add(0, a.u.쬹쭅())
         쮤쭥.Add(a.u.쬹쭅(), 0)
 
-        If asDatabase.Length = 0 Or Not 쮠쭡 Then Return returnTable
+        If asDatabase.Length = 0 Or Not IsConnected Then Return returnTable
 
         Try
             connection = New SqlConnection(connectionString)
@@ -961,7 +961,7 @@ Module 쮏
             connection.Close()
             Return returnTable
         Catch ex As SqlException
-            쮣(a.u.쮤쮵() & ex.ToString)
+            WriteLog(a.u.쮤쮵() & ex.ToString)
         End Try
 
         Return returnTable
@@ -982,7 +982,7 @@ Module 쮏
         returnTable.Columns.Add(a.u.쮣쭳())
         returnTable.Columns.Add(a.u.쭡쮏())
 
-        If asDatabase.Length = 0 Or Not 쮠쭡 Then Return returnTable
+        If asDatabase.Length = 0 Or Not IsConnected Then Return returnTable
 
         Try
             connection = New SqlConnection(connectionString)
@@ -1001,7 +1001,7 @@ Module 쮏
             connection.Close()
             Return returnTable
         Catch ex As SqlException
-            쮣(a.u.쮤쮵() & ex.ToString)
+            WriteLog(a.u.쮤쮵() & ex.ToString)
         End Try
 
         Return returnTable
@@ -1019,7 +1019,7 @@ Module 쮏
         returnTable.Columns.Add(a.u.쮣쭳())
         returnTable.Columns.Add(a.u.쭡쮏())
 
-        If asDatabase.Length = 0 Or Not 쮠쭡 Then Return returnTable
+        If asDatabase.Length = 0 Or Not IsConnected Then Return returnTable
 
         Try
             connection = New SqlConnection(connectionString)
@@ -1036,7 +1036,7 @@ Module 쮏
             connection.Close()
             Return returnTable
         Catch ex As SqlException
-            쮣(a.u.쮤쮵() & ex.ToString)
+            WriteLog(a.u.쮤쮵() & ex.ToString)
         End Try
 
         Return returnTable
@@ -1057,7 +1057,7 @@ Module 쮏
         returnTable.Columns.Add(a.u.쮣쭳())
         returnTable.Columns.Add(a.u.쭡쮏())
 
-        If asDatabase.Length = 0 Or Not 쮠쭡 Then Return returnTable
+        If asDatabase.Length = 0 Or Not IsConnected Then Return returnTable
 
         Try
             connection = New SqlConnection(connectionString)
@@ -1076,7 +1076,7 @@ Module 쮏
             connection.Close()
             Return returnTable
         Catch ex As SqlException
-            쮣(a.u.쮤쮵() & ex.ToString)
+            WriteLog(a.u.쮤쮵() & ex.ToString)
         End Try
 
         Return returnTable
@@ -1093,7 +1093,7 @@ Module 쮏
         returnDictionary = New Dictionary(Of Integer, String)
         returnDictionary.Add(0, a.u.쮯())
 
-        If asDatabase.Length = 0 Or Not 쮠쭡 Then Return returnDictionary
+        If asDatabase.Length = 0 Or Not IsConnected Then Return returnDictionary
 
         Try
             connection = New SqlConnection(connectionString)
@@ -1110,7 +1110,7 @@ Module 쮏
             connection.Close()
             Return returnDictionary
         Catch ex As SqlException
-            쮣(a.u.쮤쮵() & ex.ToString)
+            WriteLog(a.u.쮤쮵() & ex.ToString)
         End Try
 
         Return returnDictionary
@@ -1132,7 +1132,7 @@ Module 쮏
                 Return value.ToString
             End If
         Catch ex As Exception
-            쮣(a.u.쭹쭈() & ex.ToString)
+            WriteLog(a.u.쭹쭈() & ex.ToString)
             connection.Close()
         End Try
 
@@ -1145,7 +1145,7 @@ Module 쮏
         Dim connection As SqlConnection
         Dim command As SqlCommand
 
-        If asDatabase.Length = 0 Or Not 쮠쭡 Then Return False
+        If asDatabase.Length = 0 Or Not IsConnected Then Return False
 
         Try
             connection = New SqlConnection(connectionString)
@@ -1173,7 +1173,7 @@ Module 쮏
 
         returnString = New List(Of String)
 
-        If asDatabase.Length = 0 Or Not 쮠쭡 Then Return returnString
+        If asDatabase.Length = 0 Or Not IsConnected Then Return returnString
 
         Try
             connection = New SqlConnection(connectionString)
@@ -1190,7 +1190,7 @@ Module 쮏
             connection.Close()
             Return returnString
         Catch ex As SqlException
-            쮣(a.u.쮤쮵() & ex.ToString)
+            WriteLog(a.u.쮤쮵() & ex.ToString)
         End Try
 
         Return returnString
@@ -1199,7 +1199,7 @@ Module 쮏
 
 #Region "Special"
 
-    Public Function 쬶(ByVal fileName As String,
+    Public Function ReadLastLines(ByVal fileName As String,
                        ByVal limit As Integer) As Object
         Dim Dziennik As String = fileName
         If IO.File.Exists(Dziennik) AndAlso IO.File.ReadAllLines(Dziennik).Length > limit Then
@@ -1214,12 +1214,12 @@ Module 쮏
         Return result
     End Function
 
-    Public Function 쮠(ByVal fileName As String) As Object
+    Public Function ClearFile(ByVal fileName As String) As Object
         IO.File.WriteAllText(fileName, a.u.쮯())
         Return True
     End Function
 
-    Public Sub 쬹(ByVal argument As String)
+    Public Sub StartNewInstance(ByVal argument As String)
         Dim wartosc1 As ProcessStartInfo = New ProcessStartInfo With {
             .UseShellExecute = True,
             .WorkingDirectory = System.Environment.CurrentDirectory,
@@ -1235,7 +1235,7 @@ Module 쮏
     End Sub
 
 
-    Public Function 쮥(ByVal path As String) As Object
+    Public Function GrantCurrentUserFullControl(ByVal path As String) As Object
         Try
             Dim aktualny As String = System.Environment.UserName
             Dim info As New System.IO.DirectoryInfo(path)
@@ -1254,22 +1254,22 @@ Module 쮏
 
             info.SetAccessControl(security)
         Catch ex As System.Exception
-            쮣(a.u.쭹쭮() & path)
-            쮣(ex.Message)
+            WriteLog(a.u.쭹쭮() & path)
+            WriteLog(ex.Message)
             Return False
         End Try
 
         Return True
     End Function
 
-    Public Function 쬶(ByVal by_who As DataGridView,
+    Public Function CountCheckedRows(ByVal by_who As DataGridView,
                        ByVal where_what As Integer,
                        ByVal is_what As Boolean) As Integer
         On Error Resume Next
         Return (From Row As DataGridViewRow In by_who.Rows Where CBool(Row.Cells(where_what).EditedFormattedValue) = is_what).Count
     End Function
 
-    Public Function 쬶(ByVal by_who As DataGridView,
+    Public Function GetSelectedIds(ByVal by_who As DataGridView,
                        ByVal where_what As Integer) As List(Of Integer)
         Dim result As New List(Of Integer)
         For i As Integer = 0 To by_who.RowCount - 1
@@ -1280,7 +1280,7 @@ Module 쮏
         Return result
     End Function
 
-    Public Function 쬶(ByVal sourceGrid As DataGridView,
+    Public Function ExportGrid(ByVal sourceGrid As DataGridView,
                  ByVal filePath As String,
                 Optional skipColumn As Integer = -1) As Boolean
         Dim path As String = filePath

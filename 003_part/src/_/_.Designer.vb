@@ -1,6 +1,6 @@
-Namespace 쬶
+Namespace VeltaZa
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class 쭊
+Partial Class FtpSettingsForm
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.
@@ -32,7 +32,7 @@ Partial Class 쭊
         Me.Label15 = New System.Windows.Forms.Label()
         Me.txtFTPServer = New System.Windows.Forms.TextBox()
         Me.txtFTPPassword = New System.Windows.Forms.TextBox()
-        Me.btnSaveSchedule = New System.Windows.Forms.Button()
+        Me.btnSave = New System.Windows.Forms.Button()
         Me.btnCancel = New System.Windows.Forms.Button()
         Me.txtFTPFolder = New System.Windows.Forms.TextBox()
         Me.Label1 = New System.Windows.Forms.Label()
@@ -114,14 +114,14 @@ Partial Class 쭊
         Me.txtFTPPassword.Size = New System.Drawing.Size(324, 20)
         Me.txtFTPPassword.TabIndex = 37
         '
-        'btnSaveSchedule
+        'btnSave
         '
-        Me.btnSaveSchedule.Location = New System.Drawing.Point(170, 172)
-        Me.btnSaveSchedule.Name = "btnSaveSchedule"
-        Me.btnSaveSchedule.Size = New System.Drawing.Size(75, 23)
-        Me.btnSaveSchedule.TabIndex = 42
-        Me.btnSaveSchedule.Text = "OK"
-        Me.btnSaveSchedule.UseVisualStyleBackColor = True
+        Me.btnSave.Location = New System.Drawing.Point(170, 172)
+        Me.btnSave.Name = "btnSaveSchedule"
+        Me.btnSave.Size = New System.Drawing.Size(75, 23)
+        Me.btnSave.TabIndex = 42
+        Me.btnSave.Text = "OK"
+        Me.btnSave.UseVisualStyleBackColor = True
         '
         'btnCancel
         '
@@ -151,7 +151,7 @@ Partial Class 쭊
         '
         'BayFTP
         '
-        Me.AcceptButton = Me.btnSaveSchedule
+        Me.AcceptButton = Me.btnSave
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.btnCancel
@@ -159,7 +159,7 @@ Partial Class 쭊
         Me.Controls.Add(Me.txtFTPFolder)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.btnCancel)
-        Me.Controls.Add(Me.btnSaveSchedule)
+        Me.Controls.Add(Me.btnSave)
         Me.Controls.Add(Me.chkFTPS)
         Me.Controls.Add(Me.txtFTPUsername)
         Me.Controls.Add(Me.Label14)
@@ -189,7 +189,7 @@ Partial Class 쭊
     Friend WithEvents Label15 As Label
     Friend WithEvents txtFTPServer As TextBox
     Friend WithEvents txtFTPPassword As TextBox
-    Friend WithEvents btnSaveSchedule As Button
+    Friend WithEvents btnSave As Button
     Friend WithEvents btnCancel As Button
     Friend WithEvents txtFTPFolder As TextBox
     Friend WithEvents Label1 As Label

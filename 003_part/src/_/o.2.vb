@@ -8,8 +8,8 @@ Imports System.ComponentModel
 Imports System.Threading
 Imports System.Security.Permissions
 
-Namespace 쬶
-Partial Public Class o
+Namespace VeltaZa
+Partial Public Class FormMain
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
@@ -49,7 +49,7 @@ Partial Public Class o
     Friend WithEvents lblCaseDateTo As System.Windows.Forms.Label
     Friend WithEvents dtpCaseDateFrom As System.Windows.Forms.DateTimePicker
     Friend WithEvents lblCaseDateFrom As System.Windows.Forms.Label
-    Friend WithEvents dgvCases As 쭴
+    Friend WithEvents dgvCases As SortableGrid
     ''' <summary>
     ''' An unbound column (no DataPropertyName), held at 30 pixels and not resizable.
     ''' </summary>
@@ -213,7 +213,7 @@ Partial Public Class o
         Dim DataGridViewCellStyle7 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim DataGridViewCellStyle8 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
         Dim CheckBoxProperties5 As PresentationControls.CheckBoxProperties = New PresentationControls.CheckBoxProperties()
-        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(o))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormMain))
         Me.MainTabCtrl = New System.Windows.Forms.TabControl()
         Me.TabPage1 = New System.Windows.Forms.TabPage()
         Me.buAttachedFilesCaseTracker = New FontAwesome.Sharp.IconButton()
@@ -234,7 +234,7 @@ Partial Public Class o
         Me.lblCaseDateTo = New System.Windows.Forms.Label()
         Me.dtpCaseDateFrom = New System.Windows.Forms.DateTimePicker()
         Me.lblCaseDateFrom = New System.Windows.Forms.Label()
-        Me.dgvCases = New 쭴()
+        Me.dgvCases = New SortableGrid()
         Me.attachmentarray = New System.Windows.Forms.DataGridViewCheckBoxColumn()
         Me.tmpid = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.clnDtOpen = New System.Windows.Forms.DataGridViewTextBoxColumn()
@@ -1555,7 +1555,7 @@ Partial Public Class o
         'PictureBox1
         '
         Me.PictureBox1.ErrorImage = Nothing
-        Me.PictureBox1.Image = Global.쬶.쭇.쮣()
+        Me.PictureBox1.Image = Global.VeltaZa.쭇.쮣()
         Me.PictureBox1.InitialImage = Nothing
         Me.PictureBox1.Location = New System.Drawing.Point(27, 10)
         Me.PictureBox1.Name = "PictureBox1"

@@ -1,8 +1,8 @@
 Imports System.Globalization
 Imports System.Text.RegularExpressions
 
-Namespace 쬶
-Partial Public Class o
+Namespace VeltaZa
+Partial Public Class FormMain
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents 쮠쭈 As System.Windows.Forms.DataGridViewTextBoxColumn
@@ -26,27 +26,27 @@ Partial Public Class o
     Friend WithEvents 쬹쮭 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents 쬹쭪 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents 쬹쭇 As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents 쬹쭫 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents UsunToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents 쬹쮮 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents 쬹쮨 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents 쬹쬼 As System.Windows.Forms.ToolStripMenuItem
-    Private Sub 쮠(ByVal sender As Object, ByVal e As EventArgs)
-        txtLogFile.Text = CStr(Global.쬶.쮏.쬶(Global.쬶.쮏.쮤쭚.쬹쭑, 1000))
+    Private Sub btnGetLog_Click(ByVal sender As Object, ByVal e As EventArgs)
+        txtLogFile.Text = CStr(Global.VeltaZa.AppCore.ReadLastLines(Global.VeltaZa.AppCore.Profiles.RunLogPath, 1000))
         txtLogFile.SelectionStart = txtLogFile.Text.Length
         txtLogFile.ScrollToCaret()
         txtLogFile.Refresh()
     End Sub
     '
-    Private Sub 쬹(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub btn_FlushLog_Click(ByVal sender As Object, ByVal e As EventArgs)
         ' Any answer other than No clears the log and reloads its text.
         If MessageBox.Show(a.u.쭇쮝(), a.u.쭇쭂(), MessageBoxButtons.YesNo) <> DialogResult.No Then
-            Global.쬶.쮏.쮠(Global.쬶.쮏.쮤쭚.쬹쭑)
-            txtLogFile.Text = CStr(Global.쬶.쮏.쬶(Global.쬶.쮏.쮤쭚.쬹쭑, 1000))
+            Global.VeltaZa.AppCore.ClearFile(Global.VeltaZa.AppCore.Profiles.RunLogPath)
+            txtLogFile.Text = CStr(Global.VeltaZa.AppCore.ReadLastLines(Global.VeltaZa.AppCore.Profiles.RunLogPath, 1000))
         End If
     End Sub
     '
-    Private Sub 쮥(ByVal sender As Object, ByVal e As EventArgs)
-        If Global.쬶.쮏.쮣() = False Then MsgBox(a.u.쭇쮧(), MsgBoxStyle.Exclamation) : Exit Sub
+    Private Sub NowyToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+        If Global.VeltaZa.AppCore.CanManageProfiles() = False Then MsgBox(a.u.쭇쮧(), MsgBoxStyle.Exclamation) : Exit Sub
         '
         Dim i As Integer
         Dim newName As String = InputBox(a.u.쭇쮈(), a.u.쭇쮌(), a.u.쮯())
@@ -54,7 +54,7 @@ Partial Public Class o
         If newName.Length = 0 Then Exit Sub
         ' A new profile name must match the pattern before it is stored.
         If Regex.IsMatch(newName, a.u.쭡쭕()) = False Then MsgBox(a.u.쭇쭠(), MsgBoxStyle.Exclamation) : Exit Sub
-        Global.쬶.쮏.쮤쭚.AddProfile(newName)
+        Global.VeltaZa.AppCore.Profiles.AddProfile(newName)
         ' Each pass removes index 2, so the first two menu entries stay and every entry after them
         ' goes. For example, with 5 entries the loop runs for i = 2 to 4 and removes three,
         ' leaving 2.
@@ -63,28 +63,28 @@ Partial Public Class o
         Next
         ' Rebuilds the profile entries, checks the new one, and gives each entry the same click
         ' handler.
-        For Each profileName As String In Global.쬶.쮏.쮤쭚.GetProfiles(False)
+        For Each profileName As String In Global.VeltaZa.AppCore.Profiles.GetProfiles(False)
             Dim item As New ToolStripMenuItem(profileName)
             If profileName = newName Then item.Checked = True
             ProfileToolStripMenuItem.DropDownItems.Add(item)
             AddHandler item.Click, AddressOf UserMapMenuItem_Click
         Next
         ' The new profile becomes the current one before the form reloads its settings.
-        Global.쬶.쮏.쮤쭚.SetProfile(newName)
-        Me.쬶(True, True)
+        Global.VeltaZa.AppCore.Profiles.SetProfile(newName)
+        Me.LoadProfile(True, True)
         쬹쮑 = False
     End Sub
     '
-    Private Sub 쭙(ByVal sender As Object, ByVal e As EventArgs)
-        If MessageBox.Show(a.u.쭇쭎() + Global.쬶.쮏.쮤쭚.ProfileName, a.u.쭇쭑(), MessageBoxButtons.YesNo) = DialogResult.No Then Exit Sub
-        If Not Global.쬶.쮏.쮤쭚.DeleteProfile(Global.쬶.쮏.쮤쭚.ProfileName) Then Exit Sub
+    Private Sub UsunToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+        If MessageBox.Show(a.u.쭇쭎() + Global.VeltaZa.AppCore.Profiles.ProfileName, a.u.쭇쭑(), MessageBoxButtons.YesNo) = DialogResult.No Then Exit Sub
+        If Not Global.VeltaZa.AppCore.Profiles.DeleteProfile(Global.VeltaZa.AppCore.Profiles.ProfileName) Then Exit Sub
         ' The For bound is fixed when the loop starts, but removing an item shrinks the list. The
         ' exit check at the bottom stops the loop once i reaches the current last index, so
         ' DropDownItems(i) never reads past the end.
         For i As Integer = 0 To ProfileToolStripMenuItem.DropDownItems.Count - 1
             Dim item As ToolStripItem = ProfileToolStripMenuItem.DropDownItems(i)
             If TypeOf item Is System.Windows.Forms.ToolStripMenuItem Then
-                If CType(item, ToolStripMenuItem).Text = Global.쬶.쮏.쮤쭚.ProfileName Then
+                If CType(item, ToolStripMenuItem).Text = Global.VeltaZa.AppCore.Profiles.ProfileName Then
                     ProfileToolStripMenuItem.DropDownItems.Remove(CType(item, ToolStripMenuItem))
                     ' The entry after it moved up into this index, so it is read next.
                     i -= 1
@@ -97,12 +97,12 @@ Partial Public Class o
         Next
         ' After a delete, the profile named here becomes the current one and its menu entry is
         ' checked.
-        Global.쬶.쮏.쮤쭚.SetProfile(a.u.쭡쭰())
-        Me.쬶(True, True)
+        Global.VeltaZa.AppCore.Profiles.SetProfile(a.u.쭡쭰())
+        Me.LoadProfile(True, True)
         쬹쮑 = False
     End Sub
     '
-    Public Function 쭡쮮() As Object
+    Public Function VisibleRowCount() As Object
         ' Returns how many rows fit in the grid's height, using the height of the first displayed
         ' row. For example, 400 / 22 = 18.18 is returned as 18. At least one row must be
         ' displayed, or the row lookup fails.
@@ -111,7 +111,7 @@ Partial Public Class o
         Return myRowHiehht
     End Function
     '
-    Private Sub 쭹(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OdswiezListe(ByVal sender As Object, ByVal e As EventArgs)
         ' The search needs non-blank text in this box.
         If CType(cbDokFilterType, ComboBox).Text.Trim.Length = 0 Then MsgBox(a.u.쭇쭀(), MsgBoxStyle.Exclamation) : Exit Sub
         Cursor = Cursors.WaitCursor
@@ -135,18 +135,18 @@ Partial Public Class o
             cbColumns.Checked = False
             ' If no sort is set, the default is column 3, descending. The sort is read before
             ' binding so it can be applied again after the new DataSource is set.
-            If dgDokumenty.쬶() Is Nothing Then dgDokumenty.쬶(dgDokumenty.Columns(3), System.ComponentModel.ListSortDirection.Descending)
-            Dim sortColumn As DataGridViewColumn = dgDokumenty.쬶()
-            Dim sortDirection As System.ComponentModel.ListSortDirection = dgDokumenty.쭡()
-            Dim table As DataTable = CType(Global.쬶.쮏.쮤쭯.GetMailsInFolder(dtDokFilterFrom.Value.ToString(a.u.쭹쭣(), CultureInfo.InvariantCulture), dtDokFilterTo.Value.ToString(a.u.쭹쭣(), CultureInfo.InvariantCulture), CType(cbDokFilterType, ComboBox).Text, CStr(Global.쬶.쮏.쬶(cbFilterStash)), CStr(Global.쬶.쮏.쬶(cbFilterTrait)), CStr(Global.쬶.쮏.쬶(cbFilterGroup)), txtFilterDocument.Text, 0, sortColumn.DataPropertyName, sortDirection), DataTable)
+            If dgDokumenty.GetSortColumn() Is Nothing Then dgDokumenty.SetSort(dgDokumenty.Columns(3), System.ComponentModel.ListSortDirection.Descending)
+            Dim sortColumn As DataGridViewColumn = dgDokumenty.GetSortColumn()
+            Dim sortDirection As System.ComponentModel.ListSortDirection = dgDokumenty.GetSortDirection()
+            Dim table As DataTable = CType(Global.VeltaZa.AppCore.DocumentStore.GetMailsInFolder(dtDokFilterFrom.Value.ToString(a.u.쭹쭣(), CultureInfo.InvariantCulture), dtDokFilterTo.Value.ToString(a.u.쭹쭣(), CultureInfo.InvariantCulture), CType(cbDokFilterType, ComboBox).Text, CStr(Global.VeltaZa.AppCore.GetCheckedIds(cbFilterStash)), CStr(Global.VeltaZa.AppCore.GetCheckedIds(cbFilterTrait)), CStr(Global.VeltaZa.AppCore.GetCheckedIds(cbFilterGroup)), txtFilterDocument.Text, 0, sortColumn.DataPropertyName, sortDirection), DataTable)
             ' The shared table and binding are replaced only when the search returns rows. On an
             ' empty result the grid stays unbound, because its DataSource was cleared above.
             If table.Rows.Count > 0 Then
-                Global.쬶.쮏.쮤쭯.DataTable = table
-                Global.쬶.쮏.쮤쭯.DataBinding.DataSource = Global.쬶.쮏.쮤쭯.DataTable
-                dgDokumenty.DataSource = Global.쬶.쮏.쮤쭯.DataBinding
-                dgDokumenty.쬶(sortColumn, sortDirection)
-                lblNaleznosciCount.Text = CStr(Global.쬶.쮏.쬶(dgDokumenty, 0, True)) + a.u.쭇쮘() + CStr(Global.쬶.쮏.쮤쭯.DiskMessagesCount)
+                Global.VeltaZa.AppCore.DocumentStore.DataTable = table
+                Global.VeltaZa.AppCore.DocumentStore.DataBinding.DataSource = Global.VeltaZa.AppCore.DocumentStore.DataTable
+                dgDokumenty.DataSource = Global.VeltaZa.AppCore.DocumentStore.DataBinding
+                dgDokumenty.SetSort(sortColumn, sortDirection)
+                lblNaleznosciCount.Text = CStr(Global.VeltaZa.AppCore.CountCheckedRows(dgDokumenty, 0, True)) + a.u.쭇쮘() + CStr(Global.VeltaZa.AppCore.DocumentStore.DiskMessagesCount)
             Else
                 MsgBox(a.u.쭇쮬(), MsgBoxStyle.Exclamation)
             End If
@@ -158,30 +158,30 @@ Partial Public Class o
         Cursor = Cursors.Default
     End Sub
     '
-    Private Sub 쮭(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub btnSettlementsExport_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim dialog As New SaveFileDialog
         dialog.Filter = a.u.쭇쭒()
         dialog.Title = a.u.쭇쭓()
-        dialog.FileName = Format(DateTime.Now, a.u.쭇쭩()) + a.u.쭹쭨() + Global.쬶.쮏.쮤쮡(Global.쬶.쮏.쮤쭈(a.u.쭡쭠())) + a.u.쭇쮓()
+        dialog.FileName = Format(DateTime.Now, a.u.쭇쭩()) + a.u.쭹쭨() + Global.VeltaZa.AppCore.DatabaseDisplayNames(Global.VeltaZa.AppCore.Settings(a.u.쭡쭠())) + a.u.쭇쮓()
         If dialog.ShowDialog() = DialogResult.OK And dialog.FileName <> a.u.쮯() Then
-            If Global.쬶.쮏.쬶(dgDokumenty, dialog.FileName, 0) Then MsgBox(a.u.쭇쬺(), MsgBoxStyle.Information)
+            If Global.VeltaZa.AppCore.ExportGrid(dgDokumenty, dialog.FileName, 0) Then MsgBox(a.u.쭇쬺(), MsgBoxStyle.Information)
         End If
         dialog.Dispose()
     End Sub
     '
-    Private Sub 쭪(ByVal sender As Object, ByVal e As EventArgs)
-        lblNaleznosciCount.Text = CStr(Global.쬶.쮏.쬶(dgDokumenty, 0, True)) + a.u.쭇쮘() + CStr(Global.쬶.쮏.쮤쭯.DiskMessagesCount)
+    Private Sub dgDokumenty_CellContentClick(ByVal sender As Object, ByVal e As EventArgs)
+        lblNaleznosciCount.Text = CStr(Global.VeltaZa.AppCore.CountCheckedRows(dgDokumenty, 0, True)) + a.u.쭇쮘() + CStr(Global.VeltaZa.AppCore.DocumentStore.DiskMessagesCount)
     End Sub
     '
-    Private Sub 쭇(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub dgDokumenty_DataError(ByVal sender As Object, ByVal e As EventArgs)
     End Sub
     '
-    Private Sub 쬶(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+    Private Sub dgDokumenty_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
         ' This handler skips header-row events, rows whose column-5 value is empty, and column 9
         ' while the setting read here is above zero.
         If e.RowIndex = -1 Then Exit Sub
         If dgDokumenty.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() = a.u.쮯() Then Exit Sub
-        If e.ColumnIndex = 9 And CDbl(Global.쬶.쮏.쮤쭈(a.u.쮣쭦())) > 0 Then Exit Sub
+        If e.ColumnIndex = 9 And CDbl(Global.VeltaZa.AppCore.Settings(a.u.쮣쭦())) > 0 Then Exit Sub
         Dim value As String = dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue.ToString.Trim
         Dim rowId As String = dgDokumenty.Rows(e.RowIndex).Cells(1).EditedFormattedValue.ToString()
         If value = a.u.쮯() Then Exit Sub
@@ -192,13 +192,13 @@ Partial Public Class o
             If value.Contains(a.u.쮤쮕()) OrElse value.Contains(a.u.쮣쭚()) OrElse value.Contains(a.u.쮣쭐()) Then
                 Dim parts As String() = value.Split(New Char() {" "c, ";"c, ","c}, StringSplitOptions.RemoveEmptyEntries)
                 For i As Integer = 0 To parts.Length - 1
-                    If Global.쬶.쮏.쮤쮪.IsEmail(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                    If Global.VeltaZa.AppCore.EmailValidator.IsEmail(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
                 Next
             Else
-                If Global.쬶.쮏.쮤쮪.IsEmail(value.Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                If Global.VeltaZa.AppCore.EmailValidator.IsEmail(value.Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
             End If
             '
-            If CBool(Global.쬶.쮏.쮤쭯.UpdateSelectedData(CInt(rowId), value)) Then
+            If CBool(Global.VeltaZa.AppCore.DocumentStore.UpdateSelectedData(CInt(rowId), value)) Then
                 Dim groupValue As String = dgDokumenty.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString()
                 For Each myRow As DataGridViewRow In dgDokumenty.Rows
                     If myRow.Cells(5).Value.ToString = groupValue And myRow.Index <> e.RowIndex Then
@@ -209,12 +209,12 @@ Partial Public Class o
         End If
     End Sub
     '
-    Private Sub 쭡(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+    Private Sub dgDokumenty_CellValidated(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
         ' Applies the same checks and column-9 validation as the handler above, but it does not
         ' store the value or copy it to other rows.
         If e.RowIndex = -1 Then Exit Sub
         If dgDokumenty.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() = a.u.쮯() Then Exit Sub
-        If e.ColumnIndex = 9 And CDbl(Global.쬶.쮏.쮤쭈(a.u.쮣쭦())) > 0 Then Exit Sub
+        If e.ColumnIndex = 9 And CDbl(Global.VeltaZa.AppCore.Settings(a.u.쮣쭦())) > 0 Then Exit Sub
         Dim value As String = dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue.ToString.Trim
         Dim rowId As String = dgDokumenty.Rows(e.RowIndex).Cells(1).EditedFormattedValue.ToString()
         If value = a.u.쮯() Then Exit Sub
@@ -222,10 +222,10 @@ Partial Public Class o
             If value.Contains(a.u.쮤쮕()) OrElse value.Contains(a.u.쮣쭚()) OrElse value.Contains(a.u.쮣쭐()) Then
                 Dim parts As String() = value.Split(New Char() {" "c, ";"c, ","c}, StringSplitOptions.RemoveEmptyEntries)
                 For i As Integer = 0 To parts.Length - 1
-                    If Global.쬶.쮏.쮤쮪.IsEmail(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                    If Global.VeltaZa.AppCore.EmailValidator.IsEmail(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
                 Next
             Else
-                If Global.쬶.쮏.쮤쮪.IsEmail(value.Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                If Global.VeltaZa.AppCore.EmailValidator.IsEmail(value.Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
             End If
         End If
     End Sub

@@ -1,15 +1,15 @@
 Imports System.ComponentModel
 
-Namespace 쬶
+Namespace VeltaZa
 ''' <summary>
 ''' The document window of o.vb, which has no designer: the document grid and its filters, the
 ''' history grid, the log box, the menus and the workers, in their plainest working form. The
 ''' window that InitializeComponent (o.2.vb) builds stays under it.
 ''' </summary>
-Partial Public Class o
+Partial Public Class FormMain
 
     ''' <summary>The document grid's columns, as the column chooser lists them.</summary>
-    Public 쮠쭙 As PresentationControls.ListSelectionWrapper(Of VeltaZa.IColumn)
+    Public ColumnSelection As PresentationControls.ListSelectionWrapper(Of VeltaZa.IColumn)
 
     Public Sub New()
         InitializeComponent()
@@ -45,8 +45,8 @@ Partial Public Class o
 
         ' The menus
         NowyToolStripMenuItem = New ToolStripMenuItem(NameOf(NowyToolStripMenuItem))
-        쬹쭫 = New ToolStripMenuItem(NameOf(쬹쭫))
-        ProfileToolStripMenuItem = Item(NameOf(ProfileToolStripMenuItem), NowyToolStripMenuItem, 쬹쭫)
+        UsunToolStripMenuItem = New ToolStripMenuItem(NameOf(UsunToolStripMenuItem))
+        ProfileToolStripMenuItem = Item(NameOf(ProfileToolStripMenuItem), NowyToolStripMenuItem, UsunToolStripMenuItem)
         BazaDanychToolStripMenuItem = New ToolStripMenuItem(NameOf(BazaDanychToolStripMenuItem))
         ParametryPracyToolStripMenuItem = New ToolStripMenuItem(NameOf(ParametryPracyToolStripMenuItem))
         SzablonyWiadomościToolStripMenuItem = New ToolStripMenuItem(NameOf(SzablonyWiadomościToolStripMenuItem))
@@ -72,7 +72,7 @@ Partial Public Class o
         MenuStrip1.Items.AddRange({ProfileToolStripMenuItem, UstawieniaToolStripMenuItem, HelpToolStripMenuItem})
 
         ' The document grid, its columns and its context menu
-        dgDokumenty = New 쭴 With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False,
+        dgDokumenty = New SortableGrid With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False,
             .AutoGenerateColumns = False, .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill, .RowHeadersVisible = False}
         Checked = New DataGridViewCheckBoxColumn With {.Name = NameOf(Checked)}
         colCesja = New DataGridViewCheckBoxColumn With {.Name = NameOf(colCesja), .DataPropertyName = NameOf(colCesja), .HeaderText = NameOf(colCesja), .ReadOnly = True}
@@ -89,10 +89,10 @@ Partial Public Class o
             colTermin, colWartoscWaluta, colWartoscBruttoWaluta, colWaluta, colWartoscPLN, colWartoscBruttoPLN, colMAIL, colFTP, colPLIK,
             colDataMAIL, colDataFTP, colDataPlik})
         For Each column As DataGridViewColumn In dgDokumenty.Columns
-            If column.Index >= 2 Then 쮏.쮠쬶.Add(New VeltaZa.Column(column.Index, column.HeaderText))
+            If column.Index >= 2 Then AppCore.DocumentGridColumns.Add(New VeltaZa.Column(column.Index, column.HeaderText))
         Next
-        쮠쭙 = New PresentationControls.ListSelectionWrapper(Of VeltaZa.IColumn)(쮏.쮠쬶, NameOf(VeltaZa.IColumn.Name))
-        For Each choice As PresentationControls.ObjectSelectionWrapper(Of VeltaZa.IColumn) In 쮠쭙
+        ColumnSelection = New PresentationControls.ListSelectionWrapper(Of VeltaZa.IColumn)(AppCore.DocumentGridColumns, NameOf(VeltaZa.IColumn.Name))
+        For Each choice As PresentationControls.ObjectSelectionWrapper(Of VeltaZa.IColumn) In ColumnSelection
             choice.Selected = dgDokumenty.Columns(choice.Item.Id).Visible
         Next
 
@@ -212,20 +212,20 @@ Partial Public Class o
         MainMenuStrip = MenuStrip1
 
         ' The handlers of o.3.vb and Obieg_dokumentow.vb
-        AddHandler btnGetLog.Click, AddressOf 쮠
-        AddHandler btn_FlushLog.Click, AddressOf 쬹
-        AddHandler NowyToolStripMenuItem.Click, AddressOf 쮥
-        AddHandler 쬹쭫.Click, AddressOf 쭙
-        AddHandler btnDokFilter.Click, AddressOf 쭹
-        AddHandler btnSettlementsExport.Click, AddressOf 쮭
-        AddHandler dgDokumenty.CellContentClick, AddressOf 쭪
-        AddHandler dgDokumenty.DataError, AddressOf 쭇
-        AddHandler dgDokumenty.CellEndEdit, AddressOf 쬶
-        AddHandler dgDokumenty.CellValidated, AddressOf 쭡
-        AddHandler menuitemSaveAsCSV.Click, AddressOf 쮫
+        AddHandler btnGetLog.Click, AddressOf btnGetLog_Click
+        AddHandler btn_FlushLog.Click, AddressOf btn_FlushLog_Click
+        AddHandler NowyToolStripMenuItem.Click, AddressOf NowyToolStripMenuItem_Click
+        AddHandler UsunToolStripMenuItem.Click, AddressOf UsunToolStripMenuItem_Click
+        AddHandler btnDokFilter.Click, AddressOf OdswiezListe
+        AddHandler btnSettlementsExport.Click, AddressOf btnSettlementsExport_Click
+        AddHandler dgDokumenty.CellContentClick, AddressOf dgDokumenty_CellContentClick
+        AddHandler dgDokumenty.DataError, AddressOf dgDokumenty_DataError
+        AddHandler dgDokumenty.CellEndEdit, AddressOf dgDokumenty_CellEndEdit
+        AddHandler dgDokumenty.CellValidated, AddressOf dgDokumenty_CellValidated
+        AddHandler menuitemSaveAsCSV.Click, AddressOf menuitemSaveAsCSV_Click
         ' The dialogs in the build
         AddHandler UstawieniaFTPToolStripMenuItem.Click, Sub()
-                                                             Using settings As New 쭊()
+                                                             Using settings As New FtpSettingsForm()
                                                                  settings.ShowDialog()
                                                              End Using
                                                          End Sub
@@ -249,27 +249,27 @@ Partial Public Class o
 
     ''' <summary>The profiles on disk in the profile menu, the current one checked, and the window loaded for it.</summary>
     Private Sub Form_Load(sender As Object, e As EventArgs) Handles Me.Load
-        쮏.쮤쭚.CreateConfigPaths()
-        If 쮏.쮤쭚.ProfileName Is Nothing Then 쮏.쮤쭚.SetProfile(a.u.쭡쭰())
-        For Each profileName As String In 쮏.쮤쭚.GetProfiles(False)
-            Dim menuItem As New ToolStripMenuItem(profileName) With {.Checked = profileName = 쮏.쮤쭚.ProfileName}
+        AppCore.Profiles.CreateConfigPaths()
+        If AppCore.Profiles.ProfileName Is Nothing Then AppCore.Profiles.SetProfile(a.u.쭡쭰())
+        For Each profileName As String In AppCore.Profiles.GetProfiles(False)
+            Dim menuItem As New ToolStripMenuItem(profileName) With {.Checked = profileName = AppCore.Profiles.ProfileName}
             ProfileToolStripMenuItem.DropDownItems.Add(menuItem)
             AddHandler menuItem.Click, AddressOf UserMapMenuItem_Click
         Next
-        쬶(True, True)
+        LoadProfile(True, True)
     End Sub
 
     ''' <summary>
     ''' Loads the window for the current profile: with settings, the profile's settings, its name
     ''' and its default filter groups; with log, the log box.
     ''' </summary>
-    Public Sub 쬶(ByVal settings As Boolean, ByVal log As Boolean)
+    Public Sub LoadProfile(ByVal settings As Boolean, ByVal log As Boolean)
         If settings Then
-            쮏.쮤쭢.쭡()
-            lblProfile.Text = 쮏.쮤쭚.ProfileName
+            AppCore.Config.LoadSettings()
+            lblProfile.Text = AppCore.Profiles.ProfileName
             SetDefaultGroups()
         End If
-        If log Then 쮠(Nothing, Nothing)
+        If log Then btnGetLog_Click(Nothing, Nothing)
     End Sub
 End Class
 End Namespace

@@ -2,9 +2,9 @@ Imports System.ComponentModel
 Imports System.Runtime.InteropServices
 Imports FontAwesome.Sharp
 
-Namespace 쬶
+Namespace VeltaZa
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
-Partial Public Class o
+Partial Public Class FormMain
     Inherits System.Windows.Forms.Form
 
     'Wymagane przez Projektanta Formularzy systemu Windows
@@ -115,7 +115,7 @@ Partial Public Class o
     Friend WithEvents menuRefresh As ToolStripMenuItem
     Friend WithEvents cbFilterStash As PresentationControls.CheckBoxComboBox
     Friend WithEvents menuListSettings As ToolStripMenuItem
-    Friend WithEvents dgDokumenty As 쭴
+    Friend WithEvents dgDokumenty As SortableGrid
     Friend WithEvents cbFilterTrait As PresentationControls.CheckBoxComboBox
     Friend WithEvents cbFilterGroup As PresentationControls.CheckBoxComboBox
     Friend WithEvents UstawieniaToolStripMenuItem As ToolStripMenuItem
@@ -170,7 +170,7 @@ Partial Public Class o
     Friend WithEvents UstawieniaFTPToolStripMenuItem As ToolStripMenuItem
 
 #Region "Declares"
-    Public Docs As 쮯
+    Public ProgressWindow As ProgressForm
 
     'Text variables
     Public DataDigest As String
