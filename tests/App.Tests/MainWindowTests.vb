@@ -15,7 +15,7 @@ Public Class MainWindowJobs
                    Assert.True(form.txtLogFile.Multiline)
                    Assert.Equal(AppGlobals.Paths.DefaultProfileName, form.lblProfile.Text)
                    Assert.Equal(form.MenuStrip1, form.MainMenuStrip)
-                   ' The profile row lies under the banner and over o.2.vb's tabs, and the list under it.
+                   ' The profile row lies under the banner and over the designer's tabs, and the list under it.
                    Assert.True(form.Panel2.Top >= form.Panel4.Bottom AndAlso form.TabControl1.Top >= form.Panel2.Bottom)
                    Assert.True(form.Controls.GetChildIndex(form.Panel2) < form.Controls.GetChildIndex(form.MainTabCtrl))
                    form.Close()

@@ -2,9 +2,9 @@ Imports System.ComponentModel
 
 Namespace VeltaZa
 ''' <summary>
-''' The document window of o.vb, which has no designer: the document grid and its filters, the
-''' history grid, the log box, the menus and the workers, in their plainest working form. The
-''' window that InitializeComponent (o.2.vb) builds stays under it.
+''' The document window of FormMain.Fields.vb, which has no designer: the document grid and its
+''' filters, the history grid, the log box, the menus and the workers. The window that
+''' InitializeComponent (FormMain.Designer.vb) builds stays under it.
 ''' </summary>
 Partial Public Class FormMain
 
@@ -201,8 +201,8 @@ Partial Public Class FormMain
         Controls.Add(TabControl1)
         Controls.Add(Panel2)
         Controls.Add(MenuStrip1)
-        ' The banner of o.2.vb docks under the menu and above the profile row, which lies over
-        ' o.2.vb's own tabs. Its own menu, for which MenuStrip1 stands, stays out of sight.
+        ' The designer's banner docks under the menu and above the profile row, which lies over
+        ' the designer's own tabs. Its own menu, for which MenuStrip1 stands, stays out of sight.
         Panel4.Dock = DockStyle.Top
         MenuStrip2.Visible = False
         Panel4.SendToBack()
@@ -211,7 +211,7 @@ Partial Public Class FormMain
         TabControl1.BringToFront()
         MainMenuStrip = MenuStrip1
 
-        ' The handlers of o.3.vb and Obieg_dokumentow.vb
+        ' The handlers of FormMain.Handlers.vb and Obieg_dokumentow.vb
         AddHandler btnGetLog.Click, AddressOf btnGetLog_Click
         AddHandler btn_FlushLog.Click, AddressOf btn_FlushLog_Click
         AddHandler NowyToolStripMenuItem.Click, AddressOf NowyToolStripMenuItem_Click
@@ -223,7 +223,7 @@ Partial Public Class FormMain
         AddHandler dgDokumenty.CellEndEdit, AddressOf dgDokumenty_CellEndEdit
         AddHandler dgDokumenty.CellValidated, AddressOf dgDokumenty_CellValidated
         AddHandler menuitemSaveAsCSV.Click, AddressOf menuitemSaveAsCSV_Click
-        ' The dialogs in the build
+        ' The settings dialogs
         AddHandler UstawieniaFTPToolStripMenuItem.Click, Sub()
                                                              Using settings As New FtpSettingsForm()
                                                                  settings.ShowDialog()
@@ -239,7 +239,7 @@ Partial Public Class FormMain
                                                                   manager.ShowDialog()
                                                               End Using
                                                           End Sub
-        BindSliceHandlers()
+        BindHandlers()
     End Sub
 
     Private Function TextColumn(name As String) As DataGridViewTextBoxColumn

@@ -6,8 +6,8 @@ Imports a
 Imports AppGlobals
 Imports System.Drawing
 
-''' <summary>The jobs of the window's joined slices (FormGlowny, oGlowne, MainForm, Form1).</summary>
-Public Class SliceJobs
+''' <summary>The jobs of the window's pieces FormGlowny, oGlowne, MainForm and Form1.</summary>
+Public Class WindowPiecesJobs
     Private Shared Sub Pump(done As Func(Of Boolean))
         Dim until As Date = Date.Now.AddSeconds(20)
         While Not done() AndAlso Date.Now < until

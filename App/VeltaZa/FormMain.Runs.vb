@@ -2,8 +2,8 @@ Imports System.ComponentModel
 
 Namespace VeltaZa
 ''' <summary>
-''' What the joined slices of this window (FormGlowny, oGlowne, MainForm, Form1) call and nothing in
-''' the repo answers: the run starters, and the bindings of their handlers to this window's controls.
+''' The run starters that this window's pieces (FormGlowny, oGlowne, MainForm, Form1) call, and the
+''' bindings of their handlers to this window's controls.
 ''' </summary>
 Partial Public Class FormMain
 
@@ -40,7 +40,7 @@ Partial Public Class FormMain
         Return If(IsDBNull(value), ifNull, value)
     End Function
 
-    Private Sub BindSliceHandlers()
+    Private Sub BindHandlers()
         cbPeriod.Items.AddRange({"Ostatnie 30 dni", "Ostatnie 7 dni", "Poprzedni miesiąc", "Poprzedni tydzień", "Bieżący miesiąc", "Bieżący tydzień"})
         ' The run split button, its menu and the grid's context menu
         AddHandler SplitButton1.Click, AddressOf WyslijWszystkie
