@@ -45,7 +45,7 @@ Module AppCore
     'Lists
     Public TranslatableCodes As List(Of String) = New List(Of String) From {
                                 a.u.쮣쮰(), a.u.쮣쮂(), a.u.쮣쭛(), a.u.쮣쭨(), a.u.쮣쮩(), a.u.쮣쮃(), a.u.쮣쭧(), a.u.쮣쭼(), a.u.쬹쮠()}
-    Public DocumentGridColumns As List(Of VeltaZa.IColumn) = New List(Of VeltaZa.IColumn)
+    Public DocumentGridColumns As List(Of IColumn) = New List(Of IColumn)
 
     Public IsConnected As Boolean = True
     Public CodeBaseFolder As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)
@@ -246,11 +246,11 @@ Module AppCore
 #Region "Export configuration of table"
 
 
-    Public Function GetSelectedColumnIds(by_who As PresentationControls.ListSelectionWrapper(Of VeltaZa.IColumn)) As Object
+    Public Function GetSelectedColumnIds(selection As PresentationControls.ListSelectionWrapper(Of IColumn)) As Object
         Dim list As List(Of Integer) = New List(Of Integer)
 
-        For Each column As VeltaZa.IColumn In DocumentGridColumns
-            If by_who.FindObjectWithItem(column).Selected Then
+        For Each column As IColumn In DocumentGridColumns
+            If selection.FindObjectWithItem(column).Selected Then
                 list.Add(column.Id)
             End If
         Next
@@ -258,47 +258,47 @@ Module AppCore
         Return String.Join(a.u.쮣쭐(), list)
     End Function
 
-    Public Function GetColumnWidths(by_who As DataGridView) As Object
+    Public Function GetColumnWidths(grid As DataGridView) As Object
         Dim list As List(Of Integer) = New List(Of Integer)
 
-        For i As Integer = 2 To by_who.Columns.Count - 1
+        For i As Integer = 2 To grid.Columns.Count - 1
             If CBool(Settings(a.u.쭡쮃())) Then
-                list.Add(CInt(by_who.Columns.Item(i).FillWeight.ToString))
+                list.Add(CInt(grid.Columns.Item(i).FillWeight.ToString))
             Else
-                list.Add(CInt(by_who.Columns.Item(i).Width.ToString))
+                list.Add(CInt(grid.Columns.Item(i).Width.ToString))
             End If
         Next
 
         Return String.Join(a.u.쭹쮍(), list)
     End Function
 
-    Public Function SetSelectedColumnIds(by_who As PresentationControls.ListSelectionWrapper(Of VeltaZa.IColumn),
-                       with_what As String) As Object
+    Public Function SetSelectedColumnIds(selection As PresentationControls.ListSelectionWrapper(Of IColumn),
+                       ids As String) As Object
         Dim list_of_id As List(Of String) = New List(Of String)
-        list_of_id = with_what.Split(","c).ToList
+        list_of_id = ids.Split(","c).ToList
 
-        For Each column As VeltaZa.IColumn In DocumentGridColumns
+        For Each column As IColumn In DocumentGridColumns
             If list_of_id.Contains(CStr(column.Id)) Then
-                by_who.FindObjectWithItem(column).Selected = True
+                selection.FindObjectWithItem(column).Selected = True
             Else
-                by_who.FindObjectWithItem(column).Selected = False
+                selection.FindObjectWithItem(column).Selected = False
             End If
         Next
 
         Return True
     End Function
 
-    Public Function SetVisibleColumns(by_who As DataGridView,
-                       with_what As String) As Object
-        Dim list_of_width As List(Of String) = New List(Of String)
-        list_of_width = with_what.Split(","c).ToList
+    Public Function SetVisibleColumns(grid As DataGridView,
+                       indexes As String) As Object
+        Dim list_of_index As List(Of String) = New List(Of String)
+        list_of_index = indexes.Split(","c).ToList
 
-        For Each column As DataGridViewColumn In by_who.Columns
+        For Each column As DataGridViewColumn In grid.Columns
             If column.Index >= 2 Then
-                If list_of_width.Contains(CStr(column.Index)) Then
-                    by_who.Columns.Item(column.Index).Visible = True
+                If list_of_index.Contains(CStr(column.Index)) Then
+                    grid.Columns.Item(column.Index).Visible = True
                 Else
-                    by_who.Columns.Item(column.Index).Visible = False
+                    grid.Columns.Item(column.Index).Visible = False
                 End If
             End If
         Next
@@ -329,7 +329,7 @@ Module AppCore
 
 #End Region
 
-#Region "Resessing properties."
+#Region "Setting non-public properties"
 
     Public Function SetNonPublicProperty(ByVal target As Object,
                        value As Boolean) As Object
@@ -559,13 +559,13 @@ Module AppCore
     End Sub
 
     Public Sub TrimLog()
-        Dim Dziennik As Object = Profiles.AppLogFolder & a.u.쭹쭠()
-        Dim Linie As Integer = IO.File.ReadAllLines(CStr(Dziennik)).Length
+        Dim Dziennik As String = Profiles.AppLogFolder & a.u.쭹쭠()
+        Dim Linie As Integer = IO.File.ReadAllLines(Dziennik).Length
 
         If Linie > 1000 Then
-            Dim gdzie As Integer = Linie - 1000
-            Dim listCopy As New List(Of String)(IO.File.ReadAllLines(CStr(Dziennik)))
-            listCopy.RemoveRange(0, gdzie)
+            Dim nadmiar As Integer = Linie - 1000
+            Dim listCopy As New List(Of String)(IO.File.ReadAllLines(Dziennik))
+            listCopy.RemoveRange(0, nadmiar)
             GetType(IO.File).InvokeMember(a.u.쭹쭑(),
                 Reflection.BindingFlags.InvokeMethod Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static,
                 Nothing, Nothing, New Object() {Dziennik, listCopy.ToArray()})
@@ -1169,11 +1169,11 @@ Module AppCore
         Dim connection As SqlConnection
         Dim command As SqlCommand
         Dim reader As SqlDataReader
-        Dim returnString As List(Of String)
+        Dim result As List(Of String)
 
-        returnString = New List(Of String)
+        result = New List(Of String)
 
-        If asDatabase.Length = 0 Or Not IsConnected Then Return returnString
+        If asDatabase.Length = 0 Or Not IsConnected Then Return result
 
         Try
             connection = New SqlConnection(connectionString)
@@ -1184,16 +1184,16 @@ Module AppCore
             reader = command.ExecuteReader()
 
             While reader.Read
-                returnString.Add(String.Format(a.u.쭹쭢(), reader.GetString(0), reader.GetString(1)))
+                result.Add(String.Format(a.u.쭹쭢(), reader.GetString(0), reader.GetString(1)))
             End While
 
             connection.Close()
-            Return returnString
+            Return result
         Catch ex As SqlException
             WriteLog(a.u.쮤쮵() & ex.ToString)
         End Try
 
-        Return returnString
+        Return result
     End Function
 #End Region
 
@@ -1201,16 +1201,15 @@ Module AppCore
 
     Public Function ReadLastLines(ByVal fileName As String,
                        ByVal limit As Integer) As Object
-        Dim Dziennik As String = fileName
-        If IO.File.Exists(Dziennik) AndAlso IO.File.ReadAllLines(Dziennik).Length > limit Then
-            Dim gdzie As Integer = limit - 60
-            Dim listCopy As New List(Of String)(IO.File.ReadAllLines(Dziennik))
-            listCopy.RemoveRange(0, listCopy.Count - gdzie)
-            IO.File.WriteAllLines(Dziennik, listCopy.ToArray)
+        If IO.File.Exists(fileName) AndAlso IO.File.ReadAllLines(fileName).Length > limit Then
+            Dim zostaje As Integer = limit - 60
+            Dim listCopy As New List(Of String)(IO.File.ReadAllLines(fileName))
+            listCopy.RemoveRange(0, listCopy.Count - zostaje)
+            IO.File.WriteAllLines(fileName, listCopy.ToArray)
         End If
 
         Dim result As String = a.u.쮯()
-        If IO.File.Exists(Dziennik) = True Then result = IO.File.ReadAllText(Dziennik)
+        If IO.File.Exists(fileName) = True Then result = IO.File.ReadAllText(fileName)
         Return result
     End Function
 
@@ -1220,7 +1219,7 @@ Module AppCore
     End Function
 
     Public Sub StartNewInstance(ByVal argument As String)
-        Dim wartosc1 As ProcessStartInfo = New ProcessStartInfo With {
+        Dim startInfo As ProcessStartInfo = New ProcessStartInfo With {
             .UseShellExecute = True,
             .WorkingDirectory = System.Environment.CurrentDirectory,
             .FileName = Application.ExecutablePath,
@@ -1228,7 +1227,7 @@ Module AppCore
             .Verb = a.u.쭡쮊()
         }
         Try
-            Process.Start(wartosc1)
+            Process.Start(startInfo)
         Catch ex1 As Win32Exception
             Exit Sub
         End Try
@@ -1240,10 +1239,8 @@ Module AppCore
             Dim aktualny As String = System.Environment.UserName
             Dim info As New System.IO.DirectoryInfo(path)
             Dim security As System.Security.AccessControl.DirectorySecurity = info.GetAccessControl(System.Security.AccessControl.AccessControlSections.All)
-            Dim ACE As Integer = 0
-            ACE = &H1F01FF
 
-            Dim rule As New System.Security.AccessControl.FileSystemAccessRule(aktualny, CType(ACE, System.Security.AccessControl.FileSystemRights),
+            Dim rule As New System.Security.AccessControl.FileSystemAccessRule(aktualny, System.Security.AccessControl.FileSystemRights.FullControl,
                     System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit,
                     System.Security.AccessControl.PropagationFlags.None,
                     System.Security.AccessControl.AccessControlType.Allow)
@@ -1262,19 +1259,19 @@ Module AppCore
         Return True
     End Function
 
-    Public Function CountCheckedRows(ByVal by_who As DataGridView,
-                       ByVal where_what As Integer,
-                       ByVal is_what As Boolean) As Integer
+    Public Function CountCheckedRows(ByVal grid As DataGridView,
+                       ByVal column As Integer,
+                       ByVal value As Boolean) As Integer
         On Error Resume Next
-        Return (From Row As DataGridViewRow In by_who.Rows Where CBool(Row.Cells(where_what).EditedFormattedValue) = is_what).Count
+        Return (From Row As DataGridViewRow In grid.Rows Where CBool(Row.Cells(column).EditedFormattedValue) = value).Count
     End Function
 
-    Public Function GetSelectedIds(ByVal by_who As DataGridView,
-                       ByVal where_what As Integer) As List(Of Integer)
+    Public Function GetSelectedIds(ByVal grid As DataGridView,
+                       ByVal column As Integer) As List(Of Integer)
         Dim result As New List(Of Integer)
-        For i As Integer = 0 To by_who.RowCount - 1
-            If CBool(TryCast(by_who.Item(where_what, i), DataGridViewCheckBoxCell).EditedFormattedValue) Then
-                result.Add(CInt(by_who.Rows(i).Cells(1).EditedFormattedValue))
+        For i As Integer = 0 To grid.RowCount - 1
+            If CBool(TryCast(grid.Item(column, i), DataGridViewCheckBoxCell).EditedFormattedValue) Then
+                result.Add(CInt(grid.Rows(i).Cells(1).EditedFormattedValue))
             End If
         Next
         Return result
@@ -1283,43 +1280,42 @@ Module AppCore
     Public Function ExportGrid(ByVal sourceGrid As DataGridView,
                  ByVal filePath As String,
                 Optional skipColumn As Integer = -1) As Boolean
-        Dim path As String = filePath
-        Dim Smula As IO.StreamWriter = Nothing
+        Dim writer As IO.StreamWriter = Nothing
 
         Try
-            Smula = New IO.StreamWriter(path, False)
-            Smula.WriteLine(a.u.쭹쮪())
-            Smula.WriteLine(a.u.쭹쭜())
-            Smula.WriteLine(a.u.쭹쮖())
+            writer = New IO.StreamWriter(filePath, False)
+            writer.WriteLine(a.u.쭹쮪())
+            writer.WriteLine(a.u.쭹쭜())
+            writer.WriteLine(a.u.쭹쮖())
 
-            Smula.WriteLine(a.u.쮭쬶())
-            Smula.WriteLine(a.u.쮭쭡())
+            writer.WriteLine(a.u.쮭쬶())
+            writer.WriteLine(a.u.쮭쭡())
 
-            Smula.WriteLine(a.u.쮭쮣())
-            Smula.WriteLine(a.u.쮭쮤())
+            writer.WriteLine(a.u.쮭쮣())
+            writer.WriteLine(a.u.쮭쮤())
 
-            Smula.WriteLine(a.u.쮭쮠())
-            Smula.WriteLine(a.u.쮭쬹())
+            writer.WriteLine(a.u.쮭쮠())
+            writer.WriteLine(a.u.쮭쬹())
 
-            Smula.WriteLine(a.u.쮭쮥())
-            Smula.WriteLine(a.u.쮭쭙())
-            Smula.WriteLine(a.u.쮭쬹())
+            writer.WriteLine(a.u.쮭쮥())
+            writer.WriteLine(a.u.쮭쭙())
+            writer.WriteLine(a.u.쮭쬹())
 
-            Smula.WriteLine(a.u.쮭쭹())
-            Smula.WriteLine(a.u.쮭쮭())
+            writer.WriteLine(a.u.쮭쭹())
+            writer.WriteLine(a.u.쮭쮭())
 
-            Smula.WriteLine(a.u.쮭쭪())
-
-            For i As Integer = 0 To sourceGrid.Columns.Count - 1
-                If Not i = skipColumn AndAlso sourceGrid.Columns.Item(i).Visible = True Then Smula.WriteLine(String.Format(a.u.쮭쭇(), sourceGrid.Columns.Item(i).Width))
-            Next i
-            Smula.WriteLine(a.u.쮭쭫())
+            writer.WriteLine(a.u.쮭쭪())
 
             For i As Integer = 0 To sourceGrid.Columns.Count - 1
-                If Not i = skipColumn AndAlso sourceGrid.Columns.Item(i).Visible = True Then Smula.WriteLine(String.Format(a.u.쮭쮮(), sourceGrid.Columns.Item(i).HeaderText))
+                If Not i = skipColumn AndAlso sourceGrid.Columns.Item(i).Visible = True Then writer.WriteLine(String.Format(a.u.쮭쭇(), sourceGrid.Columns.Item(i).Width))
+            Next i
+            writer.WriteLine(a.u.쮭쭫())
+
+            For i As Integer = 0 To sourceGrid.Columns.Count - 1
+                If Not i = skipColumn AndAlso sourceGrid.Columns.Item(i).Visible = True Then writer.WriteLine(String.Format(a.u.쮭쮮(), sourceGrid.Columns.Item(i).HeaderText))
             Next i
 
-            Smula.WriteLine(a.u.쮭쮨())
+            writer.WriteLine(a.u.쮭쮨())
 
             Dim stop_at_after As Integer
             If sourceGrid.AllowUserToAddRows Then
@@ -1330,28 +1326,28 @@ Module AppCore
 
             For i As Integer = 0 To sourceGrid.RowCount - stop_at_after
                 If sourceGrid.Rows(i).Visible = True Then
-                    Smula.WriteLine(String.Format(a.u.쮭쬼(), sourceGrid.Rows(i).Height))
+                    writer.WriteLine(String.Format(a.u.쮭쬼(), sourceGrid.Rows(i).Height))
                     For ii As Integer = 0 To sourceGrid.Columns.Count - 1
                         If ii <> skipColumn Then
                             If sourceGrid.Columns.Item(ii).Visible = True Then
                                 Dim nul As String = Convert.ToString(sourceGrid.Item(ii, i).Value)
                                 If nul = Nothing Then nul = a.u.쮯()
-                                Smula.WriteLine(String.Format(a.u.쮭쭴(), nul.ToString))
+                                writer.WriteLine(String.Format(a.u.쮭쭴(), nul.ToString))
                             End If
                         End If
                     Next ii
-                    Smula.WriteLine(a.u.쮭쮨())
+                    writer.WriteLine(a.u.쮭쮨())
                 End If
             Next
 
-            Smula.WriteLine(a.u.쮭쮘())
-            Smula.WriteLine(a.u.쮭쮱())
-            Smula.WriteLine(a.u.쮭쭾())
+            writer.WriteLine(a.u.쮭쮘())
+            writer.WriteLine(a.u.쮭쮱())
+            writer.WriteLine(a.u.쮭쭾())
 
-            Smula.Close()
+            writer.Close()
         Catch ex As Exception
             MsgBox(a.u.쮭쮑(), MsgBoxStyle.Exclamation)
-            Smula?.Dispose()
+            writer?.Dispose()
             Return False
         End Try
 

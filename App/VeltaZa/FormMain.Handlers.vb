@@ -31,7 +31,7 @@ Partial Public Class FormMain
     Friend WithEvents 쬹쮨 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents 쬹쬼 As System.Windows.Forms.ToolStripMenuItem
     Private Sub btnGetLog_Click(ByVal sender As Object, ByVal e As EventArgs)
-        txtLogFile.Text = CStr(Global.VeltaZa.AppCore.ReadLastLines(Global.VeltaZa.AppCore.Profiles.RunLogPath, 1000))
+        txtLogFile.Text = CStr(AppCore.ReadLastLines(AppCore.Profiles.RunLogPath, 1000))
         txtLogFile.SelectionStart = txtLogFile.Text.Length
         txtLogFile.ScrollToCaret()
         txtLogFile.Refresh()
@@ -40,13 +40,13 @@ Partial Public Class FormMain
     Private Sub btn_FlushLog_Click(ByVal sender As Object, ByVal e As EventArgs)
         ' Any answer other than No clears the log and reloads its text.
         If MessageBox.Show(a.u.쭇쮝(), a.u.쭇쭂(), MessageBoxButtons.YesNo) <> DialogResult.No Then
-            Global.VeltaZa.AppCore.ClearFile(Global.VeltaZa.AppCore.Profiles.RunLogPath)
-            txtLogFile.Text = CStr(Global.VeltaZa.AppCore.ReadLastLines(Global.VeltaZa.AppCore.Profiles.RunLogPath, 1000))
+            AppCore.ClearFile(AppCore.Profiles.RunLogPath)
+            txtLogFile.Text = CStr(AppCore.ReadLastLines(AppCore.Profiles.RunLogPath, 1000))
         End If
     End Sub
     '
     Private Sub NowyToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
-        If Global.VeltaZa.AppCore.CanManageProfiles() = False Then MsgBox(a.u.쭇쮧(), MsgBoxStyle.Exclamation) : Exit Sub
+        If AppCore.CanManageProfiles() = False Then MsgBox(a.u.쭇쮧(), MsgBoxStyle.Exclamation) : Exit Sub
         '
         Dim i As Integer
         Dim newName As String = InputBox(a.u.쭇쮈(), a.u.쭇쮌(), a.u.쮯())
@@ -54,7 +54,7 @@ Partial Public Class FormMain
         If newName.Length = 0 Then Exit Sub
         ' A new profile name must match the pattern before it is stored.
         If Regex.IsMatch(newName, a.u.쭡쭕()) = False Then MsgBox(a.u.쭇쭠(), MsgBoxStyle.Exclamation) : Exit Sub
-        Global.VeltaZa.AppCore.Profiles.AddProfile(newName)
+        AppCore.Profiles.AddProfile(newName)
         ' Each pass removes index 2, so the first two menu entries stay and every entry after them
         ' goes. For example, with 5 entries the loop runs for i = 2 to 4 and removes three,
         ' leaving 2.
@@ -63,28 +63,28 @@ Partial Public Class FormMain
         Next
         ' Rebuilds the profile entries, checks the new one, and gives each entry the same click
         ' handler.
-        For Each profileName As String In Global.VeltaZa.AppCore.Profiles.GetProfiles(False)
+        For Each profileName As String In AppCore.Profiles.GetProfiles(False)
             Dim item As New ToolStripMenuItem(profileName)
             If profileName = newName Then item.Checked = True
             ProfileToolStripMenuItem.DropDownItems.Add(item)
             AddHandler item.Click, AddressOf UserMapMenuItem_Click
         Next
         ' The new profile becomes the current one before the form reloads its settings.
-        Global.VeltaZa.AppCore.Profiles.SetProfile(newName)
+        AppCore.Profiles.SetProfile(newName)
         Me.LoadProfile(True, True)
         쬹쮑 = False
     End Sub
     '
     Private Sub UsunToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
-        If MessageBox.Show(a.u.쭇쭎() + Global.VeltaZa.AppCore.Profiles.ProfileName, a.u.쭇쭑(), MessageBoxButtons.YesNo) = DialogResult.No Then Exit Sub
-        If Not Global.VeltaZa.AppCore.Profiles.DeleteProfile(Global.VeltaZa.AppCore.Profiles.ProfileName) Then Exit Sub
+        If MessageBox.Show(a.u.쭇쭎() + AppCore.Profiles.ProfileName, a.u.쭇쭑(), MessageBoxButtons.YesNo) = DialogResult.No Then Exit Sub
+        If Not AppCore.Profiles.DeleteProfile(AppCore.Profiles.ProfileName) Then Exit Sub
         ' The For bound is fixed when the loop starts, but removing an item shrinks the list. The
         ' exit check at the bottom stops the loop once i reaches the current last index, so
         ' DropDownItems(i) never reads past the end.
         For i As Integer = 0 To ProfileToolStripMenuItem.DropDownItems.Count - 1
             Dim item As ToolStripItem = ProfileToolStripMenuItem.DropDownItems(i)
             If TypeOf item Is System.Windows.Forms.ToolStripMenuItem Then
-                If CType(item, ToolStripMenuItem).Text = Global.VeltaZa.AppCore.Profiles.ProfileName Then
+                If CType(item, ToolStripMenuItem).Text = AppCore.Profiles.ProfileName Then
                     ProfileToolStripMenuItem.DropDownItems.Remove(CType(item, ToolStripMenuItem))
                     ' The entry after it moved up into this index, so it is read next.
                     i -= 1
@@ -97,7 +97,7 @@ Partial Public Class FormMain
         Next
         ' After a delete, the profile named here becomes the current one and its menu entry is
         ' checked.
-        Global.VeltaZa.AppCore.Profiles.SetProfile(a.u.쭡쭰())
+        AppCore.Profiles.SetProfile(a.u.쭡쭰())
         Me.LoadProfile(True, True)
         쬹쮑 = False
     End Sub
@@ -138,15 +138,15 @@ Partial Public Class FormMain
             If dgDokumenty.GetSortColumn() Is Nothing Then dgDokumenty.SetSort(dgDokumenty.Columns(3), System.ComponentModel.ListSortDirection.Descending)
             Dim sortColumn As DataGridViewColumn = dgDokumenty.GetSortColumn()
             Dim sortDirection As System.ComponentModel.ListSortDirection = dgDokumenty.GetSortDirection()
-            Dim table As DataTable = CType(Global.VeltaZa.AppCore.DocumentStore.GetMailsInFolder(dtDokFilterFrom.Value.ToString(a.u.쭹쭣(), CultureInfo.InvariantCulture), dtDokFilterTo.Value.ToString(a.u.쭹쭣(), CultureInfo.InvariantCulture), CType(cbDokFilterType, ComboBox).Text, CStr(Global.VeltaZa.AppCore.GetCheckedIds(cbFilterStash)), CStr(Global.VeltaZa.AppCore.GetCheckedIds(cbFilterTrait)), CStr(Global.VeltaZa.AppCore.GetCheckedIds(cbFilterGroup)), txtFilterDocument.Text, 0, sortColumn.DataPropertyName, sortDirection), DataTable)
+            Dim table As DataTable = CType(AppCore.DocumentStore.GetMailsInFolder(dtDokFilterFrom.Value.ToString(a.u.쭹쭣(), CultureInfo.InvariantCulture), dtDokFilterTo.Value.ToString(a.u.쭹쭣(), CultureInfo.InvariantCulture), CType(cbDokFilterType, ComboBox).Text, CStr(AppCore.GetCheckedIds(cbFilterStash)), CStr(AppCore.GetCheckedIds(cbFilterTrait)), CStr(AppCore.GetCheckedIds(cbFilterGroup)), txtFilterDocument.Text, 0, sortColumn.DataPropertyName, sortDirection), DataTable)
             ' The shared table and binding are replaced only when the search returns rows. On an
             ' empty result the grid stays unbound, because its DataSource was cleared above.
             If table.Rows.Count > 0 Then
-                Global.VeltaZa.AppCore.DocumentStore.DataTable = table
-                Global.VeltaZa.AppCore.DocumentStore.DataBinding.DataSource = Global.VeltaZa.AppCore.DocumentStore.DataTable
-                dgDokumenty.DataSource = Global.VeltaZa.AppCore.DocumentStore.DataBinding
+                AppCore.DocumentStore.DataTable = table
+                AppCore.DocumentStore.DataBinding.DataSource = AppCore.DocumentStore.DataTable
+                dgDokumenty.DataSource = AppCore.DocumentStore.DataBinding
                 dgDokumenty.SetSort(sortColumn, sortDirection)
-                lblNaleznosciCount.Text = CStr(Global.VeltaZa.AppCore.CountCheckedRows(dgDokumenty, 0, True)) + a.u.쭇쮘() + CStr(Global.VeltaZa.AppCore.DocumentStore.DiskMessagesCount)
+                lblNaleznosciCount.Text = CStr(AppCore.CountCheckedRows(dgDokumenty, 0, True)) + a.u.쭇쮘() + CStr(AppCore.DocumentStore.DiskMessagesCount)
             Else
                 MsgBox(a.u.쭇쮬(), MsgBoxStyle.Exclamation)
             End If
@@ -162,15 +162,15 @@ Partial Public Class FormMain
         Dim dialog As New SaveFileDialog
         dialog.Filter = a.u.쭇쭒()
         dialog.Title = a.u.쭇쭓()
-        dialog.FileName = Format(DateTime.Now, a.u.쭇쭩()) + a.u.쭹쭨() + Global.VeltaZa.AppCore.DatabaseDisplayNames(Global.VeltaZa.AppCore.Settings(a.u.쭡쭠())) + a.u.쭇쮓()
+        dialog.FileName = Format(DateTime.Now, a.u.쭇쭩()) + a.u.쭹쭨() + AppCore.DatabaseDisplayNames(AppCore.Settings(a.u.쭡쭠())) + a.u.쭇쮓()
         If dialog.ShowDialog() = DialogResult.OK And dialog.FileName <> a.u.쮯() Then
-            If Global.VeltaZa.AppCore.ExportGrid(dgDokumenty, dialog.FileName, 0) Then MsgBox(a.u.쭇쬺(), MsgBoxStyle.Information)
+            If AppCore.ExportGrid(dgDokumenty, dialog.FileName, 0) Then MsgBox(a.u.쭇쬺(), MsgBoxStyle.Information)
         End If
         dialog.Dispose()
     End Sub
     '
     Private Sub dgDokumenty_CellContentClick(ByVal sender As Object, ByVal e As EventArgs)
-        lblNaleznosciCount.Text = CStr(Global.VeltaZa.AppCore.CountCheckedRows(dgDokumenty, 0, True)) + a.u.쭇쮘() + CStr(Global.VeltaZa.AppCore.DocumentStore.DiskMessagesCount)
+        lblNaleznosciCount.Text = CStr(AppCore.CountCheckedRows(dgDokumenty, 0, True)) + a.u.쭇쮘() + CStr(AppCore.DocumentStore.DiskMessagesCount)
     End Sub
     '
     Private Sub dgDokumenty_DataError(ByVal sender As Object, ByVal e As EventArgs)
@@ -181,7 +181,7 @@ Partial Public Class FormMain
         ' while the setting read here is above zero.
         If e.RowIndex = -1 Then Exit Sub
         If dgDokumenty.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() = a.u.쮯() Then Exit Sub
-        If e.ColumnIndex = 9 And CDbl(Global.VeltaZa.AppCore.Settings(a.u.쮣쭦())) > 0 Then Exit Sub
+        If e.ColumnIndex = 9 And CDbl(AppCore.Settings(a.u.쮣쭦())) > 0 Then Exit Sub
         Dim value As String = dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue.ToString.Trim
         Dim rowId As String = dgDokumenty.Rows(e.RowIndex).Cells(1).EditedFormattedValue.ToString()
         If value = a.u.쮯() Then Exit Sub
@@ -192,13 +192,13 @@ Partial Public Class FormMain
             If value.Contains(a.u.쮤쮕()) OrElse value.Contains(a.u.쮣쭚()) OrElse value.Contains(a.u.쮣쭐()) Then
                 Dim parts As String() = value.Split(New Char() {" "c, ";"c, ","c}, StringSplitOptions.RemoveEmptyEntries)
                 For i As Integer = 0 To parts.Length - 1
-                    If Global.VeltaZa.AppCore.EmailValidator.IsEmail(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                    If AppCore.EmailValidator.IsEmail(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
                 Next
             Else
-                If Global.VeltaZa.AppCore.EmailValidator.IsEmail(value.Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                If AppCore.EmailValidator.IsEmail(value.Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
             End If
             '
-            If CBool(Global.VeltaZa.AppCore.DocumentStore.UpdateSelectedData(CInt(rowId), value)) Then
+            If CBool(AppCore.DocumentStore.UpdateSelectedData(CInt(rowId), value)) Then
                 Dim groupValue As String = dgDokumenty.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString()
                 For Each myRow As DataGridViewRow In dgDokumenty.Rows
                     If myRow.Cells(5).Value.ToString = groupValue And myRow.Index <> e.RowIndex Then
@@ -214,7 +214,7 @@ Partial Public Class FormMain
         ' store the value or copy it to other rows.
         If e.RowIndex = -1 Then Exit Sub
         If dgDokumenty.Rows(e.RowIndex).Cells(5).EditedFormattedValue.ToString() = a.u.쮯() Then Exit Sub
-        If e.ColumnIndex = 9 And CDbl(Global.VeltaZa.AppCore.Settings(a.u.쮣쭦())) > 0 Then Exit Sub
+        If e.ColumnIndex = 9 And CDbl(AppCore.Settings(a.u.쮣쭦())) > 0 Then Exit Sub
         Dim value As String = dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue.ToString.Trim
         Dim rowId As String = dgDokumenty.Rows(e.RowIndex).Cells(1).EditedFormattedValue.ToString()
         If value = a.u.쮯() Then Exit Sub
@@ -222,10 +222,10 @@ Partial Public Class FormMain
             If value.Contains(a.u.쮤쮕()) OrElse value.Contains(a.u.쮣쭚()) OrElse value.Contains(a.u.쮣쭐()) Then
                 Dim parts As String() = value.Split(New Char() {" "c, ";"c, ","c}, StringSplitOptions.RemoveEmptyEntries)
                 For i As Integer = 0 To parts.Length - 1
-                    If Global.VeltaZa.AppCore.EmailValidator.IsEmail(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                    If AppCore.EmailValidator.IsEmail(parts(i).Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
                 Next
             Else
-                If Global.VeltaZa.AppCore.EmailValidator.IsEmail(value.Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
+                If AppCore.EmailValidator.IsEmail(value.Trim) = False Then dgDokumenty.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = a.u.쮯() : Exit Sub
             End If
         End If
     End Sub

@@ -9,7 +9,7 @@ Namespace VeltaZa
 Partial Public Class FormMain
 
     ''' <summary>The document grid's columns, as the column chooser lists them.</summary>
-    Public ColumnSelection As PresentationControls.ListSelectionWrapper(Of VeltaZa.IColumn)
+    Public ColumnSelection As PresentationControls.ListSelectionWrapper(Of IColumn)
 
     Public Sub New()
         InitializeComponent()
@@ -89,10 +89,10 @@ Partial Public Class FormMain
             colTermin, colWartoscWaluta, colWartoscBruttoWaluta, colWaluta, colWartoscPLN, colWartoscBruttoPLN, colMAIL, colFTP, colPLIK,
             colDataMAIL, colDataFTP, colDataPlik})
         For Each column As DataGridViewColumn In dgDokumenty.Columns
-            If column.Index >= 2 Then AppCore.DocumentGridColumns.Add(New VeltaZa.Column(column.Index, column.HeaderText))
+            If column.Index >= 2 Then AppCore.DocumentGridColumns.Add(New Column(column.Index, column.HeaderText))
         Next
-        ColumnSelection = New PresentationControls.ListSelectionWrapper(Of VeltaZa.IColumn)(AppCore.DocumentGridColumns, NameOf(VeltaZa.IColumn.Name))
-        For Each choice As PresentationControls.ObjectSelectionWrapper(Of VeltaZa.IColumn) In ColumnSelection
+        ColumnSelection = New PresentationControls.ListSelectionWrapper(Of IColumn)(AppCore.DocumentGridColumns, NameOf(IColumn.Name))
+        For Each choice As PresentationControls.ObjectSelectionWrapper(Of IColumn) In ColumnSelection
             choice.Selected = dgDokumenty.Columns(choice.Item.Id).Visible
         Next
 

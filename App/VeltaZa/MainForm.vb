@@ -152,7 +152,7 @@ Partial Public Class FormMain
 			End While
 		Finally
 			If reader IsNot Nothing Then
-				DirectCast(reader, IDisposable).Dispose()
+				reader.Dispose()
 			End If
 			senderProcess.Dispose()
 		End Try
@@ -254,7 +254,7 @@ Partial Public Class FormMain
 				End While
 			Finally
 				If reader IsNot Nothing Then
-					DirectCast(reader, IDisposable).Dispose()
+					reader.Dispose()
 				End If
 				senderProcess.Dispose()
 			End Try

@@ -60,14 +60,14 @@ Partial Public Class FormMain
         AppCore.Settings(a.u.쭡쭧) = AppCore.GetColumnWidths(dgDokumenty)
 
         ' These writes read the values set just above, so those assignments must come first.
-        Global.VeltaZa.IniFile.Write(AppCore.Profiles.ProfileName, a.u.쮥쭭, AppCore.Settings(a.u.쮥쭭), a.u.쮤쭑)
-        Global.VeltaZa.IniFile.Write(AppCore.Profiles.ProfileName, a.u.쭡쭧, AppCore.Settings(a.u.쭡쭧), a.u.쮤쭑)
-        Global.VeltaZa.IniFile.Write(AppCore.Profiles.ProfileName, a.u.쭡쮃, AppCore.Settings(a.u.쭡쮃), a.u.쮤쭑)
+        IniFile.Write(AppCore.Profiles.ProfileName, a.u.쮥쭭, AppCore.Settings(a.u.쮥쭭), a.u.쮤쭑)
+        IniFile.Write(AppCore.Profiles.ProfileName, a.u.쭡쭧, AppCore.Settings(a.u.쭡쭧), a.u.쮤쭑)
+        IniFile.Write(AppCore.Profiles.ProfileName, a.u.쭡쮃, AppCore.Settings(a.u.쭡쮃), a.u.쮤쭑)
 
-        Global.VeltaZa.IniFile.Write(AppCore.Profiles.ProfileName, a.u.쮥쭬, AppCore.Settings(a.u.쮥쭬), a.u.쮤쭑)
-        Global.VeltaZa.IniFile.Write(AppCore.Profiles.ProfileName, a.u.쮥쮊, AppCore.Settings(a.u.쮥쮊), a.u.쮤쭑)
-        Global.VeltaZa.IniFile.Write(AppCore.Profiles.ProfileName, a.u.쮥쮖, AppCore.Settings(a.u.쮥쭞), a.u.쮤쭑)
-        Global.VeltaZa.IniFile.Write(AppCore.Profiles.ProfileName, a.u.쮥쬽, AppCore.Settings(a.u.쮥쬽), a.u.쮤쭑)
+        IniFile.Write(AppCore.Profiles.ProfileName, a.u.쮥쭬, AppCore.Settings(a.u.쮥쭬), a.u.쮤쭑)
+        IniFile.Write(AppCore.Profiles.ProfileName, a.u.쮥쮊, AppCore.Settings(a.u.쮥쮊), a.u.쮤쭑)
+        IniFile.Write(AppCore.Profiles.ProfileName, a.u.쮥쮖, AppCore.Settings(a.u.쮥쭞), a.u.쮤쭑)
+        IniFile.Write(AppCore.Profiles.ProfileName, a.u.쮥쬽, AppCore.Settings(a.u.쮥쬽), a.u.쮤쭑)
         AppCore.TrimLog()
     End Sub
 
